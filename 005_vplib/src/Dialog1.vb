@@ -1,0 +1,15 @@
+Public Class Dialog1
+	''' <summary>
+	''' Setting DialogResult before Close lets a ShowDialog caller tell OK from Cancel.
+	''' </summary>
+	Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+		Me.DialogResult = System.Windows.Forms.DialogResult.OK
+		Me.Close()
+	End Sub
+
+	Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+		Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		Me.Close()
+	End Sub
+
+End Class

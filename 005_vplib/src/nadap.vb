@@ -1,0 +1,7 @@
+''' <summary>
+''' Adds no members, so everything comes from DebItem.
+''' </summary>
+Public Class nadap
+    Inherits DebItem
+
+End Class

@@ -1,0 +1,55 @@
+Partial Class propscope
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuZoomOut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents sbsPosition As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents sbsMessage As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents hip As System.Windows.Forms.ToolTip
+    Friend WithEvents timStartup As System.Windows.Forms.Timer
+    Friend WithEvents hlp As System.Windows.Forms.HelpProvider
+    Friend WithEvents timRunCheck As System.Windows.Forms.Timer
+    Friend WithEvents ilsTool As System.Windows.Forms.ImageList
+    Friend WithEvents tabTool As System.Windows.Forms.TabControl
+    Friend WithEvents mnuSaveBefore As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Tileverticalhorizontally1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuReference As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem30 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsc1 As System.Windows.Forms.ToolStripContainer
+    Friend WithEvents mnuAutoStack As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSubInspect As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator18 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem18 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator30 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripMenuItem19 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuConnect As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuAutoSave As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuNewWindow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator32 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuReload As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSave As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClose As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem20 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem21 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPortScan As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPort As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSetParameter As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSourceCheck As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClearRef As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSubtractRef As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMarching As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPeakHold As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cptPeakHold As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cptMarching As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem31 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem32 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem33 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem34 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem35 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem36 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem37 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem38 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem39 As System.Windows.Forms.ToolStripMenuItem
+End Class
