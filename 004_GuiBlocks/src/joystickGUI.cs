@@ -16,6 +16,15 @@ namespace GuiBlocks
 		private Rectangle stick, stickarea;
 		private int vx, vy;
 
+		public joystickGUI() : base()
+		{
+			values["varx"] = 0;
+			values["vary"] = 0;
+			sprites.init(2);
+			setpoints = new float[6];
+			this.name = "joystick";
+		}
+
 		public override void updateParameter(string item, object value)
 		{
 			switch (item)

@@ -20,7 +20,7 @@ namespace GuiBlocks
 			Switch = new Rectangle();
 			values["var"] = 0;
 			this.name = "switch";
-			sprites.init(2);
+			sprites.init(3);
 		}
 
 		public override moveres onMove(Point p)
@@ -59,7 +59,7 @@ namespace GuiBlocks
 				Switch.Y = rect.Y + 15;
 				Switch.Width = rect.Width - 30;
 				Switch.Height = rect.Height - 30;
-				g.DrawString(values[Conversions.ToString(0)].ToString(), myFont, Brushes.White, rect.X + 10, rect.Y);
+				g.DrawString(values["var"].ToString(), myFont, Brushes.White, rect.X + 10, rect.Y);
 				sprites.fillRectangle(g, (v == 0 ? 1 : 2), Switch);
 			}
 
