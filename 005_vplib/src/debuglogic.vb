@@ -83,16 +83,16 @@ Public Class debuglogic
         Next
     End Sub
 
-    Function DoSingleUndo() As Boolean
+    Overrides Function DoSingleUndo() As Boolean
 
     End Function
 
-    Function DoUpdateVar(ByVal name As String, ByVal val As String, ByRef wl As vpwidget.DebuggerVars) As Boolean
+    Overrides Function DoUpdateVar(ByVal name As String, ByVal val As String, ByRef wl As vpwidget.DebuggerVars) As Boolean
         extd.sendStrToCh(d.dat.lookup(name, True), val)
         Return GetVars(wl)
     End Function
 
-    Function GetVar(ByVal name As String, ByRef val As String) As Boolean
+    Overrides Function GetVar(ByVal name As String, ByRef val As String) As Boolean
         Dim ch As extch = d.dat.lookup(name, False)
         If ch IsNot Nothing Then
             val = ch.inbase(False)
@@ -105,7 +105,7 @@ Public Class debuglogic
     ''' cont False pauses and returns True. cont True resumes only if not already running, and
     ''' returns False.
     ''' </summary>
-    Function EndWhile(ByVal cont As Boolean) As Boolean
+    Overrides Function EndWhile(ByVal cont As Boolean) As Boolean
         If Not cont Then
             DoPause()
             running = False
@@ -118,7 +118,7 @@ Public Class debuglogic
     End Function
 
 
-    Function GetVars(ByRef wl As vpwidget.DebuggerVars) As Boolean
+    Overrides Function GetVars(ByRef wl As vpwidget.DebuggerVars) As Boolean
         Dim s As vpwidget.DebuggerVar
         wl.ll.Clear()
 
@@ -140,7 +140,7 @@ Public Class debuglogic
     ''' Only one breakpoint is kept: with more than one, the first is dropped. The remaining first
     ''' entry is snapped to a pause row when the device is connected with debug support.
     ''' </summary>
-    Sub SyncBreakPoints(ByVal srcIndex As Integer, ByVal lineNume As List(Of Integer))
+    Overrides Sub SyncBreakPoints(ByVal srcIndex As Integer, ByVal lineNume As List(Of Integer))
         If lineNume.Count > 1 Then lineNume.RemoveAt(0)
         If lineNume.Count > 0 Then
             Dim p = lineNume(0)
@@ -157,7 +157,7 @@ Public Class debuglogic
     ''' extd.here = 0 means the device is not halted. A repeated halt on the same line is reported
     ''' once per 26 calls, so the stack and variables are not re-read on every poll.
     ''' </summary>
-    Function AtBreakpoint(ByRef line As Integer, ByRef l As List(Of String), ByRef wl As vpwidget.DebuggerVars) As Boolean
+    Overrides Function AtBreakpoint(ByRef line As Integer, ByRef l As List(Of String), ByRef wl As vpwidget.DebuggerVars) As Boolean
         Dim p = extd.here
         If p = 0 Then Return False
         If (p = lastLine And repeatCount < 25) Then
@@ -190,17 +190,17 @@ Public Class debuglogic
     End Function
 
 
-    Function DoStop() As Boolean
+    Overrides Function DoStop() As Boolean
         extd.disconnectProp()
         Return True
     End Function
 
 
-    Function DoPause() As Boolean
+    Overrides Function DoPause() As Boolean
         Return pc(3, True, True)
     End Function
 
-    Function DoRun() As Boolean
+    Overrides Function DoRun() As Boolean
         Return pc(0, True, True)
     End Function
 
@@ -208,15 +208,15 @@ Public Class debuglogic
     ''' Step masks carry bit k for function k, matching l1 in pubcomments. Example: in function 2,
     ''' single step sends 4, step into sends all bits (-1), and step out sends all bits but 4 (-5).
     ''' </summary>
-    Function DoSingleStep() As Boolean
+    Overrides Function DoSingleStep() As Boolean
         Return pc(1 << getfuncNum(), True, True)
     End Function
 
-    Function DoStepInto() As Boolean
+    Overrides Function DoStepInto() As Boolean
         Return pc(Not 0, True, True)
     End Function
 
-    Function DoStepOut() As Boolean
+    Overrides Function DoStepOut() As Boolean
         Return pc(Not (1 << getfuncNum()), True, True)
     End Function
 
@@ -896,7 +896,7 @@ Public Class debuglogic
 
     End Sub
 
-    Function Connected() As Boolean
+    Overrides Function Connected() As Boolean
         Return vpwidget.globals.d.connected
     End Function
 
