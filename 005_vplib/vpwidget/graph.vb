@@ -95,13 +95,6 @@ Public Class graphV
                 curshow(i) = vali(cs(i)) <> 0 OrElse cs(i).Trim.ToUpperInvariant = "T"
             Next
         End If
-        If viewS > String.Empty AndAlso d IsNot Nothing AndAlso d.dat IsNot Nothing Then
-            ch.Clear()
-            For Each n As String In viewS.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
-                Dim e As extch = d.dat.lookup(n.Trim, False)
-                If e IsNot Nothing Then ch.Add(New graphCh With {.ext = e})
-            Next
-        End If
         autoinit()
     End Sub
 
@@ -151,6 +144,7 @@ Public Class graphV
             If selch IsNot Nothing AndAlso Not ch.Contains(selch) Then selch = If(ch.Count > 0, ch(0), Nothing)
         Else
             Dim g As New graphCh With {.ext = e}
+            autoscale(g)
             If col >= 0 AndAlso col <= ch.Count Then ch.Insert(col, g) Else ch.Add(g)
         End If
         viewS = String.Join(",", ch.Where(Function(c) c.ext IsNot Nothing).Select(Function(c) c.ext.name).ToArray)
@@ -158,30 +152,49 @@ Public Class graphV
     End Sub
 
     ''' <summary>
-    ''' Sets what is unset: the channel count, the selected channel, and for each channel a scale
-    ''' covering its range (vmin..vmax, else minv..maxv) over the divisions, centred on it.
+    ''' Binds the graph to the device's channels again: the channels named in viewS, each keeping
+    ''' its scale when it was shown already, a new one scaled to its range (autoscale); then the
+    ''' channel count and the selected channel, and the graph is recomputed.
     ''' </summary>
     Public Sub autoinit()
+        If viewS > String.Empty AndAlso d IsNot Nothing AndAlso d.dat IsNot Nothing Then
+            Dim nl As New List(Of graphCh)
+            For Each n As String In viewS.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim e As extch = d.dat.lookup(n.Trim, False)
+                If e Is Nothing Then Continue For
+                Dim i As Integer = lookupint(e.name)
+                Dim g As graphCh
+                If i >= 0 Then
+                    g = ch(i)
+                    g.ext = e
+                Else
+                    g = New graphCh With {.ext = e}
+                    autoscale(g)
+                End If
+                nl.Add(g)
+            Next
+            ch = nl
+        End If
         numch = ch.Count
         If selch Is Nothing OrElse Not ch.Contains(selch) Then
             selchn = If(numch > 0, Math.Min(Math.Max(selchn, 0), numch - 1), 0)
             selch = If(numch > 0, ch(selchn), Nothing)
         End If
-        For Each g As graphCh In ch
-            If g.cntPdiv <> 0 OrElse g.ext Is Nothing Then Continue For
-            Dim lo As Double = g.ext.vmin, hi As Double = g.ext.vmax
-            If hi <= lo Then
-                lo = If(Double.IsNaN(g.ext.minv), 0, g.ext.minv)
-                hi = If(Double.IsNaN(g.ext.maxv), 0, g.ext.maxv)
-            End If
-            If hi > lo Then
-                g.cntPdiv = (hi - lo) / ydivs
-                g.cntmid = CInt((hi + lo) / 2)
-            Else
-                g.cntPdiv = 1
-            End If
-        Next
         regraph()
+    End Sub
+
+    ''' <summary>Scale of a channel covering its range (vmin..vmax, else minv..maxv) over the divisions, centred on it.</summary>
+    Public Shared Sub autoscale(ByVal g As graphCh)
+        If g.ext Is Nothing Then Return
+        Dim lo As Double = g.ext.vmin, hi As Double = g.ext.vmax
+        If Not hi > lo Then
+            lo = If(Double.IsNaN(g.ext.minv), 0, g.ext.minv)
+            hi = If(Double.IsNaN(g.ext.maxv), 0, g.ext.maxv)
+        End If
+        If hi > lo Then
+            g.cntPdiv = (hi - lo) / ydivs
+            g.cntmid = CInt((hi + lo) / 2)
+        End If
     End Sub
 
     ''' <summary>Scales trace chn by factor (2 shows twice the counts per division).</summary>
