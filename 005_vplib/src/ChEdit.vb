@@ -450,7 +450,7 @@ Partial Public Class ChEdit
         d.dat.ch.Insert(i + 1, ext)
         d.dat.numCh += 1
         changech(i + 1)
-        CType(CType(extd.obj, Dictionary(Of String, Object))("seek"), extra).dothis(3, Nothing)
+        CType(CType(extd.obj, Dictionary(Of String, Object))(extra.typeObj), extra).dothis(3, Nothing)
         If (gr IsNot Nothing) Then
             widgets._ToScreen(extd.scrr, True)
         End If
@@ -470,7 +470,7 @@ Partial Public Class ChEdit
         d.dat.ch.Add(ext)
         d.dat.numCh += 1
         changech(d.dat.numCh - 1)
-        CType(CType(extd.obj, Dictionary(Of String, Object))("seek"), extra).dothis(3, Nothing)
+        CType(CType(extd.obj, Dictionary(Of String, Object))(extra.typeObj), extra).dothis(3, Nothing)
         If (gr IsNot Nothing) Then
             widgets._ToScreen(extd.scrr, True)
         End If
@@ -490,7 +490,7 @@ Partial Public Class ChEdit
             Next
             d.dat.ch.Remove(ext)
             d.dat.numCh -= 1
-            CType(CType(extd.obj, Dictionary(Of String, Object))("seek"), extra).dothis(3, Nothing)
+            CType(CType(extd.obj, Dictionary(Of String, Object))(extra.typeObj), extra).dothis(3, Nothing)
             If (gr IsNot Nothing) Then
                 widgets._ToScreen(extd.scrr, True)
             End If

@@ -1,8 +1,10 @@
 Public Class generator
-    Inherits vpwidget.ExtData.doer
+    Implements vpwidget.ExtData.doer
+    ''' <summary>Key of the running generator in extd.obj.</summary>
+    Public Const typeObj As String = "vp"
     Public genfile As String
     Public b(600) As Byte
-    Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer
+    Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer Implements vpwidget.ExtData.doer.dothis
         Return 0
     End Function
     Sub save(ByVal f As String)

@@ -9,6 +9,14 @@ Imports System.Net
 
 Public Module Globals
     Public Const WM_SETREDRAW As Integer = &HB
+    ' Names of the auto-detect port, the DDE service, the all-views tab and the scale setting.
+    Public Const firstport As String = "AUTO", newname As String = "vp", allviews As String = "IDE", plotoption As String = "scale"
+    ' Number prefixes as Spin writes them, and the texts for an unknown value and file name.
+    Public Const _bin As String = "%", _hex As String = "$", _unk As String = "?", _unknown As String = "unknown"
+    ' First character of a file list entry that is a folder.
+    Public Const DIR_CUE As Char = "*"c
+    ' Set when a connection starts; once the device reports data, the defaults are sent once.
+    Public dosync As Boolean
 
     <System.Runtime.InteropServices.DllImport("user32.DLL", CharSet:=System.Runtime.InteropServices.CharSet.Auto, SetLastError:=True)> _
     Public Function SendMessage(ByVal hwnd As IntPtr, _
@@ -252,6 +260,12 @@ Public Module Globals
     End Function
     Public Function pcmb(ByVal s As String, ByVal s1 As String) As String
         Return IO.Path.Combine(s, s1)
+    End Function
+    Public Function pcmb2(ByVal s As String, ByVal s1 As String, ByVal s2 As String) As String
+        Return IO.Path.Combine(IO.Path.Combine(s, s1), s2)
+    End Function
+    Public Function joind(ByVal l As IEnumerable(Of String), ByVal sep As String) As String
+        Return String.Join(sep, l)
     End Function
     Public Sub firstView()
         If extd.mode <> 2 Then switchTo(0)
@@ -937,7 +951,7 @@ Public Module Globals
     End Function
     Public Function spacer(ByVal s As String) As String
         Dim num As Integer
-        Dim spr As New Text.StringBuilder(String.Empty)
+        Dim spr As New StringBuilder(String.Empty)
         Dim [rem] As Integer, l As Integer = s.Length
         If l < 5 Then Return s
         ' l becomes the number of groups still to append after the first one, plus one.

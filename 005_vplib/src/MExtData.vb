@@ -607,10 +607,10 @@ Public Class MExtData
             Else
                 Using emf As New UserErrMsg
                     emf.Text = title
-                    emf.rt.Text = body.Text
-                    emf.lnk.Text = l
-                    emf.lnk.Visible = l > ""
-                    emf.lb.Visible = l > ""
+                    emf.t.Text = body.Text
+                    emf.link.Text = l
+                    emf.link.Visible = l > ""
+                    emf.Label.Visible = l > ""
                     emf.ShowDialog(mf)
                     abort = emf.DialogResult = Windows.Forms.DialogResult.Abort
                 End Using

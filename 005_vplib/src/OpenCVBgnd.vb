@@ -6,7 +6,9 @@ Imports System.Threading
 Imports vpwidget.globals
 
 Partial Public Class OpenCVBgnd
-    Inherits vpwidget.ExtData.doer
+    Implements vpwidget.ExtData.doer
+    ''' <summary>Key of the running video worker in extd.obj.</summary>
+    Public Const typeObj As String = "opencv"
 
     Public loaded As videoGUI
     Public mxbx As Integer
@@ -47,7 +49,7 @@ Partial Public Class OpenCVBgnd
         licensed = lic
     End Sub
 
-    Public Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer
+    Public Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer Implements vpwidget.ExtData.doer.dothis
         Select Case x
             Case 0
                 ' Aborts the worker thread and waits at most 500 ms for it to end.

@@ -255,7 +255,7 @@ Public Class Plugins
             di = New DirectoryInfo(.plugindir)
             Try
                 ' If the directory is missing or unreadable, the list keeps its previous contents.
-                ff = di.GetFiles(sf.vplug)
+                ff = di.GetFiles("*." & sf.vplug)
 
             Catch ex As Exception
                 Return

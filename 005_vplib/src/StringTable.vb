@@ -142,4 +142,8 @@ Friend NotInheritable Class StringTable
 
         Return result
     End Function
+
+    Friend Shared Function GetText(ByVal id As Integer) As String
+        Return Lookup(id)
+    End Function
 End Class

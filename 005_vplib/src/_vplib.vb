@@ -1,4 +1,3 @@
-Imports vpwidget = vpwidget.globals
 Imports ext = vpwidget.globalext
 
 Imports vplib.Globals

@@ -59,7 +59,7 @@ Public Module a
     Public stackt As New List(Of String)
     Public watchl As New List(Of vpwidget.extch)
 
-    Public mEditor As New vpe.Editor
+    Public mEditor As New Editor
     Public mdbg As allW
 
     Public adb As vpwidget.Debugger2 = New debuglogic

@@ -412,7 +412,7 @@ Partial Public Class allW
 
 #Region "dothis"
 
-    Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer
+    Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer Implements ExtData.doer.dothis
         Try
 
             Select Case x
@@ -640,7 +640,7 @@ Partial Public Class allW
 
     End Sub
 
-    Function licensed() As Boolean Implements ExtData.doer.licensed
+    Function licensed() As Boolean
         Return True
     End Function
 
@@ -673,7 +673,7 @@ Partial Public Class allW
     End Sub
 
 
-    Public Function newtab(ByVal fn As String, ByVal side As String) As ExtData.TPage Implements ExtData.doer.newtab
+    Public Function newtab(ByVal fn As String, ByVal side As String) As ExtData.TPage
         Dim l As ExtData.TPage = New ExtData.TPage
 
         l.ToolTipText = fn

@@ -11,7 +11,7 @@ Imports vpwidget
 Public Class download
     Dim updatingText As Boolean
     Dim radio%, lastradio%
-    Dim laster As ExtData.extArray = New ExtData.extArray(globals.d)
+    Dim laster As ExtData.extArray = New ExtData.extArray(vpwidget.globals.d)
     Dim hist As List(Of ExtData.extArray) = New List(Of ExtData.extArray)
     Dim histd As List(Of String) = New List(Of String)
     Dim lastarray As ExtData.extArray
@@ -28,10 +28,10 @@ Public Class download
     Public Sub New()
         Dim i As Int32
         InitializeComponent()
-        For i = 0 To globals.d.dat.ch.Count - 1
-            If globals.d.dat.ch(i).arrayC > -1 Then
-                lackarray.Add(globals.d.dat.array(globals.d.dat.ch(i).arrayC))
-                chsel.Items.Add(globals.d.dat.ch(i).name)
+        For i = 0 To vpwidget.globals.d.dat.ch.Count - 1
+            If vpwidget.globals.d.dat.ch(i).arrayC > -1 Then
+                lackarray.Add(vpwidget.globals.d.dat.array(vpwidget.globals.d.dat.ch(i).arrayC))
+                chsel.Items.Add(vpwidget.globals.d.dat.ch(i).name)
                 ' The first add changes the selection, which loads and shows the first channel
                 ' while the form is being built.
                 chsel.SelectedIndex = 0
@@ -56,10 +56,10 @@ Public Class download
         displayDat(Nothing)
     End Sub
     Private Sub download_addHist()
-        Dim newh As ExtData.extArray = New ExtData.extArray(globals.d)
+        Dim newh As ExtData.extArray = New ExtData.extArray(vpwidget.globals.d)
         newh.propPtr = laster.propPtr
         hist.Add(newh)
-        histd.Add(globals.vbCrLF + "# " + DateTime.Now.ToString("yyyy-MM-dd TTH:mm:ss") + "# " + globals.vbCrLF)
+        histd.Add(vpwidget.globals.vbCrLF + "# " + DateTime.Now.ToString("yyyy-MM-dd TTH:mm:ss") + "# " + vpwidget.globals.vbCrLF)
         laster = newh
     End Sub
     ''' <summary>
@@ -72,9 +72,9 @@ Public Class download
         Dim pos As Int32
         Dim startpos As Int32
         Try
-            While globals.extd.running
+            While vpwidget.globals.extd.running
                 id = remchv.getint
-                If globals.d.connected Then
+                If vpwidget.globals.d.connected Then
                     If id > 0 Then
                         done = False
                         startpos = handchv.getint
@@ -87,11 +87,11 @@ Public Class download
                         Next
                         ' Writing -1 means the loop neither copies nor ends on the next poll until
                         ' the device writes a new count.
-                        globals.extd.send(remchv.addr, -1, True)
+                        vpwidget.globals.extd.send(remchv.addr, -1, True)
                         displayDat(Nothing)
                     ElseIf id = 0 Then
                         done = True
-                        globals.extd.send(remchv.addr, -1, True)
+                        vpwidget.globals.extd.send(remchv.addr, -1, True)
                         If history.Checked Then
                             download_addHist()
                         End If
@@ -121,8 +121,8 @@ Public Class download
         Dim tint As Integer
         Dim checksum As Integer
         If newarray IsNot Nothing Then
-            remchv = globals.d.dat.lookup("remote_ch", False)
-            handchv = globals.d.dat.lookup("handshake_ch", False)
+            remchv = vpwidget.globals.d.dat.lookup("remote_ch", False)
+            handchv = vpwidget.globals.d.dat.lookup("handshake_ch", False)
             hist.Clear()
             If remchv Is Nothing Or handchv Is Nothing Then
                 laster.len = newarray.len
@@ -152,11 +152,11 @@ Public Class download
             ' Edits are read back only from the integer view, judged by the view last drawn. Lines
             ' that don't match and indexes outside 0..leni-1 are ignored.
             If updatingText And upload.Visible AndAlso lastradio = 1 Then
-                For Each s In globals.split(dataT.Text, globals.vbCrLF)
+                For Each s In vpwidget.globals.split(dataT.Text, vpwidget.globals.vbCrLF)
                     matched = Regex.Match(s, "^([\da-fA-F]+), ([\da-fA-F]+)$")
                     If matched.Success Then
-                        elem = globals.vali(matched.Groups(1).Value)
-                        tint = globals.vali(matched.Groups(2).Value)
+                        elem = vpwidget.globals.vali(matched.Groups(1).Value)
+                        tint = vpwidget.globals.vali(matched.Groups(2).Value)
                         If elem >= 0 And elem < laster.leni Then
                             laster.data(elem) = tint
                         End If
@@ -195,7 +195,7 @@ Public Class download
                                 ' offset. Padded cells add nothing. For a byte sum of 32 at offset
                                 ' 0, the result is (256 - 48) mod 256 = 208.
                                 checksum = (256 - (checksum + 16 + elem - 15) Mod 256) Mod 256
-                                b.AppendFormat("{0} ; {1}", checksum, globals.vbCrLF)
+                                b.AppendFormat("{0} ; {1}", checksum, vpwidget.globals.vbCrLF)
                                 checksum = 0
                             End If
                         Next
@@ -203,12 +203,12 @@ Public Class download
                         b.AppendFormat("{0:x2}, {1:x2}, {2:x2}, {3:x2}", 0, 0, 1, 255)
                     Case 1
                         For elem = 0 To hmem.leni - 1
-                            b.AppendFormat("{0}, {1}{2}", elem, hmem.data(elem), globals.vbCrLF)
+                            b.AppendFormat("{0}, {1}{2}", elem, hmem.data(elem), vpwidget.globals.vbCrLF)
                         Next
                     Case 2
                         rem2 = New StringBuilder()
                         For elem = 0 To hmem.len - 1
-                            auxchr = globals.chr(hmem.getb(elem))
+                            auxchr = vpwidget.globals.chr(hmem.getb(elem))
                             If elem Mod 16 = 0 Then
                                 b.AppendFormat("{0:x4}: ", elem)
                             End If
@@ -220,7 +220,7 @@ Public Class download
                             ' as ".".
                             rem2.Append(If(Char.IsLetterOrDigit(auxchr) Or Char.IsPunctuation(auxchr) Or auxchr = " "c, CStr(auxchr), "."))
                             If elem Mod 16 = 15 Then
-                                b.AppendFormat(" : '{0}' {1}", rem2, globals.vbCrLF)
+                                b.AppendFormat(" : '{0}' {1}", rem2, vpwidget.globals.vbCrLF)
                                 rem2 = New StringBuilder()
                             End If
                         Next
@@ -248,7 +248,7 @@ Public Class download
         displayDat(If(chsel.SelectedIndex = -1, Nothing, lackarray(chsel.SelectedIndex)))
     End Sub
     Private Sub copyB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles copyB.Click
-        globals.extd.setclipboardtxt(dataT.Text)
+        vpwidget.globals.extd.setclipboardtxt(dataT.Text)
     End Sub
 
     Private Sub saveB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveB.Click
@@ -280,7 +280,7 @@ Public Class download
 
     Private Sub dataT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dataT.TextChanged
         If radio <> 1 And Not (updatingText) And upload.Visible Then
-            globals.extd.msg("change not saved; refresh required", "status")
+            vpwidget.globals.extd.msg("change not saved; refresh required", "status")
         Else
             ' Marks integer-view text as edited so the next displayDat parses it back into laster.
             updatingText = True
@@ -296,7 +296,7 @@ Public Class download
         For i = 0 To laster.len - 1
             tbytes(i) = CByte(laster.getb(i))
         Next
-        globals.extd.send(laster.propPtr, tbytes, laster.len, True, True)
+        vpwidget.globals.extd.send(laster.propPtr, tbytes, laster.len, True, True)
     End Sub
     ''' <summary>
     ''' Stops the receiver thread so it does not outlive the form.

@@ -13,7 +13,7 @@ Public Class dsoV
 	Dim cursp As Point
 	Private gfx As Graphics
 	Sub New()
-		MyBase.New(globals.cDsoV, globals.cDsoC, globals.cDsoG, True, True)
+		MyBase.New(vpwidget.globals.cDsoV, vpwidget.globals.cDsoC, vpwidget.globals.cDsoG, True, True)
 	End Sub
 	Overrides Sub _fromXML(ByVal elem As xmlelement2)
 		' Defaults are set before the base load so values in the element override them.
@@ -31,7 +31,7 @@ Public Class dsoV
 				If .tr.runMode > 0 Then
 					' A point within 10 px of the trigger level gives code 21 (drag the level);
 					' elsewhere outside the grid gives 20.
-					Dim scy = valToScrY(.tr.source, If(globals.extd.mode = 1, .tr.value, .tr.ch.ext.div(.tr.value)))
+					Dim scy = valToScrY(.tr.source, If(vpwidget.globals.extd.mode = 1, .tr.value, .tr.ch.ext.div(.tr.value)))
 					If Abs(p.Y - scy) < 10 Then curmode = 21
 				End If
 			End With
@@ -78,30 +78,30 @@ Public Class dsoV
 	Overrides Sub _doclick(ByVal p As Point)
 		' Each click toggles freezing the cursor readout at its last position.
 		remain = Not remain
-		Select Case globals.extd.curmode
+		Select Case vpwidget.globals.extd.curmode
 			Case Is < 0
 				MyBase._doclick(p)
 			Case Is < 10
-				If globals.extd.curmode >= 0 And globals.extd.curmode <= mygraph.ch.Count Then
-					mygraph.selch = mygraph.ch.Item(globals.extd.curmode)
-					mygraph.selchn = globals.extd.curmode
+				If vpwidget.globals.extd.curmode >= 0 And vpwidget.globals.extd.curmode <= mygraph.ch.Count Then
+					mygraph.selch = mygraph.ch.Item(vpwidget.globals.extd.curmode)
+					mygraph.selchn = vpwidget.globals.extd.curmode
 					mygraph.regraph()
 				End If
 			Case 20, 21
 			Case Is < 40
-				mygraph.changeTraceScale(globals.extd.curmode - 10, 2)
+				mygraph.changeTraceScale(vpwidget.globals.extd.curmode - 10, 2)
 				mygraph.grmode = 1
 			Case Is < 50
-				mygraph.changeTraceScale(globals.extd.curmode - 20, 0.5)
+				mygraph.changeTraceScale(vpwidget.globals.extd.curmode - 20, 0.5)
 				mygraph.grmode = 1
 		End Select
 	End Sub
 
 	Overrides Sub _dopostclick(ByVal p As Point)
-		Select Case globals.extd.curmode
+		Select Case vpwidget.globals.extd.curmode
 			Case 20 To 21
 				Dim val = scrYToVal(mygraph.tr.source, p.Y)
-				If globals.extd.mode <> 1 Then
+				If vpwidget.globals.extd.mode <> 1 Then
 					' Without channels min would give -1 and indexing would fail.
 					If mygraph.numch = 0 Then Exit Sub
 					mygraph.tr.source = min(mygraph.tr.source, mygraph.numch - 1)
@@ -115,7 +115,7 @@ Public Class dsoV
 
 	Overrides Function _doDrag(ByVal cp As Point, ByVal curP As Point, ByVal difs As Size) As Cursor
 		Dim dif As Double
-		Select Case globals.extd.curmode
+		Select Case vpwidget.globals.extd.curmode
 			Case Is < 0
 				Return MyBase._doDrag(cp, curP, difs)
 			Case 100
@@ -123,22 +123,22 @@ Public Class dsoV
 				mygraph.regraph()
 				Return Cursors.Hand
 			Case Is < 10
-				changeTraceOffset(globals.extd.curmode, difs.Height)
+				changeTraceOffset(vpwidget.globals.extd.curmode, difs.Height)
 				mygraph.moveScroll(difs.Width)
 				mygraph.regraph()
 				Return Cursors.Hand
 			Case Is < 20
 				' Turning the label code into the channel number makes the following drag events
 				' take the channel branch and move that offset.
-				globals.extd.curmode -= 10
-				setTraceOffset(globals.extd.curmode, cp)
+				vpwidget.globals.extd.curmode -= 10
+				setTraceOffset(vpwidget.globals.extd.curmode, cp)
 			Case 21
 				' Only vertical movement changes the trigger level.
 				If difs.Height <> 0 Then
 					dif = scaleScrToVal(mygraph.tr.source, difs.Height)
-					If globals.extd.mode <> 1 Then dif = mygraph.tr.ch.ext.mul(dif)
+					If vpwidget.globals.extd.mode <> 1 Then dif = mygraph.tr.ch.ext.mul(dif)
 					mygraph.tr.doDSODrag(dif)
-					globals.extd.updatel.Add(Me)
+					vpwidget.globals.extd.updatel.Add(Me)
 					mygraph.regraph()
 				End If
 				Return Cursors.NoMoveVert
@@ -166,7 +166,7 @@ Public Class dsoV
 				ytop = 0
 				ybot = 0
 				If gch.ext.acdcMode = 2 Then Continue For
-				pen.Color = globals.mcolors(chn)
+				pen.Color = vpwidget.globals.mcolors(chn)
 				If mygraph.xl >= 1 Then
 					Dim x As Integer
 					x = mygraph.xl
@@ -179,7 +179,7 @@ Public Class dsoV
 						Next
 					End If
 					If gch.ext.arrayC > -1 Then
-						With globals.d.dat.array(gch.ext.arrayC)
+						With vpwidget.globals.d.dat.array(gch.ext.arrayC)
 							' Past the end of the stored data, the last sample is repeated.
 							Dim yy As Integer = .len \ 4
 							For n = 0 To x - 1
@@ -217,7 +217,7 @@ Public Class dsoV
 					' When fewer than 50 points are visible (e.g. 460 of 500 clipped), the channel
 					' name is drawn at the edge where most points went, and labels line up side by
 					' side from base.
-					If globals.extd.mode <> 2 AndAlso ytop + ybot > mygraph.xl - 50 Then
+					If vpwidget.globals.extd.mode <> 2 AndAlso ytop + ybot > mygraph.xl - 50 Then
 						If ybot < ytop Then
 							rescue(chn).Y = grid.Top
 						Else
@@ -254,7 +254,7 @@ Public Class dsoV
 
 			Dim tp As New Rectangle
 			tp.Y = scrR.Bottom - fontP.Height
-			If globals.extd.clipped > 0 Then
+			If vpwidget.globals.extd.clipped > 0 Then
 				Dim s = "CLIPPED"
 				tp.X = CInt(grid.Left + grid.Width * 0.15)
 				tp.Size = gfx.MeasureString(s, fontP).ToSize
@@ -263,12 +263,12 @@ Public Class dsoV
 				tp.X = tp.X + tp.Width
 			End If
 
-			If globals.extd.trigstatus > 0 Then
+			If vpwidget.globals.extd.trigstatus > 0 Then
 				tp.X = CInt(grid.Left + grid.Width * 0.7)
 				' Indexed by trigstatus; status 0 draws nothing and status 2 is shown in red.
 				Dim q = {"AUTO", "TRIG'D", "TRIG?", "STOP", "PRE"}
-				Dim s = q(globals.extd.trigstatus)
-				If globals.extd.trigstatus = 2 Then
+				Dim s = q(vpwidget.globals.extd.trigstatus)
+				If vpwidget.globals.extd.trigstatus = 2 Then
 					tp.Size = gfx.MeasureString(s, fontP).ToSize
 					gfx.FillRectangle(Brushes.Red, tp)
 					gfx.DrawString(s, fontP, Brushes.White, tp.Location)
@@ -277,16 +277,16 @@ Public Class dsoV
 				End If
 			End If
 
-			If globals.extd.hovctrl Is Me Or remain Then
+			If vpwidget.globals.extd.hovctrl Is Me Or remain Then
 				' The position only follows the mouse while hovering and not frozen.
-				If (globals.extd.hovctrl Is Me) And (Not remain) Then cursp = globals.extd.curpos
+				If (vpwidget.globals.extd.hovctrl Is Me) And (Not remain) Then cursp = vpwidget.globals.extd.curpos
 				If mygraph.snap AndAlso grid.Contains(cursp) Then
 					Dim curspp As New Pen(Color.Black)
 					curspp.DashStyle = Drawing2D.DashStyle.Dash
 					Dim t As New System.Text.StringBuilder("Time: ")
 					Dim xpos As Integer
 					xpos = cursp.X - grid.X
-					t.Append(globals.extd.sciString(xtoSec(cursp.X), "s", globals.extd.getunit(mygraph.timeDiv)))
+					t.Append(vpwidget.globals.extd.sciString(xtoSec(cursp.X), "s", vpwidget.globals.extd.getunit(mygraph.timeDiv)))
 					' At most four channels are listed.
 					For chn = 0 To min(mygraph.numch - 1, 3)
 						Dim ch = mygraph.ch(chn)
@@ -323,14 +323,14 @@ Public Class dsoV
 			Try
 				vx = scrR.X
 				If (mygraph.lookupint(.ch.ext.name) = -1) Then Exit Sub
-				If globals.extd.mode = 1 Then
+				If vpwidget.globals.extd.mode = 1 Then
 					vy = CInt(valToScrY(.source, .value))
 				Else
 					vy = CInt(valToScrY(.source, .ch.ext.div(.value)))
 				End If
 				' The marker is centred on the level and clamped to stay inside the grid.
 				yoff = parts(0).Height \ 2
-				hy = globals.inrange(vy - yoff, grid.Top, grid.Bottom - yoff)
+				hy = vpwidget.globals.inrange(vy - yoff, grid.Top, grid.Bottom - yoff)
 				If Not .ext Then
 					If .compare = 0 Then
 						gfx.DrawImage(parts(0), vx, hy)
@@ -338,15 +338,15 @@ Public Class dsoV
 						gfx.DrawImage(parts(1), vx, hy)
 					End If
 				End If
-				If globals.extd.showtrig Then
+				If vpwidget.globals.extd.showtrig Then
 					d = grid.Width * 2
 					a0 = CInt(mygraph.gettrigtimeoffsetpix(0, 1))
 					a1 = a0 >> 16
 					a0 = (a0 And 65535)
 					a0 = (a0 * (d - grid.Width)) >> 15
 					a1 = ((a1 * d) >> 15) + grid.Left
-					vx = globals.inrange(a1 - a0, grid.Left, grid.Right)
-					hy = globals.inrange(vy, grid.Top, grid.Bottom)
+					vx = vpwidget.globals.inrange(a1 - a0, grid.Left, grid.Right)
+					hy = vpwidget.globals.inrange(vy, grid.Top, grid.Bottom)
 					p = New Pen(If(mygraph.tr.source = 0, System.Drawing.Color.Blue, System.Drawing.Color.Red), 1)
 					gfx.DrawLine(p, vx, grid.Top, vx, grid.Bottom)
 					If Not .ext Then gfx.DrawLine(p, grid.Left, hy, grid.Right, hy)

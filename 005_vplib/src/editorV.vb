@@ -54,10 +54,10 @@ Public Class editorV : Inherits vpwidget.wc
                 For Each xc In value
                     addch(xc)
                 Next
-            Catch ex As globals.vpcfgex
-                Throw New globals.vpcfgex("vpcfg error in chEditor/" & ex.Message)
+            Catch ex As vpwidget.globals.vpcfgex
+                Throw New vpwidget.globals.vpcfgex("vpcfg error in chEditor/" & ex.Message)
             Catch ex As Exception
-                Throw New globals.vpcfgex("unable to parse chEditor cfg: " & xc & " (" & ex.Message)
+                Throw New vpwidget.globals.vpcfgex("unable to parse chEditor cfg: " & xc & " (" & ex.Message)
             End Try
         End Set
     End Property

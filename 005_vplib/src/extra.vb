@@ -3,6 +3,8 @@ Imports vpwidget
 Imports System.Drawing.Drawing2D
 
 Public Class extra : Implements ExtData.doer
+    ''' <summary>Key of the running extra in extd.obj.</summary>
+    Public Const typeObj As String = "extra"
     Public overview As New List(Of Integer)
     ''' <summary>
     ''' Only x = 3 does any work. Returning Nothing from an Integer function gives 0.

@@ -300,7 +300,7 @@ Partial Public Class hfile
 
 #Region " Initialization "
 
-    Public Sub load()
+    Public Sub load() Implements hform.load
         '
         ' setup special folders
         '

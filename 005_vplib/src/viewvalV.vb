@@ -6,8 +6,8 @@ Public Class viewvalV
 
     Public Sub New()
         MyBase.New("viewvalV", "Values", "Values", False, False)
-        ' exd stays Nothing unless the shared dictionary holds a "stimex" entry.
-        If CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object)).ContainsKey("stimex") Then exd = CType(CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object))("stimex"), extra)
+        ' exd stays Nothing unless the shared dictionary holds the extra entry.
+        If CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object)).ContainsKey(extra.typeObj) Then exd = CType(CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object))(extra.typeObj), extra)
     End Sub
     Private hh As Integer
 

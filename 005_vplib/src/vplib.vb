@@ -92,21 +92,21 @@ Public Class bodeV
 
                 Case "fstart"
 
-                    freqstart = globals.val(kv.Value)
+                    freqstart = vpwidget.globals.val(kv.Value)
 
                 Case "fend"
 
                     ' Subtracts whatever freqstart is set when this key is read, so if "fend"
                     ' comes before "fstart" the default 1000 is used.
-                    freqend = globals.val(kv.Value) - freqstart
+                    freqend = vpwidget.globals.val(kv.Value) - freqstart
 
             End Select
 
         Next
 
-        If globals.extd.mode = 1 Then
+        If vpwidget.globals.extd.mode = 1 Then
 
-            globals.extd.sendStrToCh(globals.d.dat.ch(7), "?w,dteconfig")
+            vpwidget.globals.extd.sendStrToCh(vpwidget.globals.d.dat.ch(7), "?w,dteconfig")
 
         End If
 
@@ -126,19 +126,19 @@ Public Class bodeV
         Dim tstval As Integer
         Dim t As Integer
 
-        n = If(globals.extd.mode = 1, 2, 1)
+        n = If(vpwidget.globals.extd.mode = 1, 2, 1)
 
-        ectrl = globals.d.dat.ch(n)
+        ectrl = vpwidget.globals.d.dat.ch(n)
         For curper = 0 To 100
             ' The step frequency is rounded to whole hertz before it is scaled and sent.
             curh = CInt(perToLog(curper / 100))
             tstval = ectrl.mul(curh)
 
-            globals.extd.send(ectrl.addr, tstval, True)
+            vpwidget.globals.extd.send(ectrl.addr, tstval, True)
             ' In mode 0 each step waits until the channel reads back the value it was sent. Exit
             ' For leaves the whole sweep, not just this wait, so clearing curstate stops at the
             ' current step.
-            While globals.extd.mode = 0 And ectrl.getint <> tstval
+            While vpwidget.globals.extd.mode = 0 And ectrl.getint <> tstval
                 If curstate = False Then Exit For
                 Thread.Sleep(20)
             End While
@@ -147,11 +147,11 @@ Public Class bodeV
             mygraph.timescale = 0.5 / curh
 
 
-            globals.extd.updateFrame()
-            t = globals.d.dat.nowintidx
+            vpwidget.globals.extd.updateFrame()
+            t = vpwidget.globals.d.dat.nowintidx
             ' Waits for the frame index to change so the measurement uses samples captured after
             ' the frequency change.
-            Do While t = globals.d.dat.nowintidx
+            Do While t = vpwidget.globals.d.dat.nowintidx
                 If curstate = False Then Exit For
                 Thread.Sleep(20)
             Loop
@@ -169,7 +169,7 @@ Public Class bodeV
 
     Private Sub dobodet(ByVal curper As Integer)
         Dim amp1, amp2 As Double
-        Dim s As Integer = globals.d.cfg.framesamples
+        Dim s As Integer = vpwidget.globals.d.cfg.framesamples
         Dim tmaxl(s) As Integer
         Dim tminl(s) As Integer
         Dim y1(s) As Double
@@ -180,7 +180,7 @@ Public Class bodeV
         ttime(y1, amp1, tmaxl, s)
         ttime(y2, amp2, tminl, s)
         phasearr(curper) = ttime(tmaxl, tminl)
-        If globals.extd.mode = 1 Then
+        If vpwidget.globals.extd.mode = 1 Then
             ' Gain in dB as 10*Log10 of the amplitude ratio: amp2 twice amp1 gives about 3.01 dB.
             ' In mode 1, amp2 is taken against a fixed 1.
             magarr(curper) = 10 * Log10(amp2 / 1)
@@ -330,12 +330,12 @@ Public Class bodeV
                 gfx.DrawLines(Pens.Blue, timegrid)
 
 
-                If globals.extd.hovctrl Is Me Or selectlog Then
+                If vpwidget.globals.extd.hovctrl Is Me Or selectlog Then
 
 
                     ' The readout follows the pointer only while hovering and not frozen. A click
                     ' toggles selectlog, which freezes the readout at the last position.
-                    If globals.extd.hovctrl Is Me And selectlog = False Then curmoupos = globals.extd.curpos
+                    If vpwidget.globals.extd.hovctrl Is Me And selectlog = False Then curmoupos = vpwidget.globals.extd.curpos
 
 
                     If grid.Contains(curmoupos) = True And mygraph.snap Then
@@ -365,7 +365,7 @@ Public Class bodeV
                     End If
                 End If
             Catch ex As Exception
-                Throw New globals.vpex("bodeerror", ex, "drawGraph")
+                Throw New vpwidget.globals.vpex("bodeerror", ex, "drawGraph")
             End Try
         End With
     End Sub
@@ -384,7 +384,7 @@ Public Class bodeV
         v = perToLog(xp / grid.Width)
         ' With pvar 0 and si 0.5 set by getlogpts, the line rises half a pixel per hertz, clamped
         ' to the grid height.
-        pv = grid.Bottom - globals.inrange(CInt((v - pvar) * si), 0, grid.Height)
+        pv = grid.Bottom - vpwidget.globals.inrange(CInt((v - pvar) * si), 0, grid.Height)
         ' Turns the pixel offset into an index from 0 to 100. The pointer is inside grid here, so
         ' the index stays in range.
         xp = xp / grid.Width * 100
@@ -392,7 +392,7 @@ Public Class bodeV
         fv = magarr(xp)
 
         s = String.Format("Freq={0}Hz, Magnitude= {1}dB, Phase={2} deg", _
-           globals.extd.sciString(v, "Hz", 3), globals.extd.sciString(fv, "dB", 3), phasearr(xp))
+           vpwidget.globals.extd.sciString(v, "Hz", 3), vpwidget.globals.extd.sciString(fv, "dB", 3), phasearr(xp))
     End Sub
 
     Dim freqstart As Double
@@ -457,7 +457,7 @@ Public Class boxV
 
         ' In edit mode the box's own handles are tested first. After that the first child with a
         ' result wins, and the box itself returns Nothing.
-        If globals.extd.editing = True Then
+        If vpwidget.globals.extd.editing = True Then
             x = Me._doMoveCtrl(p)
             If Not x Is Nothing Then Return x
         End If
@@ -750,9 +750,9 @@ Public Class boxV
 
         Dim t As wc
 
-        If globals.extd.bigr AndAlso globals.extd.editing AndAlso globals.extd.ctrll.Contains(Me) Then Exit Sub
+        If vpwidget.globals.extd.bigr AndAlso vpwidget.globals.extd.editing AndAlso vpwidget.globals.extd.ctrll.Contains(Me) Then Exit Sub
 
-        If req() > String.Empty Then If globals.extd.reqwidget.Contains(req) = False Then Exit Sub
+        If req() > String.Empty Then If vpwidget.globals.extd.reqwidget.Contains(req) = False Then Exit Sub
 
         ' The path is rebuilt on each paint to follow the current scrR and scale. The box is drawn
         ' before the children so they paint over it.
@@ -774,7 +774,7 @@ Public Class boxV
 
     Public Overrides Sub _PaintImgF(ByVal tgfx As Drawing.Graphics)
         Dim t As wc
-        If req() > String.Empty Then If globals.extd.reqwidget.Contains(req) = False Then Exit Sub
+        If req() > String.Empty Then If vpwidget.globals.extd.reqwidget.Contains(req) = False Then Exit Sub
         ' The ring style is drawn after the children so it stays on top, and its hollow centre
         ' leaves them visible.
         If nxa = 0 Then
