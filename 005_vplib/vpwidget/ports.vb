@@ -1,4 +1,5 @@
 Imports System.IO.Ports
+Imports System.IO
 Imports System.Threading
 
 ''' <summary>
@@ -140,19 +141,28 @@ Public Class portlC
         list = d.Values.Where(Function(p) p.present AndAlso p.includeInAuto).OrderBy(Function(p) p.port, StringComparer.OrdinalIgnoreCase).ToList
     End Sub
 End Class
-
 ''' <summary>
-''' The serial port a link talks through. OpenStream reads in the background into the caller's
-''' buffer: gotdata gets the count of bytes in the buffer and leaves in it how many it did not use
-''' (they stay at the start of the buffer); goterr gets a SerialError code, or -1 when the port
-''' failed.
+''' The serial port a link talks through. A background reader takes what arrives: before OpenStream
+''' it is kept for read, readbyte and bytestoread; after OpenStream it goes into the caller's buffer
+''' and gotdata gets the count of bytes in the buffer and leaves in it how many it did not use (the
+''' caller keeps those at the start of the buffer). goterr gets a SerialError code, or -1 when the
+''' port failed. A port without modem lines that SerialPort refuses to open (a pseudo-terminal, as
+''' made by socat for a device on the network, on Mono) is opened as a plain device file.
 ''' </summary>
 Public Class portc
     Public Delegate Sub iod(ByRef n As Integer)
 
-    Private sp As SerialPort
-    Private reader As Thread
-    Private streaming As Boolean
+    Private ReadOnly sp As SerialPort
+    Private rd As Stream
+    Private wr As Stream
+    Private pump As Thread
+    Private running As Boolean
+    ''' <summary>Received bytes not yet read (no stream running).</summary>
+    Private ReadOnly q As New Queue(Of Byte)
+    Private gotdata As iod
+    Private goterr As iod
+    Private sbuf() As Byte
+    Private fill As Integer
     ''' <summary>Why the port could not be opened.</summary>
     Public lasterror As String = String.Empty
 
@@ -164,13 +174,31 @@ Public Class portc
 
     ''' <summary>Opens the port; False (with lasterror) when it can't be opened.</summary>
     Public Function open() As Boolean
+        If running Then Return True
+        If rd IsNot Nothing Then close()
         Try
-            If Not sp.IsOpen Then sp.Open()
-            Return True
+            sp.Open()
+            rd = sp.BaseStream
+            wr = rd
         Catch ex As Exception
-            lasterror = String.Format("Can't open {0}: {1}", sp.PortName, ex.Message)
-            Return False
+            If TypeOf ex Is IOException AndAlso File.Exists(sp.PortName) Then
+                Try
+                    rd = New FileStream(sp.PortName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
+                    wr = New FileStream(sp.PortName, FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
+                Catch ex2 As Exception
+                    rd = Nothing
+                End Try
+            End If
+            If rd Is Nothing Then
+                lasterror = String.Format("Can't open {0}: {1}", sp.PortName, ex.Message)
+                Return False
+            End If
         End Try
+        running = True
+        pump = New Thread(AddressOf readloop)
+        pump.IsBackground = True
+        pump.Start()
+        Return True
     End Function
 
     Public Property baudrate() As Integer
@@ -198,109 +226,147 @@ Public Class portc
     End Property
 
     Public Function bytestoread() As Integer
-        Return sp.BytesToRead
+        SyncLock q
+            Return q.Count
+        End SyncLock
     End Function
 
     Public Function isopen() As Boolean
-        Return sp.IsOpen
+        Return running
     End Function
 
-    ''' <summary>
-    ''' Opens the port at baud (if not open yet) and reads in the background into buf; a stream
-    ''' already running is replaced.
-    ''' </summary>
+    ''' <summary>Opens the port at baud (if not open yet) and hands what arrives from now on to gotdata, in buf.</summary>
     Public Sub OpenStream(ByVal gotdata As iod, ByVal goterr As iod, ByVal baud As Integer, ByVal buf() As Byte)
-        stopstream()
         If baud > 0 AndAlso sp.BaudRate <> baud Then sp.BaudRate = baud
-        If Not sp.IsOpen Then sp.Open()
-        streaming = True
-        reader = New Thread(Sub() readloop(gotdata, goterr, buf))
-        reader.IsBackground = True
-        reader.Start()
+        If Not open() Then Throw New IOException(lasterror)
+        SyncLock q
+            Me.goterr = goterr
+            sbuf = buf
+            fill = 0
+            Me.gotdata = gotdata
+            If q.Count > 0 Then
+                Dim t() As Byte = q.ToArray
+                q.Clear()
+                deliver(t, t.Length)
+            End If
+        End SyncLock
     End Sub
 
-    Private Sub readloop(ByVal gotdata As iod, ByVal goterr As iod, ByVal buf() As Byte)
-        Dim fill As Integer
-        While streaming
+    Private Sub readloop()
+        Dim t(4095) As Byte
+        While running
             Dim n As Integer
-            If fill >= buf.Length Then
-                ' Nothing of a full buffer was used: the input is dropped.
-                fill = 0
-                Dim e As Integer = SerialError.RXOver
-                If goterr IsNot Nothing Then goterr(e)
-            End If
             Try
-                n = sp.Read(buf, fill, buf.Length - fill)
+                n = rd.Read(t, 0, t.Length)
             Catch ex As TimeoutException
                 Continue While
             Catch ex As Exception
-                If streaming Then
-                    streaming = False
+                n = 0
+            End Try
+            If n <= 0 Then
+                ' The port went away (or was closed).
+                If running Then
+                    running = False
                     Dim e As Integer = -1
                     If goterr IsNot Nothing Then goterr(e)
                 End If
                 Exit While
-            End Try
-            If n <= 0 Then Continue While
-            fill += n
-            If gotdata IsNot Nothing Then gotdata(fill)
-            fill = Math.Max(0, Math.Min(fill, buf.Length))
+            End If
+            SyncLock q
+                deliver(t, n)
+            End SyncLock
         End While
     End Sub
 
-    Private Sub stopstream()
-        streaming = False
-        If reader IsNot Nothing AndAlso reader IsNot Thread.CurrentThread Then reader.Join(1000)
-        reader = Nothing
+    ''' <summary>Takes n received bytes: into the queue, or into the stream buffer and on to gotdata.</summary>
+    Private Sub deliver(ByVal t() As Byte, ByVal n As Integer)
+        If gotdata Is Nothing Then
+            For i As Integer = 0 To n - 1
+                q.Enqueue(t(i))
+            Next
+            Monitor.PulseAll(q)
+            Return
+        End If
+        Dim p As Integer
+        While p < n
+            If fill >= sbuf.Length Then
+                ' Nothing of a full buffer was used: its input is dropped.
+                fill = 0
+                Dim e As Integer = SerialError.RXOver
+                If goterr IsNot Nothing Then goterr(e)
+            End If
+            Dim c As Integer = Math.Min(n - p, sbuf.Length - fill)
+            Buffer.BlockCopy(t, p, sbuf, fill, c)
+            fill += c
+            p += c
+            gotdata(fill)
+            fill = Math.Max(0, Math.Min(fill, sbuf.Length))
+        End While
     End Sub
 
     Public Sub close()
-        stopstream()
+        running = False
+        SyncLock q
+            gotdata = Nothing
+            goterr = Nothing
+            q.Clear()
+        End SyncLock
+        If pump IsNot Nothing AndAlso pump IsNot Thread.CurrentThread Then pump.Join(200)
         Try
             If sp.IsOpen Then sp.Close()
+            If rd IsNot Nothing Then rd.Close()
+            If wr IsNot Nothing Then wr.Close()
         Catch ex As Exception
         End Try
+        rd = Nothing
+        wr = Nothing
     End Sub
 
     Public Sub discardinbuffer()
-        sp.DiscardInBuffer()
+        SyncLock q
+            q.Clear()
+        End SyncLock
+        If sp.IsOpen Then sp.DiscardInBuffer()
     End Sub
 
-    ''' <summary>Writes the first n bytes of b and pushes them out; n is set to 0 (the buffer is free again).</summary>
+    ''' <summary>Writes the first n bytes of b; n is set to 0 (the buffer is free again).</summary>
     Public Sub flush(ByVal b() As Byte, ByRef n As Integer)
-        If n > 0 Then sp.Write(b, 0, n)
+        If n > 0 Then write(b, 0, n)
         n = 0
-        flushout()
     End Sub
 
     ''' <summary>Pushes what was written out on the wire.</summary>
     Friend Sub flushout()
-        sp.BaseStream.Flush()
+        If wr IsNot Nothing Then wr.Flush()
     End Sub
 
     ''' <summary>Reads n bytes into b at off, waiting up to a second for them; returns how many came.</summary>
     Public Function read(ByVal b() As Byte, ByVal off As Integer, ByVal n As Integer) As Integer
-        Dim got As Integer
-        Dim sw As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew
-        While got < n AndAlso sw.ElapsedMilliseconds < 1000
-            Try
-                got += sp.Read(b, off + got, n - got)
-            Catch ex As TimeoutException
-            End Try
-        End While
-        Return got
+        Dim until As Date = Date.Now.AddSeconds(1)
+        SyncLock q
+            While q.Count < n
+                Dim w As TimeSpan = until - Date.Now
+                If w <= TimeSpan.Zero Then Exit While
+                Monitor.Wait(q, w)
+            End While
+            Dim c As Integer = Math.Min(n, q.Count)
+            For i As Integer = 0 To c - 1
+                b(off + i) = q.Dequeue()
+            Next
+            Return c
+        End SyncLock
     End Function
 
-    ''' <summary>The next byte, or -1 when none came in time.</summary>
+    ''' <summary>The next byte, or -1 when none came within a second.</summary>
     Public Function readbyte() As Integer
-        Try
-            Return sp.ReadByte()
-        Catch ex As TimeoutException
-            Return -1
-        End Try
+        Dim b(0) As Byte
+        If read(b, 0, 1) = 0 Then Return -1
+        Return b(0)
     End Function
 
     Public Sub write(ByVal b() As Byte, ByVal off As Integer, ByVal n As Integer)
-        sp.Write(b, off, n)
+        If wr Is Nothing Then Throw New InvalidOperationException(String.Format("{0} is not open", sp.PortName))
+        wr.Write(b, off, n)
+        wr.Flush()
     End Sub
 End Class
