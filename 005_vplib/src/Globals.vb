@@ -53,6 +53,7 @@ Public Module Globals
 
     Public Function nxtident(ByVal dd As portd) As String
         ' In auto mode a fixed port name is used instead of the one in dd.
+        If nxt Is Nothing Then nxt = New NKH.MindSqualls.BlockAdapter
         Return nxt.identify(If(extd.portlist.isautomode, "COM10", dd.port))
     End Function
     Public Function getETC(ByVal key As String) As String
