@@ -32,12 +32,19 @@ Public Class ComlinkC
     End Sub
 
     ''' <summary>
-    ''' Starts the receive stream and waits for the device cfg; the device counts as connected when
-    ''' the cfg came.
+    ''' Starts the receive stream in cfg mode (iomode 1) and waits for a fresh device cfg; the device
+    ''' counts as connected when it came. lresult.connectid tells the linker the outcome: -1 none, 1
+    ''' a cfg other than the one in use (extd.cfgcurrent), 0 the same one.
     ''' </summary>
     Public Function connect() As Boolean
+        iomode = 1
+        cfg = Nothing
+        myd.lresult.connectid = -1
         InitStream()
         If Not havecfg() Then Return False
+        Dim cur() As String = If(extd Is Nothing, Nothing, extd.cfgcurrent)
+        Dim same As Boolean = If(cfg Is Nothing OrElse cur Is Nothing, cfg Is cur, cfg.SequenceEqual(cur))
+        myd.lresult.connectid = If(same, 0, 1)
         myd.connected = True
         If myd.portd IsNot Nothing Then myd.connectstr = myd.portd.name
         Return True
@@ -110,7 +117,13 @@ Public Class ComlinkC
         Return False
     End Function
 
+    ''' <summary>Waits up to two seconds for the device cfg; a failure reported meanwhile (extd.stresult) ends the wait.</summary>
     Public Overridable Function havecfg() As Boolean
+        For i As Integer = 0 To 40
+            If cfg IsNot Nothing Then Return True
+            If extd IsNot Nothing AndAlso extd.stresult > 0 Then Return False
+            Threading.Thread.Sleep(50)
+        Next
         Return cfg IsNot Nothing
     End Function
 
