@@ -45,9 +45,11 @@ Public Class graphV
     Public viewS As String = String.Empty
     Public cursS As String = String.Empty
     Public curshow As Boolean() = New Boolean(1) {}
-    Public curxs As String() = New String(2) {}
-    Public curys As String() = New String(2) {}
-    Public meas As String() = New String(13) {}
+    ''' <summary>Cursor readouts: times (4) and values (3).</summary>
+    Public curxs As String() = {"", "", "", ""}
+    Public curys As String() = {"", "", ""}
+    ''' <summary>Measurements, seven per channel for the first two: max, min, average, peak to peak, rms, frequency, period.</summary>
+    Public meas As String() = Enumerable.Repeat(String.Empty, 14).ToArray
     Public numbits As Integer
     Public selch As graphCh
     Public selchn As Integer
@@ -233,19 +235,21 @@ Public Class graphV
         If xl <= 0 Then xl = 500
         timeScreen = timeDiv * xdivs
         timePixel = timeScreen / xl
-        For Each g As graphCh In ch
+        For c As Integer = 0 To ch.Count - 1
+            Dim g As graphCh = ch(c)
             If g.forx Is Nothing OrElse g.forx.Length < leftx + xl + 1 Then ReDim Preserve g.forx(leftx + xl)
             If g.ext IsNot Nothing AndAlso g.ext.arrayC < 0 Then fillFromRing(g)
-            Dim mn As Double = Double.MaxValue, mx As Double = Double.MinValue, sum As Double, k As Integer
+            Dim mn As Double = Double.MaxValue, mx As Double = Double.MinValue, sum, sq As Double, k As Integer
             For i As Integer = leftx To Math.Min(leftx + xl, g.forx.Length - 1)
                 Dim v As Double = g.forx(i)
                 If Double.IsNaN(v) Then Continue For
-                mn = Math.Min(mn, v) : mx = Math.Max(mx, v) : sum += v : k += 1
+                mn = Math.Min(mn, v) : mx = Math.Max(mx, v) : sum += v : sq += v * v : k += 1
             Next
-            If k > 0 Then
-                g.min = mn : g.max = mx : g.avg = sum / k
-            End If
+            If k = 0 Then Continue For
+            g.min = mn : g.max = mx : g.avg = sum / k
+            If c < 2 Then measure(g, c * 7, Math.Sqrt(sq / k), k)
         Next
+        If timeStr = String.Empty OrElse num(timeStr) <> timeDiv Then timeStr = fmt(timeDiv, "s")
         initLoop()
         For Each v As wc In viewl
             Dim bg As baseGraphV = TryCast(v, baseGraphV)
@@ -253,6 +257,38 @@ Public Class graphV
             If extd IsNot Nothing AndAlso extd.updatel IsNot Nothing AndAlso Not extd.updatel.Contains(v) Then extd.updatel.Add(v)
         Next
     End Sub
+
+    ''' <summary>Texts of a channel's measurements from index o of meas; the frequency from the upward crossings of the average.</summary>
+    Private Sub measure(ByVal g As graphCh, ByVal o As Integer, ByVal rms As Double, ByVal k As Integer)
+        Dim u As String = If(g.ext Is Nothing OrElse g.ext.unit Is Nothing, String.Empty, g.ext.unit)
+        Dim ups As Integer
+        For i As Integer = leftx + 1 To Math.Min(leftx + xl, g.forx.Length - 1)
+            If g.forx(i - 1) < g.avg AndAlso g.forx(i) >= g.avg Then ups += 1
+        Next
+        Dim f As Double = If(ups > 0 AndAlso timePixel > 0, ups / (k * timePixel), 0)
+        meas(o) = "Max " & fmt(uv(g, g.max), u)
+        meas(o + 1) = "Min " & fmt(uv(g, g.min), u)
+        meas(o + 2) = "Avg " & fmt(uv(g, g.avg), u)
+        meas(o + 3) = "P-P " & fmt(uv(g, g.max) - uv(g, g.min), u)
+        meas(o + 4) = "RMS " & fmt(uv(g, rms), u)
+        meas(o + 5) = "Freq " & If(f > 0, fmt(f, "Hz"), "-")
+        meas(o + 6) = "Period " & If(f > 0, fmt(1 / f, "s"), "-")
+    End Sub
+
+    Private Shared Function uv(ByVal g As graphCh, ByVal v As Double) As Double
+        Return If(g.ext Is Nothing, v, g.ext.div(v))
+    End Function
+
+    ''' <summary>v with SI prefix and unit.</summary>
+    Private Shared Function fmt(ByVal v As Double, ByVal unit As String) As String
+        If extd IsNot Nothing Then
+            Try
+                Return extd.sciString(v, unit)
+            Catch ex As Exception
+            End Try
+        End If
+        Return v.ToString("G4", CultureInfo.InvariantCulture) & unit
+    End Function
 
     ''' <summary>
     ''' Fills forx with the channel's latest samples from d.dat.vals: a ring of maxInts integers in
@@ -414,9 +450,7 @@ Public Class baseGraphV
         If mygraph Is Nothing Then Return
         calcscales()
         _doGrid(tgfx)
-        Dim clip As Region = tgfx.Clip
         drawGraph(tgfx)
-        tgfx.Clip = clip
     End Sub
 
     ''' <summary>Draws the grid: the divisions of the plot area, time below.</summary>

@@ -132,6 +132,7 @@ Public MustInherit Class wc
             Next
             gChild.Clear()
         End If
+        If mygraph IsNot Nothing Then mygraph.viewl.Remove(Me)
         parts = New Image() {}
         bgnd = Nothing
         getFunc = Nothing
@@ -308,13 +309,17 @@ Public MustInherit Class wc
 
 #Region "xml"
     ''' <summary>
-    ''' Builds the widget from its element: the common attributes, then the widget's own (_fromXML),
+    ''' Builds the widget from its element with graph g (Nothing: the parent's graph; a graph view
+    ''' without one takes the main graph or a new one): the common attributes, then the widget's own (_fromXML),
     ''' then, when kids is set, a child widget for each child element (a graph element "pg" becomes
     ''' the graph of the siblings after it and of its own children).
     ''' </summary>
     Public Sub fromXML(ByVal el As xmlelement2, ByVal g As graphV, ByVal plot As Object, ByVal kids As Boolean)
         If g IsNot Nothing Then mygraph = g
-        If mygraph Is Nothing AndAlso isgraph Then mygraph = New graphV
+        If mygraph Is Nothing AndAlso parent IsNot Nothing Then mygraph = parent.mygraph
+        If mygraph Is Nothing AndAlso isgraph Then
+            mygraph = If(extd IsNot Nothing AndAlso extd.allgraphs IsNot Nothing AndAlso extd.allgraphs.Count > 0, extd.allgraphs(0), New graphV)
+        End If
         myplot = plot
         If el Is Nothing Then Return
         name = el.GetAttribute("name")
