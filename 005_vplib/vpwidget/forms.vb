@@ -100,7 +100,10 @@ Public Class ProgressD
                                 Catch ex As Exception
                                     Tracer("ProgressD: " & ex.Message, 1)
                                 End Try
-                                BeginInvoke(New Action(Sub() finish(r)))
+                                Try
+                                    BeginInvoke(New Action(Sub() finish(r)))
+                                Catch ex As InvalidOperationException
+                                End Try
                             End Sub)
         worker.IsBackground = True
         worker.Start()
@@ -131,13 +134,16 @@ Public Class ProgressD
     Public Shared Sub upd(ByVal s As String, ByVal v As Integer)
         Dim p As ProgressD = cur
         If p Is Nothing OrElse Not p.IsHandleCreated Then Return
-        p.BeginInvoke(New Action(Sub()
-                                     If s > String.Empty Then p.lbl.Text = s
-                                     If v > 0 Then
-                                         p.bar.Value = (p.bar.Value + v) Mod (p.bar.Maximum + 1)
-                                     ElseIf v < 0 Then
-                                         p.bar.Value = Math.Min(-v, p.bar.Maximum)
-                                     End If
-                                 End Sub))
+        Try
+            p.BeginInvoke(New Action(Sub()
+                                         If s > String.Empty Then p.lbl.Text = s
+                                         If v > 0 Then
+                                             p.bar.Value = (p.bar.Value + v) Mod (p.bar.Maximum + 1)
+                                         ElseIf v < 0 Then
+                                             p.bar.Value = Math.Min(-v, p.bar.Maximum)
+                                         End If
+                                     End Sub))
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
 End Class

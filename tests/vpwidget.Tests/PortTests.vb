@@ -24,7 +24,26 @@ Public Class PtyPair
     End Sub
 End Class
 
+''' <summary>A link whose device sends the cfg lines given.</summary>
+Public Class CfgLink
+    Inherits ComlinkC
+    Public sends() As String
+    Public Overrides Sub InitStream()
+        cfg = sends
+    End Sub
+End Class
+
+<Collection("vpwidget globals")>
 Public Class PortTests
+    Implements IDisposable
+
+    Public Sub New()
+        extd = New WidgetTestExt
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        extd = Nothing
+    End Sub
+
     <Fact>
     Public Sub PortSettingsStringRoundTripsThroughFindcfg()
         Dim p As New portd("Robot", "/dev/ttyUSB7") With {.portbaud = 57600, .bluetooth = "20,64", .includeInAuto = False}
@@ -35,6 +54,28 @@ Public Class PortTests
         Assert.False(q.includeInAuto)
         ' A bare device name keeps the defaults for the rest.
         Assert.Equal(115200, portd.findcfg("COM3").portbaud)
+        ' The stored default "AUTO" is the auto-detect port; a known port is the one in the port list.
+        extd.autobot = New portd("auto", "auto")
+        extd.portlist = New portlC("manual|" & p.cfg())
+        Assert.Same(extd.autobot, portd.findcfg("AUTO"))
+        Assert.Same(extd.portlist.d(p.port), portd.findcfg(p.port & ";Robot"))
+    End Sub
+
+    <Fact>
+    Public Sub ConnectReportsWhetherTheDeviceCfgIsNew()
+        Dim dv As New compilerC
+        Dim l As New CfgLink With {.myd = dv, .sends = {"a", "b"}}
+        Assert.True(l.connect())
+        Assert.Equal(1, dv.lresult.connectid)
+        Assert.True(dv.connected)
+        extd.cfgcurrent = New String() {"a", "b"}
+        Assert.True(l.connect())
+        Assert.Equal(0, dv.lresult.connectid)
+        ' No cfg: a failure reported meanwhile ends the wait.
+        l.sends = Nothing
+        extd.stresult = 1
+        Assert.False(l.connect())
+        Assert.Equal(-1, dv.lresult.connectid)
     End Sub
 
     <Fact>
