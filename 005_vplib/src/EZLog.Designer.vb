@@ -140,7 +140,7 @@ Partial Class EZLog
         'startB
         '
         Me.startB.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.startB.Image = CType(resources.GetObject("startB.Image"), System.Drawing.Image)
+        Me.startB.Image = New System.Drawing.Bitmap(16, 16)
         Me.startB.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.startB.Name = "startB"
         Me.startB.Size = New System.Drawing.Size(28, 22)
@@ -150,7 +150,7 @@ Partial Class EZLog
         'stopB
         '
         Me.stopB.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.stopB.Image = CType(resources.GetObject("stopB.Image"), System.Drawing.Image)
+        Me.stopB.Image = New System.Drawing.Bitmap(16, 16)
         Me.stopB.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.stopB.Name = "stopB"
         Me.stopB.Size = New System.Drawing.Size(29, 22)

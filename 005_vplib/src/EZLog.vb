@@ -22,6 +22,10 @@ Public Class EZLog
         Return String.Empty
     End Function
 
+    Function geth() As String Implements mform.geth
+        Return d.name + ", " + d.portd.name
+    End Function
+
     Function setv(ByVal varp As Integer, ByVal v As Double) As Boolean Implements mform.setv
 
     End Function
@@ -98,9 +102,9 @@ Public Class EZLog
             ' ftpratio holds the literal 0.1 from selectedratio, so exact equality holds here. At
             ' 0.1 s, the tenths digit is appended, e.g. 450 ms gives "_4".
             If ftpratio = 0.1 Then
-                fst = String.Format("{0}_{1}", d, tt.Millisecond \ 100)
+                fst = String.Format("{0}_{1}", tt, tt.Millisecond \ 100)
             Else
-                fst = String.Format("{0}", d)
+                fst = String.Format("{0}", tt)
             End If
             ' A missing or empty file first gets a header row of "time" and the channel names.
             ' That tick writes no readings.
@@ -141,7 +145,7 @@ Public Class EZLog
             extd.mtitle = String.Format("{0} Version {1}.{2}.{3}", My.Application.Info.ProductName, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
             extd.switchdevice("com1", "TCP Receive")
             d.portd = portd.findcfg(My.Settings.port)
-            PortManager.init(textB, Nothing)
+            PortManager.init(mainF, Nothing)
             PortManager.updateport()
             Me.Text = extd.mtitle
             Globals.permi = 11

@@ -5,28 +5,6 @@ Imports blackcat
 Partial Public Class m1
     Inherits System.Windows.Forms.Form
     Implements vpwidget.mform
-    Friend WithEvents amc As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amd As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ame As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents amf As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amg As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents amh As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ami As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents amj As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amk As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents aml As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amm As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amn As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amo As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amp As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amq As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amr As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ams As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents amu As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amv As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amw As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amx As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents amy As System.Windows.Forms.ToolStripMenuItem
     Public Sub showdialog2(ByVal cc As vpwidget.hform) Implements vpwidget.mform.showdialog2
         ' cc must be a Form, or CType throws. This form is passed as the dialog owner.
         CType(cc, Form).ShowDialog(Me)
@@ -108,7 +86,7 @@ Partial Public Class m1
                 Return
             End If
         End If
-        amm.Visible = False
+        AaToolStripMenuItem.Visible = False
         If extd.mode = 0 Then
             extd.obj(OpenCVBgnd.typeObj) = New OpenCVBgnd(extd.allow(2))
         End If
@@ -126,6 +104,26 @@ Partial Public Class m1
 
         ' Hooked last, so tab changes made during startup do not run the tab-switch logic.
         AddHandler mainTabs.Selected, AddressOf selected
+    End Sub
+
+    ''' <summary>
+    ''' The background redraw loop runonce starts: while extd.running is set, it repaints the shown
+    ''' instrument screen about 25 times a second (frames of 40 ms, sleeping 20 to 50 ms each).
+    ''' </summary>
+    Sub PicRedraw()
+        Dim now0, wait As Integer
+        While extd.running
+            now0 = Environment.TickCount
+            If gr IsNot Nothing And extd.draw Then
+                Try
+                    gr.Refresh()
+                Catch ex As Exception
+                    Tracer(ex.Message, 0)
+                End Try
+            End If
+            wait = Math.Max(20, Math.Min(50, 40 - (Environment.TickCount - now0)))
+            Threading.Thread.Sleep(wait)
+        End While
     End Sub
 
     Public Function geth() As String Implements vpwidget.mform.geth
@@ -152,7 +150,7 @@ Partial Public Class m1
     ''' 2000 returns 0. A thousands digit of 1 switches view to the remainder, e.g. 1003 gives
     ''' switchTo(3).
     ''' </summary>
-    Public Function dothis(ByVal x As Integer) As Integer
+    Public Function dothis(ByVal x As Integer) As Integer Implements vpwidget.mform.dothis
         If x = 2000 Then
             Return 0
         End If

@@ -114,6 +114,189 @@ Partial Public Class m1
             End If
         Next
     End Sub
+#Region "menu"
+    ' Each File, Edit, View, PlugIn, Run, Debug and Help item calls the code that does its job: the
+    ' IDE tab's allW (through doviewroute and mdbg), mdproute, the dialogs, linkG and extd. Exit,
+    ' Recent Files and the connection label are hooked in InitializeComponent.
+    Private Sub newclicked(ByVal b As Object, ByVal c As EventArgs) Handles NewToolStripMenuItem1.Click
+        doviewroute(req._filenew)
+    End Sub
+    Private Sub openclicked(ByVal b As Object, ByVal c As EventArgs) Handles OpenToolStripMenuItem1.Click
+        doviewroute(req._fileopen)
+    End Sub
+    Private Sub templateclicked(ByVal b As Object, ByVal c As EventArgs) Handles OpenTemplateToolStripMenuItem.Click
+        doviewroute(req._filetemplate)
+    End Sub
+    Private Sub saveclicked(ByVal b As Object, ByVal c As EventArgs) Handles SaveToolStripMenuItem1.Click
+        doviewroute(req._filesave)
+    End Sub
+    Private Sub saveasclicked(ByVal b As Object, ByVal c As EventArgs) Handles SaveAsToolStripMenuItem.Click
+        doviewroute(req._filesaveas)
+    End Sub
+    Private Sub closefileclicked(ByVal b As Object, ByVal c As EventArgs) Handles CloseToolStripMenuItem.Click
+        doviewroute(req._fileclosefile)
+    End Sub
+    ''' <summary>
+    ''' An instrument screen is printed as a picture; on the IDE tab the source is printed.
+    ''' </summary>
+    Private Sub printclicked(ByVal b As Object, ByVal c As EventArgs) Handles PrintToolStripMenuItem.Click
+        If gr IsNot Nothing Then WidgetBgnd.doPrint(0, String.Empty) Else doviewroute(req._fileprint)
+    End Sub
+    ''' <summary>
+    ''' The text the wizard builds opens in a new untitled tab of the IDE, as a template does.
+    ''' </summary>
+    Private Sub wizardclicked(ByVal b As Object, ByVal c As EventArgs) Handles WizardToolStripMenuItem.Click
+        Using w As New newwiz
+            inmsg = True
+            Dim r As DialogResult = w.ShowDialog(Me)
+            inmsg = False
+            If r <> DialogResult.OK Then Return
+            switchTo(0)
+            Dim p As New vpwidget.ExtData.TPage()
+            mdbg.tabs.TabPages.Add(p)
+            mEditor.init(p, mdbg.noname(If(w.fname > String.Empty, IO.Path.GetFileName(w.fname), "Noname")), True, w.res)
+            mdbg.tabs.SelectedTab = p
+        End Using
+    End Sub
+    Private Sub savedataclicked(ByVal b As Object, ByVal c As EventArgs) Handles SaveCurrentDataToolStripMenuItem.Click
+        fileio.doSavedial(0)
+    End Sub
+    Private Sub streamclicked(ByVal b As Object, ByVal c As EventArgs) Handles StreamToolStripMenuItem.Click
+        inmsg = True
+        stream.ShowDialog(Me)
+        inmsg = False
+    End Sub
+    Private Sub undoclicked(ByVal b As Object, ByVal c As EventArgs) Handles UndoToolStripMenuItem.Click
+        mdproute(772)
+    End Sub
+    Private Sub redoclicked(ByVal b As Object, ByVal c As EventArgs) Handles RedoToolStripMenuItem.Click
+        mdproute(773)
+    End Sub
+    Private Sub cutclicked(ByVal b As Object, ByVal c As EventArgs) Handles CutToolStripMenuItem.Click
+        mdproute(768)
+    End Sub
+    Private Sub copyclicked(ByVal b As Object, ByVal c As EventArgs) Handles CopyToolStripMenuItem1.Click
+        mdproute(769)
+    End Sub
+    Private Sub pasteclicked(ByVal b As Object, ByVal c As EventArgs) Handles PasteToolStripMenuItem.Click
+        mdproute(770)
+    End Sub
+    Private Sub prefsclicked(ByVal b As Object, ByVal c As EventArgs) Handles ProgramPreferencesToolStripMenuItem.Click
+        Try
+            inmsg = True
+            Using form As New PreferencesC : form.ShowDialog(Me) : End Using
+            firstView()
+            inmsg = False
+        Catch ex As Exception
+            extd.errmsg(ex, "Preferences", String.Empty)
+        End Try
+    End Sub
+    Private Sub copyimageclicked(ByVal b As Object, ByVal c As EventArgs) Handles CopyToolStripMenuItem.Click
+        Try
+            extd.doevent() : extd.saveimgtoclip(makepic)
+        Catch ex As Exception
+            extd.errmsg(ex, "Copy image", String.Empty)
+        End Try
+    End Sub
+    Private Sub findclicked(ByVal b As Object, ByVal c As EventArgs) Handles FindToolStripMenuItem.Click
+        mEditor.searchFindMenuItem_Click()
+    End Sub
+    Private Sub findnextclicked(ByVal b As Object, ByVal c As EventArgs) Handles NextSearchResultToolStripMenuItem.Click
+        mEditor.searchIncrementalSearchMenuItem_Click()
+    End Sub
+    Private Sub findprevclicked(ByVal b As Object, ByVal c As EventArgs) Handles PreviousSearchResultToolStripMenuItem.Click
+        mEditor.searchrevIncrementalSearchMenuItem_Click()
+    End Sub
+    Private Sub fullscreenclicked(ByVal b As Object, ByVal c As EventArgs) Handles FullScreenToolStripMenuItem.Click
+        fullscreen()
+    End Sub
+    Private Sub designerclicked(ByVal b As Object, ByVal c As EventArgs) Handles DesignerModeToolStripMenuItem.Click
+        changeeditmode(Not extd.editing)
+    End Sub
+    Private Sub viewinstclicked(ByVal b As Object, ByVal c As EventArgs) Handles ViewInstrumentedCodeToolStripMenuItem.Click
+        switchTo(0) : mdbg.viewInst(False)
+    End Sub
+    Private Sub viewdbgclicked(ByVal b As Object, ByVal c As EventArgs) Handles ViewCodeWithDebugSupportToolStripMenuItem.Click
+        switchTo(0) : mdbg.viewInst(True)
+    End Sub
+    Private Sub pluginaddclicked(ByVal b As Object, ByVal c As EventArgs) Handles AddToolStripMenuItem.Click
+        Plugins.downloadnew()
+    End Sub
+    Private Sub pluginmanageclicked(ByVal b As Object, ByVal c As EventArgs) Handles ManageToolStripMenuItem.Click
+        Using form As New Plugins : form.ShowDialog(Me) : End Using
+    End Sub
+    Private Sub identifyclicked(ByVal b As Object, ByVal c As EventArgs) Handles IdentifyT.Click
+        linkG.getversion()
+    End Sub
+    ' The Run items are the codes of allW.dothis: 21 build, 16 build with debug support, 22 load,
+    ' 24 load EEPROM, 20 run, 19 EEPROM image.
+    Private Sub compileclicked(ByVal b As Object, ByVal c As EventArgs) Handles CompileToolStripMenuItem.Click
+        mdbg.dothis(21)
+    End Sub
+    Private Sub compilevpclicked(ByVal b As Object, ByVal c As EventArgs) Handles CompileWithViewPortSupportToolStripMenuItem.Click
+        mdbg.dothis(16)
+    End Sub
+    Private Sub loadramclicked(ByVal b As Object, ByVal c As EventArgs) Handles LoadRam.Click
+        mdbg.dothis(22)
+    End Sub
+    Private Sub loadeepclicked(ByVal b As Object, ByVal c As EventArgs) Handles LoadEEPROM.Click
+        mdbg.dothis(24)
+    End Sub
+    Private Sub runramclicked(ByVal b As Object, ByVal c As EventArgs) Handles runRam.Click
+        mdbg.dothis(20)
+    End Sub
+    Private Sub runeepclicked(ByVal b As Object, ByVal c As EventArgs) Handles runEEPROM.Click
+        mdbg.dothis(19)
+    End Sub
+    Private Sub connectclicked(ByVal b As Object, ByVal c As EventArgs) Handles ConnectToolStripMenuItem.Click
+        extd.connectProp(False)
+    End Sub
+    Private Sub disconnectclicked(ByVal b As Object, ByVal c As EventArgs) Handles DisconnectM.Click
+        extd.disconnectProp()
+    End Sub
+    Private Sub portclicked(ByVal b As Object, ByVal c As EventArgs) Handles SetCOMPortToolStripMenuItem.Click
+        PortManager.showports(String.Empty)
+    End Sub
+    Private Sub uploadclicked(ByVal b As Object, ByVal c As EventArgs) Handles UploadDataToolStripMenuItem.Click
+        arrayupload.doup()
+    End Sub
+    Private Sub downloadclicked(ByVal b As Object, ByVal c As EventArgs) Handles DownloadDataToolStripMenuItem.Click
+        inmsg = True
+        Using form As New download : form.ShowDialog(Me) : End Using
+        inmsg = False
+    End Sub
+    Private Sub debugclicked(ByVal b As Object, ByVal c As EventArgs) Handles StartDebugM.Click
+        switchTo(0) : mdbg.dorun()
+    End Sub
+    Private Sub pauseclicked(ByVal b As Object, ByVal c As EventArgs) Handles PauseM.Click
+        mdbg.pauseB_Click(b, c)
+    End Sub
+    Private Sub stopclicked(ByVal b As Object, ByVal c As EventArgs) Handles StopM.Click
+        mdbg.stopB_Click(b, c)
+    End Sub
+    Private Sub stepintoclicked(ByVal b As Object, ByVal c As EventArgs) Handles StepIntoM.Click
+        mdbg.stepIntoB_Click(b, c)
+    End Sub
+    Private Sub stepoverclicked(ByVal b As Object, ByVal c As EventArgs) Handles StepOverM.Click
+        mdbg.stepOverB_Click(b, c)
+    End Sub
+    Private Sub stepoutclicked(ByVal b As Object, ByVal c As EventArgs) Handles StepOutM.Click
+        mdbg.stepoutB_Click(b, c)
+    End Sub
+    Private Sub helpclicked(ByVal b As Object, ByVal c As EventArgs) Handles HelpToolStripMenuItem1.Click
+        Help.ShowHelp(Me, ag.co(1280453489))
+    End Sub
+    Private Sub updatesclicked(ByVal b As Object, ByVal c As EventArgs) Handles CheckForUpdatesToolStripMenuItem.Click
+        Dim qr As String = String.Format(ag.co(1280453780), String.Empty, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
+        getURL(ag.co(1280453854) & qr)
+    End Sub
+    Private Sub registerclicked(ByVal b As Object, ByVal c As EventArgs) Handles RegisterProductToolStripMenuItem.Click
+        extd.showreg(String.Empty)
+    End Sub
+    Private Sub aboutclicked(ByVal b As Object, ByVal c As EventArgs) Handles AboutToolStripMenuItem.Click
+        Using dlg As New About : dlg.ShowDialog(Me) : End Using
+    End Sub
+#End Region
     Public Sub settitle(ByVal t As String) Implements vpwidget.mform.settitle
         Text = t
     End Sub

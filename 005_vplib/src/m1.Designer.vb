@@ -10,170 +10,171 @@ Partial Class m1
     Me.components = New System.ComponentModel.Container()
     Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(m1))
     Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
-    Me.tlpCurrentSelection = New System.Windows.Forms.TableLayoutPanel()
-    Me.lblEQ = New System.Windows.Forms.Label()
-    Me.lblEQcount = New System.Windows.Forms.Label()
-    Me.lblEQtotal = New System.Windows.Forms.Label()
-    Me.tlpIQselection = New System.Windows.Forms.TableLayoutPanel()
-    Me.lblIQselectionSource = New System.Windows.Forms.Label()
-    Me.lblIQSelectionCount = New System.Windows.Forms.Label()
-    Me.lblIQSelectionTotal = New System.Windows.Forms.Label()
-    Me.tlpEQcurrent = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label16 = New System.Windows.Forms.Label()
-    Me.Label17 = New System.Windows.Forms.Label()
-    Me.Label18 = New System.Windows.Forms.Label()
-    Me.tlpEXImp = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label4 = New System.Windows.Forms.Label()
-    Me.Label3 = New System.Windows.Forms.Label()
-    Me.Label1 = New System.Windows.Forms.Label()
-    Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label5 = New System.Windows.Forms.Label()
-    Me.Label8 = New System.Windows.Forms.Label()
     Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label4 = New System.Windows.Forms.Label()
+    Me.Label8 = New System.Windows.Forms.Label()
+    Me.Label9 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel()
     Me.Label11 = New System.Windows.Forms.Label()
     Me.Label12 = New System.Windows.Forms.Label()
     Me.Label13 = New System.Windows.Forms.Label()
-    Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label14 = New System.Windows.Forms.Label()
-    Me.Label15 = New System.Windows.Forms.Label()
-    Me.Label21 = New System.Windows.Forms.Label()
-    Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-    Me.TextBox1 = New System.Windows.Forms.TextBox()
-    Me.Panel1 = New System.Windows.Forms.Panel()
-    Me.tlpMsgFilter = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label10 = New System.Windows.Forms.Label()
-    Me.Label9 = New System.Windows.Forms.Label()
-    Me.Label7 = New System.Windows.Forms.Label()
-    Me.Button2 = New System.Windows.Forms.Button()
-    Me.Label19 = New System.Windows.Forms.Label()
-    Me.lbFilter = New System.Windows.Forms.ListBox()
-    Me.btnFilterTxtRefresh = New System.Windows.Forms.Button()
-    Me.btnFilterTxtUnref = New System.Windows.Forms.Button()
-    Me.Label20 = New System.Windows.Forms.Label()
-    Me.Label2 = New System.Windows.Forms.Label()
-    Me.Label6 = New System.Windows.Forms.Label()
-    Me.tlpRecordNavigation = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label37 = New System.Windows.Forms.Label()
-    Me.Label35 = New System.Windows.Forms.Label()
-    Me.Label34 = New System.Windows.Forms.Label()
-    Me.tlpInterviewWindow = New System.Windows.Forms.TableLayoutPanel()
-    Me.Label33 = New System.Windows.Forms.Label()
-    Me.Label32 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel6 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label26 = New System.Windows.Forms.Label()
+    Me.Label27 = New System.Windows.Forms.Label()
+    Me.Label28 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel7 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label30 = New System.Windows.Forms.Label()
     Me.Label31 = New System.Windows.Forms.Label()
-    Me.ToolStripStatusLabel1 = New System.Windows.Forms.ToolStripStatusLabel()
-    Me.ToolStripStatusLabel2 = New System.Windows.Forms.ToolStripStatusLabel()
-    Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-    Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
-    Me.HelpProvider1 = New System.Windows.Forms.HelpProvider()
-    Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
-    Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
-    Me.ToolStripPanel1 = New System.Windows.Forms.ToolStripPanel()
-    Me.ToolStripPanel2 = New System.Windows.Forms.ToolStripPanel()
-    Me.ToolStripPanel3 = New System.Windows.Forms.ToolStripPanel()
-    Me.ToolStripPanel4 = New System.Windows.Forms.ToolStripPanel()
-    Me.ToolStripContentPanel1 = New System.Windows.Forms.ToolStripContentPanel()
-    Me.StatusStrip1 = New System.Windows.Forms.StatusStrip()
-    Me.ToolStripStatusLabel3 = New System.Windows.Forms.ToolStripStatusLabel()
-    Me.ToolStripStatusLabel4 = New System.Windows.Forms.ToolStripStatusLabel()
-    Me.ToolStripContainer1 = New System.Windows.Forms.ToolStripContainer()
+    Me.Label32 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label2 = New System.Windows.Forms.Label()
+    Me.Label3 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel4 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label42 = New System.Windows.Forms.Label()
+    Me.Label43 = New System.Windows.Forms.Label()
+    Me.Label44 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel10 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label18 = New System.Windows.Forms.Label()
+    Me.Label19 = New System.Windows.Forms.Label()
+    Me.Label29 = New System.Windows.Forms.Label()
     Me.SplitContainer2 = New System.Windows.Forms.SplitContainer()
-    Me.TabControl1 = New System.Windows.Forms.TabControl()
+    Me.TextBox1 = New System.Windows.Forms.TextBox()
+    Me.Panel3 = New System.Windows.Forms.Panel()
+    Me.TableLayoutPanel5 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label20 = New System.Windows.Forms.Label()
+    Me.Label21 = New System.Windows.Forms.Label()
+    Me.Label22 = New System.Windows.Forms.Label()
+    Me.Button2 = New System.Windows.Forms.Button()
+    Me.Label23 = New System.Windows.Forms.Label()
+    Me.ListBox2 = New System.Windows.Forms.ListBox()
+    Me.Button7 = New System.Windows.Forms.Button()
+    Me.Button8 = New System.Windows.Forms.Button()
+    Me.Label24 = New System.Windows.Forms.Label()
+    Me.Label25 = New System.Windows.Forms.Label()
+    Me.Label33 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel8 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label34 = New System.Windows.Forms.Label()
+    Me.Label35 = New System.Windows.Forms.Label()
+    Me.Label36 = New System.Windows.Forms.Label()
+    Me.TableLayoutPanel9 = New System.Windows.Forms.TableLayoutPanel()
+    Me.Label5 = New System.Windows.Forms.Label()
+    Me.Label6 = New System.Windows.Forms.Label()
+    Me.Label7 = New System.Windows.Forms.Label()
+    Me.RLabel = New System.Windows.Forms.ToolStripStatusLabel()
+    Me.HelpStatus = New System.Windows.Forms.ToolStripStatusLabel()
+    Me.HelpL = New System.Windows.Forms.ToolStripStatusLabel()
+    Me.ToolTip = New System.Windows.Forms.ToolTip(Me.components)
+    Me.Hover = New System.Windows.Forms.Timer(Me.components)
+    Me.HelpProvider1 = New System.Windows.Forms.HelpProvider()
+    Me.UpdateFrame = New System.Windows.Forms.Timer(Me.components)
+    Me.iList = New System.Windows.Forms.ImageList(Me.components)
+    Me.BottomToolStripPanel = New System.Windows.Forms.ToolStripPanel()
+    Me.TopToolStripPanel = New System.Windows.Forms.ToolStripPanel()
+    Me.RightToolStripPanel = New System.Windows.Forms.ToolStripPanel()
+    Me.LeftToolStripPanel = New System.Windows.Forms.ToolStripPanel()
+    Me.ContentPanel = New System.Windows.Forms.ToolStripContentPanel()
+    Me.strip = New System.Windows.Forms.StatusStrip()
+    Me.ToolStripStatusLabel3 = New System.Windows.Forms.ToolStripStatusLabel()
+    Me.CstatusL = New System.Windows.Forms.ToolStripStatusLabel()
+    Me.ToolStripContainer1 = New System.Windows.Forms.ToolStripContainer()
+    Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
+    Me.vpTabs = New activetabs()
     Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
-    Me.FileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.FileMenu = New System.Windows.Forms.ToolStripMenuItem()
     Me.NewToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
     Me.OpenToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.OpenInstanceToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.SaveDefaultMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.SaveAsMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
-    Me.RevertToLastMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
-    Me.OpenTemplateDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.SaveTemplateDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator14 = New System.Windows.Forms.ToolStripSeparator()
-    Me.CloseAllMnuItem5 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.SearchSessionCriteriaMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator10 = New System.Windows.Forms.ToolStripSeparator()
-    Me.RecentlyOpenedInstancesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.RecentFileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator20 = New System.Windows.Forms.ToolStripSeparator()
-    Me.CurrentInstanceOptionsMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ExitMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.EditToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.UndoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.NewTextToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator16 = New System.Windows.Forms.ToolStripSeparator()
-    Me.CutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.EditSnipToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.PasteToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
-    Me.AutoCodeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.OpenTemplateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.SaveToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+    Me.SaveAsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator9 = New System.Windows.Forms.ToolStripSeparator()
+    Me.WizardToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator12 = New System.Windows.Forms.ToolStripSeparator()
+    Me.PrintToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.SaveCurrentDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.ToolStripSeparator6 = New System.Windows.Forms.ToolStripSeparator()
-    Me.ApplyTextFiltersToAllMnuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.CloseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.StreamToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
+    Me.RecentFiles = New System.Windows.Forms.ToolStripMenuItem()
+    Me.AToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator15 = New System.Windows.Forms.ToolStripSeparator()
+    Me.AaToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.EditMenu = New System.Windows.Forms.ToolStripMenuItem()
+    Me.UndoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.RedoToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator7 = New System.Windows.Forms.ToolStripSeparator()
+    Me.CutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.CopyToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PasteToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator8 = New System.Windows.Forms.ToolStripSeparator()
+    Me.ProgramPreferencesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator13 = New System.Windows.Forms.ToolStripSeparator()
+    Me.CopyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.FindToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.FindNextToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.FindPreviousToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.InstancesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.DuplicateInstanceToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.CreateFilterToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.CurrentQuestionOptionsMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.CurrentRecordOptionsMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.OptionsToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.UserProfileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.UserParametersToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator27 = New System.Windows.Forms.ToolStripSeparator()
-    Me.ToolsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.CheckSpellingMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.NewRecordToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.CloneRecordToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator19 = New System.Windows.Forms.ToolStripSeparator()
-    Me.NextToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.PrevousToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.LastToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.FirstToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator26 = New System.Windows.Forms.ToolStripSeparator()
-    Me.BeginTextDataToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.EndOfTextDataMnuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.DeleteRecordBookmarksToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.DeleteRecordToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.OpenInNotepadMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.PreviewToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.PreviewTextMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator36 = New System.Windows.Forms.ToolStripSeparator()
-    Me.PreviewTextNearCursorToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator37 = New System.Windows.Forms.ToolStripSeparator()
-    Me.PreviewTextToShowOpposingSid = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator39 = New System.Windows.Forms.ToolStripSeparator()
-    Me.TransferCodesToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.AlphabetizerTaggerToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.DeepCopyToFormsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.NextSearchResultToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PreviousSearchResultToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ViewMenu = New System.Windows.Forms.ToolStripMenuItem()
+    Me.FullScreenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.DesignerModeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ViewInstrumentedCodeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ViewCodeWithDebugSupportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.PlugInMenu = New System.Windows.Forms.ToolStripMenuItem()
+    Me.AddToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ManageToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator4 = New System.Windows.Forms.ToolStripSeparator()
+    Me.RunToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.IdentifyT = New System.Windows.Forms.ToolStripMenuItem()
+    Me.CompileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.CompileWithViewPortSupportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator11 = New System.Windows.Forms.ToolStripSeparator()
+    Me.LoadRam = New System.Windows.Forms.ToolStripMenuItem()
+    Me.LoadEEPROM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.runRam = New System.Windows.Forms.ToolStripMenuItem()
+    Me.runEEPROM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator14 = New System.Windows.Forms.ToolStripSeparator()
+    Me.ConnectToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.DisconnectM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.SetCOMPortToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.UploadDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.DownloadDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.DebugMnu = New System.Windows.Forms.ToolStripMenuItem()
+    Me.StartDebugM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
+    Me.PauseM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator()
+    Me.StopM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator10 = New System.Windows.Forms.ToolStripSeparator()
+    Me.StepIntoM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.StepOverM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.StepOutM = New System.Windows.Forms.ToolStripMenuItem()
+    Me.HelpMenu = New System.Windows.Forms.ToolStripMenuItem()
     Me.HelpToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.HelpTopicsMnuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.WhatsThisToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ContentsMnuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolTipsMnuItem = New System.Windows.Forms.ToolStripMenuItem()
-    Me.ToolStripSeparator23 = New System.Windows.Forms.ToolStripSeparator()
-    Me.AboutToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-    Me.tlpCurrentSelection.SuspendLayout()
-    Me.tlpIQselection.SuspendLayout()
-    Me.tlpEQcurrent.SuspendLayout()
-    Me.tlpEXImp.SuspendLayout()
-    Me.TableLayoutPanel1.SuspendLayout()
+    Me.CheckForUpdatesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.RegisterProductToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ResourcesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+    Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.TableLayoutPanel2.SuspendLayout()
     Me.TableLayoutPanel3.SuspendLayout()
-    Me.SplitContainer1.Panel2.SuspendLayout()
-    Me.SplitContainer1.SuspendLayout()
-    Me.Panel1.SuspendLayout()
-    Me.tlpMsgFilter.SuspendLayout()
-    Me.tlpRecordNavigation.SuspendLayout()
-    Me.tlpInterviewWindow.SuspendLayout()
-    Me.StatusStrip1.SuspendLayout()
+    Me.TableLayoutPanel6.SuspendLayout()
+    Me.TableLayoutPanel7.SuspendLayout()
+    Me.TableLayoutPanel1.SuspendLayout()
+    Me.TableLayoutPanel4.SuspendLayout()
+    Me.TableLayoutPanel10.SuspendLayout()
+    Me.SplitContainer2.Panel2.SuspendLayout()
+    Me.SplitContainer2.SuspendLayout()
+    Me.Panel3.SuspendLayout()
+    Me.TableLayoutPanel5.SuspendLayout()
+    Me.TableLayoutPanel8.SuspendLayout()
+    Me.TableLayoutPanel9.SuspendLayout()
+    Me.strip.SuspendLayout()
     Me.ToolStripContainer1.BottomToolStripPanel.SuspendLayout()
     Me.ToolStripContainer1.ContentPanel.SuspendLayout()
     Me.ToolStripContainer1.TopToolStripPanel.SuspendLayout()
     Me.ToolStripContainer1.SuspendLayout()
-    Me.SplitContainer2.Panel2.SuspendLayout()
-    Me.SplitContainer2.SuspendLayout()
+    Me.SplitContainer1.Panel2.SuspendLayout()
+    Me.SplitContainer1.SuspendLayout()
     Me.MenuStrip1.SuspendLayout()
     Me.SuspendLayout()
     '
@@ -181,160 +182,24 @@ Partial Class m1
     '
     Me.OpenFileDialog1.FileName = "OpenFileDialog1"
     '
-    'tlpCurrentSelection
+    'TableLayoutPanel2
     '
-    Me.tlpCurrentSelection.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.TableLayoutPanel2.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpCurrentSelection.ColumnCount = 4
-    Me.tlpCurrentSelection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
-    Me.tlpCurrentSelection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpCurrentSelection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpCurrentSelection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
-    Me.tlpCurrentSelection.Controls.Add(Me.lblEQ, 0, 1)
-    Me.tlpCurrentSelection.Controls.Add(Me.lblEQcount, 3, 0)
-    Me.tlpCurrentSelection.Location = New System.Drawing.Point(0, 0)
-    Me.tlpCurrentSelection.Name = "tlpCurrentSelection"
-    Me.tlpCurrentSelection.RowCount = 2
-    Me.tlpCurrentSelection.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpCurrentSelection.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpCurrentSelection.Size = New System.Drawing.Size(200, 100)
-    Me.tlpCurrentSelection.TabIndex = 0
-    '
-    'lblEQ
-    '
-    Me.lblEQ.AutoSize = True
-    Me.lblEQ.Location = New System.Drawing.Point(3, 20)
-    Me.lblEQ.Name = "lblEQ"
-    Me.lblEQ.Size = New System.Drawing.Size(14, 13)
-    Me.lblEQ.TabIndex = 8
-    Me.lblEQ.Text = "Q:"
-    '
-    'lblEQcount
-    '
-    Me.lblEQcount.AutoSize = True
-    Me.lblEQcount.Location = New System.Drawing.Point(183, 0)
-    Me.lblEQcount.Name = "lblEQcount"
-    Me.lblEQcount.Size = New System.Drawing.Size(14, 20)
-    Me.lblEQcount.TabIndex = 7
-    Me.lblEQcount.Text = "of"
-    '
-    'lblEQtotal
-    '
-    Me.lblEQtotal.AutoSize = True
-    Me.lblEQtotal.Location = New System.Drawing.Point(101, 0)
-    Me.lblEQtotal.Name = "lblEQtotal"
-    Me.lblEQtotal.Size = New System.Drawing.Size(21, 21)
-    Me.lblEQtotal.TabIndex = 6
-    Me.lblEQtotal.Text = "00"
-    '
-    'tlpIQselection
-    '
-    Me.tlpIQselection.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
-                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpIQselection.ColumnCount = 4
-    Me.tlpIQselection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
-    Me.tlpIQselection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpIQselection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpIQselection.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
-    Me.tlpIQselection.Controls.Add(Me.lblIQselectionSource, 0, 1)
-    Me.tlpIQselection.Controls.Add(Me.lblIQSelectionCount, 3, 0)
-    Me.tlpIQselection.Location = New System.Drawing.Point(0, 0)
-    Me.tlpIQselection.Name = "tlpIQselection"
-    Me.tlpIQselection.RowCount = 2
-    Me.tlpIQselection.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpIQselection.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpIQselection.Size = New System.Drawing.Size(200, 100)
-    Me.tlpIQselection.TabIndex = 0
-    '
-    'lblIQselectionSource
-    '
-    Me.lblIQselectionSource.AutoSize = True
-    Me.lblIQselectionSource.Location = New System.Drawing.Point(3, 20)
-    Me.lblIQselectionSource.Name = "lblIQselectionSource"
-    Me.lblIQselectionSource.Size = New System.Drawing.Size(14, 13)
-    Me.lblIQselectionSource.TabIndex = 8
-    Me.lblIQselectionSource.Text = "Q:"
-    '
-    'lblIQSelectionCount
-    '
-    Me.lblIQSelectionCount.AutoSize = True
-    Me.lblIQSelectionCount.Location = New System.Drawing.Point(183, 0)
-    Me.lblIQSelectionCount.Name = "lblIQSelectionCount"
-    Me.lblIQSelectionCount.Size = New System.Drawing.Size(14, 20)
-    Me.lblIQSelectionCount.TabIndex = 7
-    Me.lblIQSelectionCount.Text = "of"
-    '
-    'lblIQSelectionTotal
-    '
-    Me.lblIQSelectionTotal.AutoSize = True
-    Me.lblIQSelectionTotal.Location = New System.Drawing.Point(101, 0)
-    Me.lblIQSelectionTotal.Name = "lblIQSelectionTotal"
-    Me.lblIQSelectionTotal.Size = New System.Drawing.Size(21, 21)
-    Me.lblIQSelectionTotal.TabIndex = 6
-    Me.lblIQSelectionTotal.Text = "00"
-    '
-    'tlpEQcurrent
-    '
-    Me.tlpEQcurrent.ColumnCount = 4
-    Me.tlpEQcurrent.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
-    Me.tlpEQcurrent.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpEQcurrent.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-    Me.tlpEQcurrent.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
-    Me.tlpEQcurrent.Controls.Add(Me.Label16, 0, 1)
-    Me.tlpEQcurrent.Controls.Add(Me.Label17, 3, 0)
-    Me.tlpEQcurrent.Location = New System.Drawing.Point(0, 0)
-    Me.tlpEQcurrent.Name = "tlpEQcurrent"
-    Me.tlpEQcurrent.RowCount = 2
-    Me.tlpEQcurrent.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpEQcurrent.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpEQcurrent.Size = New System.Drawing.Size(200, 100)
-    Me.tlpEQcurrent.TabIndex = 0
-    '
-    'Label16
-    '
-    Me.Label16.AutoSize = True
-    Me.Label16.Location = New System.Drawing.Point(3, 20)
-    Me.Label16.Name = "Label16"
-    Me.Label16.Size = New System.Drawing.Size(14, 13)
-    Me.Label16.TabIndex = 8
-    Me.Label16.Text = "Q:"
-    '
-    'Label17
-    '
-    Me.Label17.AutoSize = True
-    Me.Label17.Location = New System.Drawing.Point(183, 0)
-    Me.Label17.Name = "Label17"
-    Me.Label17.Size = New System.Drawing.Size(14, 20)
-    Me.Label17.TabIndex = 7
-    Me.Label17.Text = "of"
-    '
-    'Label18
-    '
-    Me.Label18.AutoSize = True
-    Me.Label18.Location = New System.Drawing.Point(101, 0)
-    Me.Label18.Name = "Label18"
-    Me.Label18.Size = New System.Drawing.Size(21, 26)
-    Me.Label18.TabIndex = 6
-    Me.Label18.Text = "00"
-    '
-    'tlpEXImp
-    '
-    Me.tlpEXImp.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
-                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpEXImp.ColumnCount = 4
-    Me.tlpEXImp.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpEXImp.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpEXImp.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpEXImp.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpEXImp.Controls.Add(Me.Label4, 0, 1)
-    Me.tlpEXImp.Controls.Add(Me.Label3, 3, 0)
-    Me.tlpEXImp.Location = New System.Drawing.Point(0, 0)
-    Me.tlpEXImp.Name = "tlpEXImp"
-    Me.tlpEXImp.RowCount = 2
-    Me.tlpEXImp.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpEXImp.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpEXImp.Size = New System.Drawing.Size(200, 100)
-    Me.tlpEXImp.TabIndex = 0
+    Me.TableLayoutPanel2.ColumnCount = 4
+    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
+    Me.TableLayoutPanel2.Controls.Add(Me.Label4, 0, 1)
+    Me.TableLayoutPanel2.Controls.Add(Me.Label8, 3, 0)
+    Me.TableLayoutPanel2.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
+    Me.TableLayoutPanel2.RowCount = 2
+    Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel2.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel2.TabIndex = 0
     '
     'Label4
     '
@@ -345,78 +210,42 @@ Partial Class m1
     Me.Label4.TabIndex = 8
     Me.Label4.Text = "Q:"
     '
-    'Label3
-    '
-    Me.Label3.AutoSize = True
-    Me.Label3.Location = New System.Drawing.Point(23, 0)
-    Me.Label3.Name = "Label3"
-    Me.Label3.Size = New System.Drawing.Size(44, 13)
-    Me.Label3.TabIndex = 7
-    Me.Label3.Text = "of"
-    '
-    'Label1
-    '
-    Me.Label1.AutoSize = True
-    Me.Label1.Location = New System.Drawing.Point(113, 0)
-    Me.Label1.Name = "Label1"
-    Me.Label1.Size = New System.Drawing.Size(34, 13)
-    Me.Label1.TabIndex = 6
-    Me.Label1.Text = "00"
-    '
-    'TableLayoutPanel1
-    '
-    Me.TableLayoutPanel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
-                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.TableLayoutPanel1.ColumnCount = 4
-    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel1.Controls.Add(Me.Label5, 3, 0)
-    Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
-    Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
-    Me.TableLayoutPanel1.RowCount = 2
-    Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel1.Size = New System.Drawing.Size(200, 100)
-    Me.TableLayoutPanel1.TabIndex = 0
-    '
-    'Label5
-    '
-    Me.Label5.AutoSize = True
-    Me.Label5.Location = New System.Drawing.Point(3, 0)
-    Me.Label5.Name = "Label5"
-    Me.Label5.Size = New System.Drawing.Size(44, 13)
-    Me.Label5.TabIndex = 7
-    Me.Label5.Text = "of"
-    '
     'Label8
     '
     Me.Label8.AutoSize = True
-    Me.Label8.Location = New System.Drawing.Point(113, 0)
+    Me.Label8.Location = New System.Drawing.Point(183, 0)
     Me.Label8.Name = "Label8"
-    Me.Label8.Size = New System.Drawing.Size(34, 13)
-    Me.Label8.TabIndex = 6
-    Me.Label8.Text = "00"
+    Me.Label8.Size = New System.Drawing.Size(14, 20)
+    Me.Label8.TabIndex = 7
+    Me.Label8.Text = "of"
     '
-    'TableLayoutPanel2
+    'Label9
     '
-    Me.TableLayoutPanel2.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.Label9.AutoSize = True
+    Me.Label9.Location = New System.Drawing.Point(101, 0)
+    Me.Label9.Name = "Label9"
+    Me.Label9.Size = New System.Drawing.Size(21, 21)
+    Me.Label9.TabIndex = 6
+    Me.Label9.Text = "00"
+    '
+    'TableLayoutPanel3
+    '
+    Me.TableLayoutPanel3.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.TableLayoutPanel2.ColumnCount = 4
-    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel2.Controls.Add(Me.Label11, 0, 1)
-    Me.TableLayoutPanel2.Controls.Add(Me.Label12, 3, 0)
-    Me.TableLayoutPanel2.Location = New System.Drawing.Point(0, 0)
-    Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
-    Me.TableLayoutPanel2.RowCount = 2
-    Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel2.Size = New System.Drawing.Size(200, 100)
-    Me.TableLayoutPanel2.TabIndex = 0
+    Me.TableLayoutPanel3.ColumnCount = 4
+    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
+    Me.TableLayoutPanel3.Controls.Add(Me.Label11, 0, 1)
+    Me.TableLayoutPanel3.Controls.Add(Me.Label12, 3, 0)
+    Me.TableLayoutPanel3.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
+    Me.TableLayoutPanel3.RowCount = 2
+    Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel3.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel3.TabIndex = 0
     '
     'Label11
     '
@@ -430,82 +259,254 @@ Partial Class m1
     'Label12
     '
     Me.Label12.AutoSize = True
-    Me.Label12.Location = New System.Drawing.Point(23, 0)
+    Me.Label12.Location = New System.Drawing.Point(183, 0)
     Me.Label12.Name = "Label12"
-    Me.Label12.Size = New System.Drawing.Size(44, 13)
+    Me.Label12.Size = New System.Drawing.Size(14, 20)
     Me.Label12.TabIndex = 7
     Me.Label12.Text = "of"
     '
     'Label13
     '
     Me.Label13.AutoSize = True
-    Me.Label13.Location = New System.Drawing.Point(113, 0)
+    Me.Label13.Location = New System.Drawing.Point(101, 0)
     Me.Label13.Name = "Label13"
-    Me.Label13.Size = New System.Drawing.Size(34, 13)
+    Me.Label13.Size = New System.Drawing.Size(21, 21)
     Me.Label13.TabIndex = 6
     Me.Label13.Text = "00"
     '
-    'TableLayoutPanel3
+    'TableLayoutPanel6
     '
-    Me.TableLayoutPanel3.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.TableLayoutPanel6.ColumnCount = 4
+    Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+    Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
+    Me.TableLayoutPanel6.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 10.0!))
+    Me.TableLayoutPanel6.Controls.Add(Me.Label26, 0, 1)
+    Me.TableLayoutPanel6.Controls.Add(Me.Label27, 3, 0)
+    Me.TableLayoutPanel6.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel6.Name = "TableLayoutPanel6"
+    Me.TableLayoutPanel6.RowCount = 2
+    Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel6.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel6.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel6.TabIndex = 0
+    '
+    'Label26
+    '
+    Me.Label26.AutoSize = True
+    Me.Label26.Location = New System.Drawing.Point(3, 20)
+    Me.Label26.Name = "Label26"
+    Me.Label26.Size = New System.Drawing.Size(14, 13)
+    Me.Label26.TabIndex = 8
+    Me.Label26.Text = "Q:"
+    '
+    'Label27
+    '
+    Me.Label27.AutoSize = True
+    Me.Label27.Location = New System.Drawing.Point(183, 0)
+    Me.Label27.Name = "Label27"
+    Me.Label27.Size = New System.Drawing.Size(14, 20)
+    Me.Label27.TabIndex = 7
+    Me.Label27.Text = "of"
+    '
+    'Label28
+    '
+    Me.Label28.AutoSize = True
+    Me.Label28.Location = New System.Drawing.Point(101, 0)
+    Me.Label28.Name = "Label28"
+    Me.Label28.Size = New System.Drawing.Size(21, 26)
+    Me.Label28.TabIndex = 6
+    Me.Label28.Text = "00"
+    '
+    'TableLayoutPanel7
+    '
+    Me.TableLayoutPanel7.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.TableLayoutPanel3.ColumnCount = 4
-    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.TableLayoutPanel3.Controls.Add(Me.Label14, 0, 1)
-    Me.TableLayoutPanel3.Controls.Add(Me.Label15, 2, 0)
-    Me.TableLayoutPanel3.Location = New System.Drawing.Point(0, 0)
-    Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
-    Me.TableLayoutPanel3.RowCount = 2
-    Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.TableLayoutPanel3.Size = New System.Drawing.Size(200, 100)
-    Me.TableLayoutPanel3.TabIndex = 0
+    Me.TableLayoutPanel7.ColumnCount = 4
+    Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel7.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel7.Controls.Add(Me.Label30, 0, 1)
+    Me.TableLayoutPanel7.Controls.Add(Me.Label31, 3, 0)
+    Me.TableLayoutPanel7.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel7.Name = "TableLayoutPanel7"
+    Me.TableLayoutPanel7.RowCount = 2
+    Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel7.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel7.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel7.TabIndex = 0
     '
-    'Label14
+    'Label30
     '
-    Me.Label14.AutoSize = True
-    Me.Label14.Location = New System.Drawing.Point(3, 20)
-    Me.Label14.Name = "Label14"
-    Me.Label14.Size = New System.Drawing.Size(14, 13)
-    Me.Label14.TabIndex = 8
-    Me.Label14.Text = "Q:"
+    Me.Label30.AutoSize = True
+    Me.Label30.Location = New System.Drawing.Point(3, 20)
+    Me.Label30.Name = "Label30"
+    Me.Label30.Size = New System.Drawing.Size(14, 13)
+    Me.Label30.TabIndex = 8
+    Me.Label30.Text = "Q:"
     '
-    'Label15
+    'Label31
     '
-    Me.Label15.AutoSize = True
-    Me.Label15.Location = New System.Drawing.Point(23, 0)
-    Me.Label15.Name = "Label15"
-    Me.Label15.Size = New System.Drawing.Size(34, 13)
-    Me.Label15.TabIndex = 6
-    Me.Label15.Text = "00"
+    Me.Label31.AutoSize = True
+    Me.Label31.Location = New System.Drawing.Point(23, 0)
+    Me.Label31.Name = "Label31"
+    Me.Label31.Size = New System.Drawing.Size(44, 13)
+    Me.Label31.TabIndex = 7
+    Me.Label31.Text = "of"
     '
-    'Label21
+    'Label32
     '
-    Me.Label21.AutoSize = True
-    Me.Label21.Location = New System.Drawing.Point(73, 0)
-    Me.Label21.Name = "Label21"
-    Me.Label21.Size = New System.Drawing.Size(34, 13)
-    Me.Label21.TabIndex = 4
-    Me.Label21.Text = "0000"
+    Me.Label32.AutoSize = True
+    Me.Label32.Location = New System.Drawing.Point(113, 0)
+    Me.Label32.Name = "Label32"
+    Me.Label32.Size = New System.Drawing.Size(34, 13)
+    Me.Label32.TabIndex = 6
+    Me.Label32.Text = "00"
     '
-    'SplitContainer1
+    'TableLayoutPanel1
     '
-    Me.SplitContainer1.BackColor = System.Drawing.SystemColors.Control
-    Me.SplitContainer1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-    Me.SplitContainer1.Cursor = System.Windows.Forms.Cursors.Arrow
-    Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
-    Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
-    Me.SplitContainer1.Name = "SplitContainer1"
+    Me.TableLayoutPanel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+    Me.TableLayoutPanel1.ColumnCount = 4
+    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel1.Controls.Add(Me.Label2, 3, 0)
+    Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+    Me.TableLayoutPanel1.RowCount = 2
+    Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel1.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel1.TabIndex = 0
     '
-    'SplitContainer1.Panel2
+    'Label2
     '
-    Me.SplitContainer1.Panel2.Controls.Add(Me.TextBox1)
-    Me.SplitContainer1.Panel2.Cursor = System.Windows.Forms.Cursors.IBeam
-    Me.SplitContainer1.Size = New System.Drawing.Size(150, 100)
-    Me.SplitContainer1.TabIndex = 0
+    Me.Label2.AutoSize = True
+    Me.Label2.Location = New System.Drawing.Point(3, 0)
+    Me.Label2.Name = "Label2"
+    Me.Label2.Size = New System.Drawing.Size(44, 13)
+    Me.Label2.TabIndex = 7
+    Me.Label2.Text = "of"
+    '
+    'Label3
+    '
+    Me.Label3.AutoSize = True
+    Me.Label3.Location = New System.Drawing.Point(113, 0)
+    Me.Label3.Name = "Label3"
+    Me.Label3.Size = New System.Drawing.Size(34, 13)
+    Me.Label3.TabIndex = 6
+    Me.Label3.Text = "00"
+    '
+    'TableLayoutPanel4
+    '
+    Me.TableLayoutPanel4.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+    Me.TableLayoutPanel4.ColumnCount = 4
+    Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel4.Controls.Add(Me.Label42, 0, 1)
+    Me.TableLayoutPanel4.Controls.Add(Me.Label43, 3, 0)
+    Me.TableLayoutPanel4.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
+    Me.TableLayoutPanel4.RowCount = 2
+    Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel4.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel4.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel4.TabIndex = 0
+    '
+    'Label42
+    '
+    Me.Label42.AutoSize = True
+    Me.Label42.Location = New System.Drawing.Point(3, 20)
+    Me.Label42.Name = "Label42"
+    Me.Label42.Size = New System.Drawing.Size(14, 13)
+    Me.Label42.TabIndex = 8
+    Me.Label42.Text = "Q:"
+    '
+    'Label43
+    '
+    Me.Label43.AutoSize = True
+    Me.Label43.Location = New System.Drawing.Point(23, 0)
+    Me.Label43.Name = "Label43"
+    Me.Label43.Size = New System.Drawing.Size(44, 13)
+    Me.Label43.TabIndex = 7
+    Me.Label43.Text = "of"
+    '
+    'Label44
+    '
+    Me.Label44.AutoSize = True
+    Me.Label44.Location = New System.Drawing.Point(113, 0)
+    Me.Label44.Name = "Label44"
+    Me.Label44.Size = New System.Drawing.Size(34, 13)
+    Me.Label44.TabIndex = 6
+    Me.Label44.Text = "00"
+    '
+    'TableLayoutPanel10
+    '
+    Me.TableLayoutPanel10.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+    Me.TableLayoutPanel10.ColumnCount = 4
+    Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel10.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel10.Controls.Add(Me.Label18, 0, 1)
+    Me.TableLayoutPanel10.Controls.Add(Me.Label19, 2, 0)
+    Me.TableLayoutPanel10.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel10.Name = "TableLayoutPanel10"
+    Me.TableLayoutPanel10.RowCount = 2
+    Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel10.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel10.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel10.TabIndex = 0
+    '
+    'Label18
+    '
+    Me.Label18.AutoSize = True
+    Me.Label18.Location = New System.Drawing.Point(3, 20)
+    Me.Label18.Name = "Label18"
+    Me.Label18.Size = New System.Drawing.Size(14, 13)
+    Me.Label18.TabIndex = 8
+    Me.Label18.Text = "Q:"
+    '
+    'Label19
+    '
+    Me.Label19.AutoSize = True
+    Me.Label19.Location = New System.Drawing.Point(23, 0)
+    Me.Label19.Name = "Label19"
+    Me.Label19.Size = New System.Drawing.Size(34, 13)
+    Me.Label19.TabIndex = 6
+    Me.Label19.Text = "00"
+    '
+    'Label29
+    '
+    Me.Label29.AutoSize = True
+    Me.Label29.Location = New System.Drawing.Point(73, 0)
+    Me.Label29.Name = "Label29"
+    Me.Label29.Size = New System.Drawing.Size(34, 13)
+    Me.Label29.TabIndex = 4
+    Me.Label29.Text = "0000"
+    '
+    'SplitContainer2
+    '
+    Me.SplitContainer2.BackColor = System.Drawing.SystemColors.Control
+    Me.SplitContainer2.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+    Me.SplitContainer2.Cursor = System.Windows.Forms.Cursors.Arrow
+    Me.SplitContainer2.Dock = System.Windows.Forms.DockStyle.Fill
+    Me.SplitContainer2.Location = New System.Drawing.Point(0, 0)
+    Me.SplitContainer2.Name = "SplitContainer2"
+    '
+    'SplitContainer2.Panel2
+    '
+    Me.SplitContainer2.Panel2.Controls.Add(Me.TextBox1)
+    Me.SplitContainer2.Panel2.Cursor = System.Windows.Forms.Cursors.IBeam
+    Me.SplitContainer2.Size = New System.Drawing.Size(150, 100)
+    Me.SplitContainer2.TabIndex = 0
     '
     'TextBox1
     '
@@ -515,70 +516,70 @@ Partial Class m1
     Me.TextBox1.Size = New System.Drawing.Size(96, 20)
     Me.TextBox1.TabIndex = 10
     '
-    'Panel1
+    'Panel3
     '
-    Me.Panel1.Controls.Add(Me.tlpMsgFilter)
-    Me.Panel1.Controls.Add(Me.Label6)
-    Me.Panel1.Location = New System.Drawing.Point(0, 0)
-    Me.Panel1.Name = "Panel1"
-    Me.Panel1.Size = New System.Drawing.Size(200, 100)
-    Me.Panel1.TabIndex = 0
+    Me.Panel3.Controls.Add(Me.TableLayoutPanel5)
+    Me.Panel3.Controls.Add(Me.Label33)
+    Me.Panel3.Location = New System.Drawing.Point(0, 0)
+    Me.Panel3.Name = "Panel3"
+    Me.Panel3.Size = New System.Drawing.Size(200, 100)
+    Me.Panel3.TabIndex = 0
     '
-    'tlpMsgFilter
+    'TableLayoutPanel5
     '
-    Me.tlpMsgFilter.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.TableLayoutPanel5.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpMsgFilter.ColumnCount = 4
-    Me.tlpMsgFilter.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpMsgFilter.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpMsgFilter.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpMsgFilter.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpMsgFilter.Controls.Add(Me.Label10, 0, 1)
-    Me.tlpMsgFilter.Controls.Add(Me.Label9, 2, 0)
-    Me.tlpMsgFilter.Controls.Add(Me.Label7, 1, 0)
-    Me.tlpMsgFilter.Controls.Add(Me.Button2, 3, 1)
-    Me.tlpMsgFilter.Controls.Add(Me.Label19, 1, 1)
-    Me.tlpMsgFilter.Controls.Add(Me.lbFilter, 0, 2)
-    Me.tlpMsgFilter.Controls.Add(Me.btnFilterTxtRefresh, 1, 2)
-    Me.tlpMsgFilter.Controls.Add(Me.btnFilterTxtUnref, 2, 1)
-    Me.tlpMsgFilter.Controls.Add(Me.Label20, 0, 0)
-    Me.tlpMsgFilter.Controls.Add(Me.Label2, 3, 0)
-    Me.tlpMsgFilter.Location = New System.Drawing.Point(32, 168)
-    Me.tlpMsgFilter.Name = "tlpMsgFilter"
-    Me.tlpMsgFilter.RowCount = 3
-    Me.tlpMsgFilter.RowStyles.Add(New System.Windows.Forms.RowStyle())
-    Me.tlpMsgFilter.RowStyles.Add(New System.Windows.Forms.RowStyle())
-    Me.tlpMsgFilter.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpMsgFilter.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpMsgFilter.Size = New System.Drawing.Size(0, 112)
-    Me.tlpMsgFilter.TabIndex = 12
+    Me.TableLayoutPanel5.ColumnCount = 4
+    Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel5.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel5.Controls.Add(Me.Label20, 0, 1)
+    Me.TableLayoutPanel5.Controls.Add(Me.Label21, 2, 0)
+    Me.TableLayoutPanel5.Controls.Add(Me.Label22, 1, 0)
+    Me.TableLayoutPanel5.Controls.Add(Me.Button2, 3, 1)
+    Me.TableLayoutPanel5.Controls.Add(Me.Label23, 1, 1)
+    Me.TableLayoutPanel5.Controls.Add(Me.ListBox2, 0, 2)
+    Me.TableLayoutPanel5.Controls.Add(Me.Button7, 1, 2)
+    Me.TableLayoutPanel5.Controls.Add(Me.Button8, 2, 1)
+    Me.TableLayoutPanel5.Controls.Add(Me.Label24, 0, 0)
+    Me.TableLayoutPanel5.Controls.Add(Me.Label25, 3, 0)
+    Me.TableLayoutPanel5.Location = New System.Drawing.Point(32, 168)
+    Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
+    Me.TableLayoutPanel5.RowCount = 3
+    Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle())
+    Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle())
+    Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel5.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel5.Size = New System.Drawing.Size(0, 112)
+    Me.TableLayoutPanel5.TabIndex = 12
     '
-    'Label10
+    'Label20
     '
-    Me.Label10.AutoSize = True
-    Me.Label10.Location = New System.Drawing.Point(3, 13)
-    Me.Label10.Name = "Label10"
-    Me.Label10.Size = New System.Drawing.Size(14, 13)
-    Me.Label10.TabIndex = 8
-    Me.Label10.Text = "Q:"
+    Me.Label20.AutoSize = True
+    Me.Label20.Location = New System.Drawing.Point(3, 13)
+    Me.Label20.Name = "Label20"
+    Me.Label20.Size = New System.Drawing.Size(14, 13)
+    Me.Label20.TabIndex = 8
+    Me.Label20.Text = "Q:"
     '
-    'Label9
+    'Label21
     '
-    Me.Label9.AutoSize = True
-    Me.Label9.Location = New System.Drawing.Point(113, 0)
-    Me.Label9.Name = "Label9"
-    Me.Label9.Size = New System.Drawing.Size(34, 13)
-    Me.Label9.TabIndex = 6
-    Me.Label9.Text = "00"
+    Me.Label21.AutoSize = True
+    Me.Label21.Location = New System.Drawing.Point(113, 0)
+    Me.Label21.Name = "Label21"
+    Me.Label21.Size = New System.Drawing.Size(34, 13)
+    Me.Label21.TabIndex = 6
+    Me.Label21.Text = "00"
     '
-    'Label7
+    'Label22
     '
-    Me.Label7.AutoSize = True
-    Me.Label7.Location = New System.Drawing.Point(73, 0)
-    Me.Label7.Name = "Label7"
-    Me.Label7.Size = New System.Drawing.Size(34, 13)
-    Me.Label7.TabIndex = 4
-    Me.Label7.Text = "0000"
+    Me.Label22.AutoSize = True
+    Me.Label22.Location = New System.Drawing.Point(73, 0)
+    Me.Label22.Name = "Label22"
+    Me.Label22.Size = New System.Drawing.Size(34, 13)
+    Me.Label22.TabIndex = 4
+    Me.Label22.Text = "0000"
     '
     'Button2
     '
@@ -589,96 +590,96 @@ Partial Class m1
     Me.Button2.Text = "Button2"
     Me.Button2.UseVisualStyleBackColor = True
     '
-    'Label19
+    'Label23
     '
-    Me.Label19.AutoSize = True
-    Me.Label19.Location = New System.Drawing.Point(73, 13)
-    Me.Label19.Name = "Label19"
-    Me.Label19.Size = New System.Drawing.Size(14, 13)
-    Me.Label19.TabIndex = 9
-    Me.Label19.Text = "Q:"
+    Me.Label23.AutoSize = True
+    Me.Label23.Location = New System.Drawing.Point(73, 13)
+    Me.Label23.Name = "Label23"
+    Me.Label23.Size = New System.Drawing.Size(14, 13)
+    Me.Label23.TabIndex = 9
+    Me.Label23.Text = "Q:"
     '
-    'lbFilter
+    'ListBox2
     '
-    Me.lbFilter.FormattingEnabled = True
-    Me.lbFilter.Location = New System.Drawing.Point(3, 43)
-    Me.lbFilter.Name = "lbFilter"
-    Me.lbFilter.Size = New System.Drawing.Size(64, 4)
-    Me.lbFilter.TabIndex = 10
+    Me.ListBox2.FormattingEnabled = True
+    Me.ListBox2.Location = New System.Drawing.Point(3, 43)
+    Me.ListBox2.Name = "ListBox2"
+    Me.ListBox2.Size = New System.Drawing.Size(64, 4)
+    Me.ListBox2.TabIndex = 10
     '
-    'btnFilterTxtRefresh
+    'Button7
     '
-    Me.tlpMsgFilter.SetColumnSpan(Me.btnFilterTxtRefresh, 3)
-    Me.btnFilterTxtRefresh.Location = New System.Drawing.Point(73, 43)
-    Me.btnFilterTxtRefresh.Name = "btnFilterTxtRefresh"
-    Me.btnFilterTxtRefresh.Size = New System.Drawing.Size(144, 21)
-    Me.btnFilterTxtRefresh.TabIndex = 11
-    Me.btnFilterTxtRefresh.Text = "btnFilterTxtRefresh"
-    Me.btnFilterTxtRefresh.UseVisualStyleBackColor = True
+    Me.TableLayoutPanel5.SetColumnSpan(Me.Button7, 3)
+    Me.Button7.Location = New System.Drawing.Point(73, 43)
+    Me.Button7.Name = "Button7"
+    Me.Button7.Size = New System.Drawing.Size(144, 21)
+    Me.Button7.TabIndex = 11
+    Me.Button7.Text = "Button7"
+    Me.Button7.UseVisualStyleBackColor = True
     '
-    'btnFilterTxtUnref
+    'Button8
     '
-    Me.btnFilterTxtUnref.Location = New System.Drawing.Point(113, 16)
-    Me.btnFilterTxtUnref.Name = "btnFilterTxtUnref"
-    Me.btnFilterTxtUnref.Size = New System.Drawing.Size(14, 21)
-    Me.btnFilterTxtUnref.TabIndex = 12
-    Me.btnFilterTxtUnref.Text = "btnFilterTxtUnref"
-    Me.btnFilterTxtUnref.UseVisualStyleBackColor = True
+    Me.Button8.Location = New System.Drawing.Point(113, 16)
+    Me.Button8.Name = "Button8"
+    Me.Button8.Size = New System.Drawing.Size(14, 21)
+    Me.Button8.TabIndex = 12
+    Me.Button8.Text = "Button8"
+    Me.Button8.UseVisualStyleBackColor = True
     '
-    'Label20
+    'Label24
     '
-    Me.Label20.AutoSize = True
-    Me.Label20.Location = New System.Drawing.Point(3, 0)
-    Me.Label20.Name = "Label20"
-    Me.Label20.Size = New System.Drawing.Size(46, 13)
-    Me.Label20.TabIndex = 3
-    Me.Label20.Text = "MP Stats"
+    Me.Label24.AutoSize = True
+    Me.Label24.Location = New System.Drawing.Point(3, 0)
+    Me.Label24.Name = "Label24"
+    Me.Label24.Size = New System.Drawing.Size(46, 13)
+    Me.Label24.TabIndex = 3
+    Me.Label24.Text = "MP Stats"
     '
-    'Label2
+    'Label25
     '
-    Me.Label2.AutoSize = True
-    Me.Label2.Location = New System.Drawing.Point(153, 0)
-    Me.Label2.Name = "Label2"
-    Me.Label2.Size = New System.Drawing.Size(44, 13)
-    Me.Label2.TabIndex = 7
-    Me.Label2.Text = "of"
+    Me.Label25.AutoSize = True
+    Me.Label25.Location = New System.Drawing.Point(153, 0)
+    Me.Label25.Name = "Label25"
+    Me.Label25.Size = New System.Drawing.Size(44, 13)
+    Me.Label25.TabIndex = 7
+    Me.Label25.Text = "of"
     '
-    'Label6
+    'Label33
     '
-    Me.Label6.AutoSize = True
-    Me.Label6.Location = New System.Drawing.Point(0, 157)
-    Me.Label6.Name = "Label6"
-    Me.Label6.Size = New System.Drawing.Size(46, 13)
-    Me.Label6.TabIndex = 11
-    Me.Label6.Text = "MP Stats"
+    Me.Label33.AutoSize = True
+    Me.Label33.Location = New System.Drawing.Point(0, 157)
+    Me.Label33.Name = "Label33"
+    Me.Label33.Size = New System.Drawing.Size(46, 13)
+    Me.Label33.TabIndex = 11
+    Me.Label33.Text = "MP Stats"
     '
-    'tlpRecordNavigation
+    'TableLayoutPanel8
     '
-    Me.tlpRecordNavigation.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.TableLayoutPanel8.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpRecordNavigation.ColumnCount = 4
-    Me.tlpRecordNavigation.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpRecordNavigation.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpRecordNavigation.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpRecordNavigation.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpRecordNavigation.Controls.Add(Me.Label37, 0, 1)
-    Me.tlpRecordNavigation.Controls.Add(Me.Label35, 2, 0)
-    Me.tlpRecordNavigation.Location = New System.Drawing.Point(0, 0)
-    Me.tlpRecordNavigation.Name = "tlpRecordNavigation"
-    Me.tlpRecordNavigation.RowCount = 2
-    Me.tlpRecordNavigation.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpRecordNavigation.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpRecordNavigation.Size = New System.Drawing.Size(200, 100)
-    Me.tlpRecordNavigation.TabIndex = 0
+    Me.TableLayoutPanel8.ColumnCount = 4
+    Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel8.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel8.Controls.Add(Me.Label34, 0, 1)
+    Me.TableLayoutPanel8.Controls.Add(Me.Label35, 2, 0)
+    Me.TableLayoutPanel8.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel8.Name = "TableLayoutPanel8"
+    Me.TableLayoutPanel8.RowCount = 2
+    Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel8.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel8.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel8.TabIndex = 0
     '
-    'Label37
+    'Label34
     '
-    Me.Label37.AutoSize = True
-    Me.Label37.Location = New System.Drawing.Point(3, 20)
-    Me.Label37.Name = "Label37"
-    Me.Label37.Size = New System.Drawing.Size(14, 13)
-    Me.Label37.TabIndex = 8
-    Me.Label37.Text = "Q:"
+    Me.Label34.AutoSize = True
+    Me.Label34.Location = New System.Drawing.Point(3, 20)
+    Me.Label34.Name = "Label34"
+    Me.Label34.Size = New System.Drawing.Size(14, 13)
+    Me.Label34.TabIndex = 8
+    Me.Label34.Text = "Q:"
     '
     'Label35
     '
@@ -689,135 +690,140 @@ Partial Class m1
     Me.Label35.TabIndex = 6
     Me.Label35.Text = "00"
     '
-    'Label34
+    'Label36
     '
-    Me.Label34.AutoSize = True
-    Me.Label34.Location = New System.Drawing.Point(73, 0)
-    Me.Label34.Name = "Label34"
-    Me.Label34.Size = New System.Drawing.Size(34, 13)
-    Me.Label34.TabIndex = 4
-    Me.Label34.Text = "0000"
+    Me.Label36.AutoSize = True
+    Me.Label36.Location = New System.Drawing.Point(73, 0)
+    Me.Label36.Name = "Label36"
+    Me.Label36.Size = New System.Drawing.Size(34, 13)
+    Me.Label36.TabIndex = 4
+    Me.Label36.Text = "0000"
     '
-    'tlpInterviewWindow
+    'TableLayoutPanel9
     '
-    Me.tlpInterviewWindow.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+    Me.TableLayoutPanel9.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.tlpInterviewWindow.ColumnCount = 4
-    Me.tlpInterviewWindow.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpInterviewWindow.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpInterviewWindow.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpInterviewWindow.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
-    Me.tlpInterviewWindow.Controls.Add(Me.Label33, 0, 1)
-    Me.tlpInterviewWindow.Controls.Add(Me.Label32, 2, 0)
-    Me.tlpInterviewWindow.Location = New System.Drawing.Point(0, 0)
-    Me.tlpInterviewWindow.Name = "tlpInterviewWindow"
-    Me.tlpInterviewWindow.RowCount = 2
-    Me.tlpInterviewWindow.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpInterviewWindow.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
-    Me.tlpInterviewWindow.Size = New System.Drawing.Size(200, 100)
-    Me.tlpInterviewWindow.TabIndex = 0
+    Me.TableLayoutPanel9.ColumnCount = 4
+    Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel9.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+    Me.TableLayoutPanel9.Controls.Add(Me.Label5, 0, 1)
+    Me.TableLayoutPanel9.Controls.Add(Me.Label6, 2, 0)
+    Me.TableLayoutPanel9.Location = New System.Drawing.Point(0, 0)
+    Me.TableLayoutPanel9.Name = "TableLayoutPanel9"
+    Me.TableLayoutPanel9.RowCount = 2
+    Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel9.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+    Me.TableLayoutPanel9.Size = New System.Drawing.Size(200, 100)
+    Me.TableLayoutPanel9.TabIndex = 0
     '
-    'Label33
+    'Label5
     '
-    Me.Label33.AutoSize = True
-    Me.Label33.Location = New System.Drawing.Point(3, 20)
-    Me.Label33.Name = "Label33"
-    Me.Label33.Size = New System.Drawing.Size(14, 13)
-    Me.Label33.TabIndex = 8
-    Me.Label33.Text = "Q:"
+    Me.Label5.AutoSize = True
+    Me.Label5.Location = New System.Drawing.Point(3, 20)
+    Me.Label5.Name = "Label5"
+    Me.Label5.Size = New System.Drawing.Size(14, 13)
+    Me.Label5.TabIndex = 8
+    Me.Label5.Text = "Q:"
     '
-    'Label32
+    'Label6
     '
-    Me.Label32.AutoSize = True
-    Me.Label32.Location = New System.Drawing.Point(23, 0)
-    Me.Label32.Name = "Label32"
-    Me.Label32.Size = New System.Drawing.Size(34, 13)
-    Me.Label32.TabIndex = 6
-    Me.Label32.Text = "00"
+    Me.Label6.AutoSize = True
+    Me.Label6.Location = New System.Drawing.Point(23, 0)
+    Me.Label6.Name = "Label6"
+    Me.Label6.Size = New System.Drawing.Size(34, 13)
+    Me.Label6.TabIndex = 6
+    Me.Label6.Text = "00"
     '
-    'Label31
+    'Label7
     '
-    Me.Label31.AutoSize = True
-    Me.Label31.Location = New System.Drawing.Point(73, 0)
-    Me.Label31.Name = "Label31"
-    Me.Label31.Size = New System.Drawing.Size(34, 13)
-    Me.Label31.TabIndex = 4
-    Me.Label31.Text = "0000"
+    Me.Label7.AutoSize = True
+    Me.Label7.Location = New System.Drawing.Point(73, 0)
+    Me.Label7.Name = "Label7"
+    Me.Label7.Size = New System.Drawing.Size(34, 13)
+    Me.Label7.TabIndex = 4
+    Me.Label7.Text = "0000"
     '
-    'ToolStripStatusLabel1
+    'RLabel
     '
-    Me.ToolStripStatusLabel1.Name = "ToolStripStatusLabel1"
-    Me.ToolStripStatusLabel1.Size = New System.Drawing.Size(23, 23)
+    Me.RLabel.Name = "RLabel"
+    Me.RLabel.Size = New System.Drawing.Size(23, 23)
     '
-    'ToolStripStatusLabel2
+    'HelpStatus
     '
-    Me.ToolStripStatusLabel2.Name = "ToolStripStatusLabel2"
-    Me.ToolStripStatusLabel2.Size = New System.Drawing.Size(23, 23)
+    Me.HelpStatus.Name = "HelpStatus"
+    Me.HelpStatus.Size = New System.Drawing.Size(23, 23)
     '
-    'ToolTip1
+    'HelpL
     '
-    Me.ToolTip1.UseAnimation = False
-    Me.ToolTip1.UseFading = False
+    Me.HelpL.Name = "HelpL"
+    Me.HelpL.Size = New System.Drawing.Size(23, 23)
     '
-    'Timer2
+    'ToolTip
     '
-    Me.Timer2.Enabled = True
-    Me.Timer2.Interval = 500
+    Me.ToolTip.UseAnimation = False
+    Me.ToolTip.UseFading = False
     '
-    'ImageList1
+    'UpdateFrame
     '
-    Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-    Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-    Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+    Me.UpdateFrame.Enabled = True
+    Me.UpdateFrame.Interval = 500
     '
-    'ToolStripPanel1
+    'iList
     '
-    Me.ToolStripPanel1.Location = New System.Drawing.Point(0, 0)
-    Me.ToolStripPanel1.Name = "ToolStripPanel1"
-    Me.ToolStripPanel1.Orientation = System.Windows.Forms.Orientation.Horizontal
-    Me.ToolStripPanel1.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-    Me.ToolStripPanel1.Size = New System.Drawing.Size(0, 0)
+    Me.iList.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+    Me.iList.ImageSize = New System.Drawing.Size(16, 16)
+    Me.iList.TransparentColor = System.Drawing.Color.Transparent
     '
-    'ToolStripPanel2
+    'BottomToolStripPanel
     '
-    Me.ToolStripPanel2.Location = New System.Drawing.Point(0, 0)
-    Me.ToolStripPanel2.Name = "ToolStripPanel2"
-    Me.ToolStripPanel2.Orientation = System.Windows.Forms.Orientation.Horizontal
-    Me.ToolStripPanel2.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-    Me.ToolStripPanel2.Size = New System.Drawing.Size(0, 0)
+    Me.BottomToolStripPanel.Location = New System.Drawing.Point(0, 0)
+    Me.BottomToolStripPanel.Name = "BottomToolStripPanel"
+    Me.BottomToolStripPanel.Orientation = System.Windows.Forms.Orientation.Horizontal
+    Me.BottomToolStripPanel.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+    Me.BottomToolStripPanel.Size = New System.Drawing.Size(0, 0)
     '
-    'ToolStripPanel3
+    'TopToolStripPanel
     '
-    Me.ToolStripPanel3.Location = New System.Drawing.Point(0, 0)
-    Me.ToolStripPanel3.Name = "ToolStripPanel3"
-    Me.ToolStripPanel3.Orientation = System.Windows.Forms.Orientation.Horizontal
-    Me.ToolStripPanel3.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-    Me.ToolStripPanel3.Size = New System.Drawing.Size(0, 0)
+    Me.TopToolStripPanel.Location = New System.Drawing.Point(0, 0)
+    Me.TopToolStripPanel.Name = "TopToolStripPanel"
+    Me.TopToolStripPanel.Orientation = System.Windows.Forms.Orientation.Horizontal
+    Me.TopToolStripPanel.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+    Me.TopToolStripPanel.Size = New System.Drawing.Size(0, 0)
     '
-    'ToolStripPanel4
+    'RightToolStripPanel
     '
-    Me.ToolStripPanel4.Location = New System.Drawing.Point(0, 0)
-    Me.ToolStripPanel4.Name = "ToolStripPanel4"
-    Me.ToolStripPanel4.Orientation = System.Windows.Forms.Orientation.Horizontal
-    Me.ToolStripPanel4.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-    Me.ToolStripPanel4.Size = New System.Drawing.Size(0, 0)
+    Me.RightToolStripPanel.Location = New System.Drawing.Point(0, 0)
+    Me.RightToolStripPanel.Name = "RightToolStripPanel"
+    Me.RightToolStripPanel.Orientation = System.Windows.Forms.Orientation.Horizontal
+    Me.RightToolStripPanel.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+    Me.RightToolStripPanel.Size = New System.Drawing.Size(0, 0)
     '
-    'ToolStripContentPanel1
+    'LeftToolStripPanel
     '
-    Me.ToolStripContentPanel1.AutoScroll = True
-    Me.ToolStripContentPanel1.Size = New System.Drawing.Size(813, 597)
+    Me.LeftToolStripPanel.Location = New System.Drawing.Point(0, 0)
+    Me.LeftToolStripPanel.Name = "LeftToolStripPanel"
+    Me.LeftToolStripPanel.Orientation = System.Windows.Forms.Orientation.Horizontal
+    Me.LeftToolStripPanel.RowMargin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+    Me.LeftToolStripPanel.Size = New System.Drawing.Size(0, 0)
     '
-    'StatusStrip1
+    'ContentPanel
     '
-    Me.StatusStrip1.Dock = System.Windows.Forms.DockStyle.None
-    Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripStatusLabel3, Me.ToolStripStatusLabel4})
-    Me.StatusStrip1.Location = New System.Drawing.Point(0, 0)
-    Me.StatusStrip1.Name = "StatusStrip1"
-    Me.StatusStrip1.Padding = New System.Windows.Forms.Padding(1, 0, 19, 0)
-    Me.StatusStrip1.ShowItemToolTips = True
-    Me.StatusStrip1.Size = New System.Drawing.Size(808, 22)
-    Me.StatusStrip1.TabIndex = 8
-    Me.StatusStrip1.Text = "StatusStrip1"
+    Me.ContentPanel.AutoScroll = True
+    Me.ContentPanel.Size = New System.Drawing.Size(813, 597)
+    '
+    'strip
+    '
+    Me.strip.Dock = System.Windows.Forms.DockStyle.None
+    Me.strip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripStatusLabel3, Me.CstatusL})
+    Me.strip.Location = New System.Drawing.Point(0, 0)
+    Me.strip.Name = "strip"
+    Me.strip.Padding = New System.Windows.Forms.Padding(1, 0, 19, 0)
+    Me.strip.ShowItemToolTips = True
+    Me.strip.Size = New System.Drawing.Size(808, 22)
+    Me.strip.TabIndex = 8
+    Me.strip.Text = "strip"
     '
     'ToolStripStatusLabel3
     '
@@ -825,27 +831,27 @@ Partial Class m1
     Me.ToolStripStatusLabel3.Size = New System.Drawing.Size(42, 17)
     Me.ToolStripStatusLabel3.Text = "Ready"
     '
-    'ToolStripStatusLabel4
+    'CstatusL
     '
-    Me.ToolStripStatusLabel4.AutoSize = False
-    Me.ToolStripStatusLabel4.BorderStyle = System.Windows.Forms.Border3DStyle.Etched
-    Me.ToolStripStatusLabel4.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-    Me.ToolStripStatusLabel4.IsLink = True
-    Me.ToolStripStatusLabel4.Name = "ToolStripStatusLabel4"
-    Me.ToolStripStatusLabel4.Size = New System.Drawing.Size(250, 17)
-    Me.ToolStripStatusLabel4.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+    Me.CstatusL.AutoSize = False
+    Me.CstatusL.BorderStyle = System.Windows.Forms.Border3DStyle.Etched
+    Me.CstatusL.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+    Me.CstatusL.IsLink = True
+    Me.CstatusL.Name = "CstatusL"
+    Me.CstatusL.Size = New System.Drawing.Size(250, 17)
+    Me.CstatusL.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
     '
     'ToolStripContainer1
     '
     '
     'ToolStripContainer1.BottomToolStripPanel
     '
-    Me.ToolStripContainer1.BottomToolStripPanel.Controls.Add(Me.StatusStrip1)
+    Me.ToolStripContainer1.BottomToolStripPanel.Controls.Add(Me.strip)
     '
     'ToolStripContainer1.ContentPanel
     '
     Me.ToolStripContainer1.ContentPanel.AutoScroll = True
-    Me.ToolStripContainer1.ContentPanel.Controls.Add(Me.SplitContainer2)
+    Me.ToolStripContainer1.ContentPanel.Controls.Add(Me.SplitContainer1)
     Me.ToolStripContainer1.ContentPanel.Margin = New System.Windows.Forms.Padding(0)
     Me.ToolStripContainer1.ContentPanel.Size = New System.Drawing.Size(808, 626)
     Me.ToolStripContainer1.Dock = System.Windows.Forms.DockStyle.Fill
@@ -862,43 +868,43 @@ Partial Class m1
     '
     Me.ToolStripContainer1.TopToolStripPanel.Controls.Add(Me.MenuStrip1)
     '
-    'SplitContainer2
+    'SplitContainer1
     '
-    Me.SplitContainer2.BackColor = System.Drawing.SystemColors.MenuBar
-    Me.SplitContainer2.Cursor = System.Windows.Forms.Cursors.Arrow
-    Me.SplitContainer2.Dock = System.Windows.Forms.DockStyle.Fill
-    Me.SplitContainer2.FixedPanel = System.Windows.Forms.FixedPanel.Panel1
-    Me.SplitContainer2.Location = New System.Drawing.Point(0, 0)
-    Me.SplitContainer2.Margin = New System.Windows.Forms.Padding(0)
-    Me.SplitContainer2.Name = "SplitContainer2"
-    Me.SplitContainer2.Panel1Collapsed = True
-    Me.SplitContainer2.Panel1MinSize = 0
+    Me.SplitContainer1.BackColor = System.Drawing.SystemColors.MenuBar
+    Me.SplitContainer1.Cursor = System.Windows.Forms.Cursors.Arrow
+    Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
+    Me.SplitContainer1.FixedPanel = System.Windows.Forms.FixedPanel.Panel1
+    Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
+    Me.SplitContainer1.Margin = New System.Windows.Forms.Padding(0)
+    Me.SplitContainer1.Name = "SplitContainer1"
+    Me.SplitContainer1.Panel1Collapsed = True
+    Me.SplitContainer1.Panel1MinSize = 0
     '
-    'SplitContainer2.Panel2
+    'SplitContainer1.Panel2
     '
-    Me.SplitContainer2.Panel2.Controls.Add(Me.TabControl1)
-    Me.SplitContainer2.Panel2.Cursor = System.Windows.Forms.Cursors.Default
-    Me.SplitContainer2.Size = New System.Drawing.Size(808, 626)
-    Me.SplitContainer2.SplitterDistance = 0
-    Me.SplitContainer2.TabIndex = 19
+    Me.SplitContainer1.Panel2.Controls.Add(Me.vpTabs)
+    Me.SplitContainer1.Panel2.Cursor = System.Windows.Forms.Cursors.Default
+    Me.SplitContainer1.Size = New System.Drawing.Size(808, 626)
+    Me.SplitContainer1.SplitterDistance = 0
+    Me.SplitContainer1.TabIndex = 19
     '
-    'TabControl1
+    'vpTabs
     '
-    Me.TabControl1.Cursor = System.Windows.Forms.Cursors.Default
-    Me.TabControl1.Dock = System.Windows.Forms.DockStyle.Fill
-    Me.TabControl1.Location = New System.Drawing.Point(0, 0)
-    Me.TabControl1.Margin = New System.Windows.Forms.Padding(0)
-    Me.TabControl1.Name = "TabControl1"
-    Me.TabControl1.SelectedIndex = 0
-    Me.TabControl1.ShowToolTips = True
-    Me.TabControl1.Size = New System.Drawing.Size(808, 626)
-    Me.TabControl1.TabIndex = 1
+    Me.vpTabs.Cursor = System.Windows.Forms.Cursors.Default
+    Me.vpTabs.Dock = System.Windows.Forms.DockStyle.Fill
+    Me.vpTabs.Location = New System.Drawing.Point(0, 0)
+    Me.vpTabs.Margin = New System.Windows.Forms.Padding(0)
+    Me.vpTabs.Name = "vpTabs"
+    Me.vpTabs.SelectedIndex = 0
+    Me.vpTabs.ShowToolTips = True
+    Me.vpTabs.Size = New System.Drawing.Size(808, 626)
+    Me.vpTabs.TabIndex = 1
     '
     'MenuStrip1
     '
     Me.MenuStrip1.BackColor = System.Drawing.SystemColors.MenuBar
     Me.MenuStrip1.Dock = System.Windows.Forms.DockStyle.None
-    Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FileToolStripMenuItem, Me.EditToolStripMenuItem, Me.InstancesToolStripMenuItem, Me.OptionsToolStripMenuItem1, Me.ToolsToolStripMenuItem, Me.PreviewToolStripMenuItem, Me.HelpToolStripMenuItem1})
+    Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FileMenu, Me.EditMenu, Me.ViewMenu, Me.PlugInMenu, Me.RunToolStripMenuItem, Me.DebugMnu, Me.HelpMenu})
     Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
     Me.MenuStrip1.Name = "MenuStrip1"
     Me.MenuStrip1.Padding = New System.Windows.Forms.Padding(8, 2, 0, 2)
@@ -906,137 +912,136 @@ Partial Class m1
     Me.MenuStrip1.TabIndex = 20
     Me.MenuStrip1.Text = "MenuStrip1"
     '
-    'FileToolStripMenuItem
+    'FileMenu
     '
-    Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewToolStripMenuItem1, Me.OpenToolStripMenuItem1, Me.OpenInstanceToolStripMenuItem, Me.SaveDefaultMnuItem, Me.SaveAsMnuItem, Me.ToolStripSeparator1, Me.RevertToLastMnuItem, Me.ToolStripSeparator2, Me.OpenTemplateDataToolStripMenuItem, Me.SaveTemplateDataToolStripMenuItem, Me.ToolStripSeparator14, Me.CloseAllMnuItem5, Me.SearchSessionCriteriaMnuItem, Me.ToolStripSeparator10, Me.RecentlyOpenedInstancesToolStripMenuItem, Me.ToolStripSeparator20, Me.CurrentInstanceOptionsMnuItem, Me.ExitMnuItem})
-    Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
-    Me.FileToolStripMenuItem.Size = New System.Drawing.Size(37, 20)
-    Me.FileToolStripMenuItem.Text = "&File"
+    Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewToolStripMenuItem1, Me.OpenToolStripMenuItem1, Me.OpenTemplateToolStripMenuItem, Me.SaveToolStripMenuItem1, Me.SaveAsToolStripMenuItem, Me.ToolStripSeparator9, Me.WizardToolStripMenuItem, Me.ToolStripSeparator12, Me.PrintToolStripMenuItem, Me.SaveCurrentDataToolStripMenuItem, Me.ToolStripSeparator6, Me.CloseToolStripMenuItem, Me.StreamToolStripMenuItem, Me.ToolStripSeparator5, Me.RecentFiles, Me.ToolStripSeparator15, Me.AaToolStripMenuItem, Me.ExitToolStripMenuItem})
+    Me.FileMenu.Name = "FileMenu"
+    Me.FileMenu.Size = New System.Drawing.Size(37, 20)
+    Me.FileMenu.Text = "&File"
     '
     'NewToolStripMenuItem1
     '
     Me.NewToolStripMenuItem1.Name = "NewToolStripMenuItem1"
     Me.NewToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.N), System.Windows.Forms.Keys)
     Me.NewToolStripMenuItem1.Size = New System.Drawing.Size(176, 22)
-    Me.NewToolStripMenuItem1.Text = "New Form"
+    Me.NewToolStripMenuItem1.Text = "&New"
     '
     'OpenToolStripMenuItem1
     '
     Me.OpenToolStripMenuItem1.Name = "OpenToolStripMenuItem1"
     Me.OpenToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O), System.Windows.Forms.Keys)
     Me.OpenToolStripMenuItem1.Size = New System.Drawing.Size(176, 22)
-    Me.OpenToolStripMenuItem1.Text = "Open Form"
+    Me.OpenToolStripMenuItem1.Text = "&Open..."
     '
-    'OpenInstanceToolStripMenuItem
+    'OpenTemplateToolStripMenuItem
     '
-    Me.OpenInstanceToolStripMenuItem.Name = "OpenInstanceToolStripMenuItem"
-    Me.OpenInstanceToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
-    Me.OpenInstanceToolStripMenuItem.Text = "Open Instance "
+    Me.OpenTemplateToolStripMenuItem.Name = "OpenTemplateToolStripMenuItem"
+    Me.OpenTemplateToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.OpenTemplateToolStripMenuItem.Text = "Open &Template..."
     '
-    'SaveDefaultMnuItem
+    'SaveToolStripMenuItem1
     '
-    Me.SaveDefaultMnuItem.Name = "SaveDefaultMnuItem"
-    Me.SaveDefaultMnuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
-    Me.SaveDefaultMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.SaveDefaultMnuItem.Text = "Save Form As..."
+    Me.SaveToolStripMenuItem1.Name = "SaveToolStripMenuItem1"
+    Me.SaveToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+    Me.SaveToolStripMenuItem1.Size = New System.Drawing.Size(176, 22)
+    Me.SaveToolStripMenuItem1.Text = "&Save"
     '
-    'SaveAsMnuItem
+    'SaveAsToolStripMenuItem
     '
-    Me.SaveAsMnuItem.Name = "SaveAsMnuItem"
-    Me.SaveAsMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.SaveAsMnuItem.Text = "Save Form As..."
+    Me.SaveAsToolStripMenuItem.Name = "SaveAsToolStripMenuItem"
+    Me.SaveAsToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.SaveAsToolStripMenuItem.Text = "Save &As..."
     '
-    'ToolStripSeparator1
+    'ToolStripSeparator9
     '
-    Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
-    Me.ToolStripSeparator1.Size = New System.Drawing.Size(173, 6)
+    Me.ToolStripSeparator9.Name = "ToolStripSeparator9"
+    Me.ToolStripSeparator9.Size = New System.Drawing.Size(173, 6)
     '
-    'RevertToLastMnuItem
+    'WizardToolStripMenuItem
     '
-    Me.RevertToLastMnuItem.Name = "RevertToLastMnuItem"
-    Me.RevertToLastMnuItem.ShortcutKeys = System.Windows.Forms.Keys.F2
-    Me.RevertToLastMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.RevertToLastMnuItem.Text = "Revert to Last Save"
+    Me.WizardToolStripMenuItem.Name = "WizardToolStripMenuItem"
+    Me.WizardToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F2
+    Me.WizardToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.WizardToolStripMenuItem.Text = "&Wizard..."
     '
-    'ToolStripSeparator2
+    'ToolStripSeparator12
     '
-    Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
-    Me.ToolStripSeparator2.Size = New System.Drawing.Size(173, 6)
+    Me.ToolStripSeparator12.Name = "ToolStripSeparator12"
+    Me.ToolStripSeparator12.Size = New System.Drawing.Size(173, 6)
     '
-    'OpenTemplateDataToolStripMenuItem
+    'PrintToolStripMenuItem
     '
-    Me.OpenTemplateDataToolStripMenuItem.Name = "OpenTemplateDataToolStripMenuItem"
-    Me.OpenTemplateDataToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
-    Me.OpenTemplateDataToolStripMenuItem.Text = "Open Template Data..."
+    Me.PrintToolStripMenuItem.Name = "PrintToolStripMenuItem"
+    Me.PrintToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.PrintToolStripMenuItem.Text = "&Print..."
     '
-    'SaveTemplateDataToolStripMenuItem
+    'SaveCurrentDataToolStripMenuItem
     '
-    Me.SaveTemplateDataToolStripMenuItem.Name = "SaveTemplateDataToolStripMenuItem"
-    Me.SaveTemplateDataToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
-    Me.SaveTemplateDataToolStripMenuItem.Text = "Save Template Data As..."
-    Me.SaveTemplateDataToolStripMenuItem.ToolTipText = "Save the template data to a file"
+    Me.SaveCurrentDataToolStripMenuItem.Name = "SaveCurrentDataToolStripMenuItem"
+    Me.SaveCurrentDataToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.SaveCurrentDataToolStripMenuItem.Text = "Save Current &Data..."
+    Me.SaveCurrentDataToolStripMenuItem.ToolTipText = "Save the current data to a file"
     '
-    'ToolStripSeparator14
+    'ToolStripSeparator6
     '
-    Me.ToolStripSeparator14.Name = "ToolStripSeparator14"
-    Me.ToolStripSeparator14.Size = New System.Drawing.Size(173, 6)
+    Me.ToolStripSeparator6.Name = "ToolStripSeparator6"
+    Me.ToolStripSeparator6.Size = New System.Drawing.Size(173, 6)
     '
-    'CloseAllMnuItem5
+    'CloseToolStripMenuItem
     '
-    Me.CloseAllMnuItem5.Name = "CloseAllMnuItem5"
-    Me.CloseAllMnuItem5.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.W), System.Windows.Forms.Keys)
-    Me.CloseAllMnuItem5.Size = New System.Drawing.Size(176, 22)
-    Me.CloseAllMnuItem5.Text = "Close All"
+    Me.CloseToolStripMenuItem.Name = "CloseToolStripMenuItem"
+    Me.CloseToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.W), System.Windows.Forms.Keys)
+    Me.CloseToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.CloseToolStripMenuItem.Text = "&Close"
     '
-    'SearchSessionCriteriaMnuItem
+    'StreamToolStripMenuItem
     '
-    Me.SearchSessionCriteriaMnuItem.Name = "SearchSessionCriteriaMnuItem"
-    Me.SearchSessionCriteriaMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.SearchSessionCriteriaMnuItem.Text = "Search Criteria"
-    Me.SearchSessionCriteriaMnuItem.ToolTipText = "Edit the search criteria"
+    Me.StreamToolStripMenuItem.Name = "StreamToolStripMenuItem"
+    Me.StreamToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.StreamToolStripMenuItem.Text = "S&tream..."
+    Me.StreamToolStripMenuItem.ToolTipText = "Stream data to a file"
     '
-    'ToolStripSeparator10
+    'ToolStripSeparator5
     '
-    Me.ToolStripSeparator10.Name = "ToolStripSeparator10"
-    Me.ToolStripSeparator10.Size = New System.Drawing.Size(173, 6)
+    Me.ToolStripSeparator5.Name = "ToolStripSeparator5"
+    Me.ToolStripSeparator5.Size = New System.Drawing.Size(173, 6)
     '
-    'RecentlyOpenedInstancesToolStripMenuItem
+    'RecentFiles
     '
-    Me.RecentlyOpenedInstancesToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RecentFileToolStripMenuItem})
-    Me.RecentlyOpenedInstancesToolStripMenuItem.Name = "RecentlyOpenedInstancesToolStripMenuItem"
-    Me.RecentlyOpenedInstancesToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
-    Me.RecentlyOpenedInstancesToolStripMenuItem.Text = "Recent Form File"
+    Me.RecentFiles.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AToolStripMenuItem})
+    Me.RecentFiles.Name = "RecentFiles"
+    Me.RecentFiles.Size = New System.Drawing.Size(176, 22)
+    Me.RecentFiles.Text = "&Recent Files"
     '
-    'RecentFileToolStripMenuItem
+    'AToolStripMenuItem
     '
-    Me.RecentFileToolStripMenuItem.Name = "RecentFileToolStripMenuItem"
-    Me.RecentFileToolStripMenuItem.Size = New System.Drawing.Size(80, 22)
-    Me.RecentFileToolStripMenuItem.Text = "(none)"
+    Me.AToolStripMenuItem.Name = "AToolStripMenuItem"
+    Me.AToolStripMenuItem.Size = New System.Drawing.Size(80, 22)
+    Me.AToolStripMenuItem.Text = "(none)"
     '
-    'ToolStripSeparator20
+    'ToolStripSeparator15
     '
-    Me.ToolStripSeparator20.Name = "ToolStripSeparator20"
-    Me.ToolStripSeparator20.Size = New System.Drawing.Size(173, 6)
+    Me.ToolStripSeparator15.Name = "ToolStripSeparator15"
+    Me.ToolStripSeparator15.Size = New System.Drawing.Size(173, 6)
     '
-    'CurrentInstanceOptionsMnuItem
+    'AaToolStripMenuItem
     '
-    Me.CurrentInstanceOptionsMnuItem.Name = "CurrentInstanceOptionsMnuItem"
-    Me.CurrentInstanceOptionsMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.CurrentInstanceOptionsMnuItem.Text = "Current Instance Options"
-    Me.CurrentInstanceOptionsMnuItem.ToolTipText = "Options of the current instance"
+    Me.AaToolStripMenuItem.Name = "AaToolStripMenuItem"
+    Me.AaToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.AaToolStripMenuItem.Text = "Aa"
     '
-    'ExitMnuItem
+    'ExitToolStripMenuItem
     '
-    Me.ExitMnuItem.Name = "ExitMnuItem"
-    Me.ExitMnuItem.Size = New System.Drawing.Size(176, 22)
-    Me.ExitMnuItem.Text = "Exit Form"
+    Me.ExitToolStripMenuItem.Name = "ExitToolStripMenuItem"
+    Me.ExitToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.ExitToolStripMenuItem.Text = "E&xit"
     '
-    'EditToolStripMenuItem
+    'EditMenu
     '
-    Me.EditToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UndoToolStripMenuItem, Me.NewTextToolStripMenuItem, Me.ToolStripSeparator16, Me.CutToolStripMenuItem, Me.EditSnipToolStripMenuItem, Me.PasteToolStripMenuItem, Me.ToolStripSeparator4, Me.AutoCodeToolStripMenuItem, Me.ToolStripSeparator6, Me.ApplyTextFiltersToAllMnuItem, Me.FindToolStripMenuItem, Me.FindNextToolStripMenuItem, Me.FindPreviousToolStripMenuItem})
-    Me.EditToolStripMenuItem.Name = "EditToolStripMenuItem"
-    Me.EditToolStripMenuItem.Size = New System.Drawing.Size(39, 20)
-    Me.EditToolStripMenuItem.Text = "Edit"
+    Me.EditMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UndoToolStripMenuItem, Me.RedoToolStripMenuItem, Me.ToolStripSeparator7, Me.CutToolStripMenuItem, Me.CopyToolStripMenuItem1, Me.PasteToolStripMenuItem, Me.ToolStripSeparator8, Me.ProgramPreferencesToolStripMenuItem, Me.ToolStripSeparator13, Me.CopyToolStripMenuItem, Me.FindToolStripMenuItem, Me.NextSearchResultToolStripMenuItem, Me.PreviousSearchResultToolStripMenuItem})
+    Me.EditMenu.Name = "EditMenu"
+    Me.EditMenu.Size = New System.Drawing.Size(39, 20)
+    Me.EditMenu.Text = "&Edit"
     '
     'UndoToolStripMenuItem
     '
@@ -1045,17 +1050,17 @@ Partial Class m1
     Me.UndoToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
     Me.UndoToolStripMenuItem.Text = "&Undo"
     '
-    'NewTextToolStripMenuItem
+    'RedoToolStripMenuItem
     '
-    Me.NewTextToolStripMenuItem.Name = "NewTextToolStripMenuItem"
-    Me.NewTextToolStripMenuItem.ShortcutKeys = CType(((System.Windows.Forms.Keys.Alt Or System.Windows.Forms.Keys.Shift) Or System.Windows.Forms.Keys.B), System.Windows.Forms.Keys)
-    Me.NewTextToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.NewTextToolStripMenuItem.Text = "Insert/Edit &Comment"
+    Me.RedoToolStripMenuItem.Name = "RedoToolStripMenuItem"
+    Me.RedoToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Y), System.Windows.Forms.Keys)
+    Me.RedoToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
+    Me.RedoToolStripMenuItem.Text = "&Redo"
     '
-    'ToolStripSeparator16
+    'ToolStripSeparator7
     '
-    Me.ToolStripSeparator16.Name = "ToolStripSeparator16"
-    Me.ToolStripSeparator16.Size = New System.Drawing.Size(284, 6)
+    Me.ToolStripSeparator7.Name = "ToolStripSeparator7"
+    Me.ToolStripSeparator7.Size = New System.Drawing.Size(284, 6)
     '
     'CutToolStripMenuItem
     '
@@ -1064,12 +1069,12 @@ Partial Class m1
     Me.CutToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
     Me.CutToolStripMenuItem.Text = "Cu&t"
     '
-    'EditSnipToolStripMenuItem
+    'CopyToolStripMenuItem1
     '
-    Me.EditSnipToolStripMenuItem.Name = "EditSnipToolStripMenuItem"
-    Me.EditSnipToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.C), System.Windows.Forms.Keys)
-    Me.EditSnipToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.EditSnipToolStripMenuItem.Text = "&Copy"
+    Me.CopyToolStripMenuItem1.Name = "CopyToolStripMenuItem1"
+    Me.CopyToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.C), System.Windows.Forms.Keys)
+    Me.CopyToolStripMenuItem1.Size = New System.Drawing.Size(287, 22)
+    Me.CopyToolStripMenuItem1.Text = "&Copy"
     '
     'PasteToolStripMenuItem
     '
@@ -1078,323 +1083,322 @@ Partial Class m1
     Me.PasteToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
     Me.PasteToolStripMenuItem.Text = "&Paste"
     '
-    'ToolStripSeparator4
+    'ToolStripSeparator8
     '
-    Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
-    Me.ToolStripSeparator4.Size = New System.Drawing.Size(284, 6)
+    Me.ToolStripSeparator8.Name = "ToolStripSeparator8"
+    Me.ToolStripSeparator8.Size = New System.Drawing.Size(284, 6)
     '
-    'AutoCodeToolStripMenuItem
+    'ProgramPreferencesToolStripMenuItem
     '
-    Me.AutoCodeToolStripMenuItem.Name = "AutoCodeToolStripMenuItem"
-    Me.AutoCodeToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.AutoCodeToolStripMenuItem.Text = "Auto &Code"
+    Me.ProgramPreferencesToolStripMenuItem.Name = "ProgramPreferencesToolStripMenuItem"
+    Me.ProgramPreferencesToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
+    Me.ProgramPreferencesToolStripMenuItem.Text = "Program &Preferences..."
     '
-    'ToolStripSeparator6
+    'ToolStripSeparator13
     '
-    Me.ToolStripSeparator6.Name = "ToolStripSeparator6"
-    Me.ToolStripSeparator6.Size = New System.Drawing.Size(284, 6)
+    Me.ToolStripSeparator13.Name = "ToolStripSeparator13"
+    Me.ToolStripSeparator13.Size = New System.Drawing.Size(284, 6)
     '
-    'ApplyTextFiltersToAllMnuItem
+    'CopyToolStripMenuItem
     '
-    Me.ApplyTextFiltersToAllMnuItem.Name = "ApplyTextFiltersToAllMnuItem"
-    Me.ApplyTextFiltersToAllMnuItem.Size = New System.Drawing.Size(287, 22)
-    Me.ApplyTextFiltersToAllMnuItem.Text = "Apply Filters To All"
-    Me.ApplyTextFiltersToAllMnuItem.ToolTipText = "Apply the text filters to all texts"
+    Me.CopyToolStripMenuItem.Name = "CopyToolStripMenuItem"
+    Me.CopyToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
+    Me.CopyToolStripMenuItem.Text = "Copy &Image"
+    Me.CopyToolStripMenuItem.ToolTipText = "Apply the text filters to all texts"
     '
     'FindToolStripMenuItem
     '
     Me.FindToolStripMenuItem.Name = "FindToolStripMenuItem"
     Me.FindToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.F), System.Windows.Forms.Keys)
     Me.FindToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.FindToolStripMenuItem.Text = "Find Text..."
+    Me.FindToolStripMenuItem.Text = "&Find..."
     '
-    'FindNextToolStripMenuItem
+    'NextSearchResultToolStripMenuItem
     '
-    Me.FindNextToolStripMenuItem.Name = "FindNextToolStripMenuItem"
-    Me.FindNextToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
-    Me.FindNextToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.FindNextToolStripMenuItem.Text = "Find Next"
+    Me.NextSearchResultToolStripMenuItem.Name = "NextSearchResultToolStripMenuItem"
+    Me.NextSearchResultToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
+    Me.NextSearchResultToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
+    Me.NextSearchResultToolStripMenuItem.Text = "Next Search Result"
     '
-    'FindPreviousToolStripMenuItem
+    'PreviousSearchResultToolStripMenuItem
     '
-    Me.FindPreviousToolStripMenuItem.Name = "FindPreviousToolStripMenuItem"
-    Me.FindPreviousToolStripMenuItem.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
-    Me.FindPreviousToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
-    Me.FindPreviousToolStripMenuItem.Text = "Find Previous"
+    Me.PreviousSearchResultToolStripMenuItem.Name = "PreviousSearchResultToolStripMenuItem"
+    Me.PreviousSearchResultToolStripMenuItem.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) Or System.Windows.Forms.Keys.I), System.Windows.Forms.Keys)
+    Me.PreviousSearchResultToolStripMenuItem.Size = New System.Drawing.Size(287, 22)
+    Me.PreviousSearchResultToolStripMenuItem.Text = "Previous Search Result"
     '
-    'InstancesToolStripMenuItem
+    'ViewMenu
     '
-    Me.InstancesToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DuplicateInstanceToolStripMenuItem, Me.CreateFilterToolStripMenuItem, Me.CurrentQuestionOptionsMnuItem, Me.CurrentRecordOptionsMnuItem})
-    Me.InstancesToolStripMenuItem.Name = "InstancesToolStripMenuItem"
-    Me.InstancesToolStripMenuItem.Size = New System.Drawing.Size(44, 20)
-    Me.InstancesToolStripMenuItem.Text = "Instances"
+    Me.ViewMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FullScreenToolStripMenuItem, Me.DesignerModeToolStripMenuItem, Me.ViewInstrumentedCodeToolStripMenuItem, Me.ViewCodeWithDebugSupportToolStripMenuItem})
+    Me.ViewMenu.Name = "ViewMenu"
+    Me.ViewMenu.Size = New System.Drawing.Size(44, 20)
+    Me.ViewMenu.Text = "&View"
     '
-    'DuplicateInstanceToolStripMenuItem
+    'FullScreenToolStripMenuItem
     '
-    Me.DuplicateInstanceToolStripMenuItem.Name = "DuplicateInstanceToolStripMenuItem"
-    Me.DuplicateInstanceToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
-    Me.DuplicateInstanceToolStripMenuItem.Text = "Duplicate Instance"
-    Me.DuplicateInstanceToolStripMenuItem.ToolTipText = "Duplicate the current instance"
+    Me.FullScreenToolStripMenuItem.Name = "FullScreenToolStripMenuItem"
+    Me.FullScreenToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
+    Me.FullScreenToolStripMenuItem.Text = "&Full Screen"
+    Me.FullScreenToolStripMenuItem.ToolTipText = "Show the current view on the full screen"
     '
-    'CreateFilterToolStripMenuItem
+    'DesignerModeToolStripMenuItem
     '
-    Me.CreateFilterToolStripMenuItem.Name = "CreateFilterToolStripMenuItem"
-    Me.CreateFilterToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
-    Me.CreateFilterToolStripMenuItem.Text = "Create Filter"
+    Me.DesignerModeToolStripMenuItem.Name = "DesignerModeToolStripMenuItem"
+    Me.DesignerModeToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
+    Me.DesignerModeToolStripMenuItem.Text = "&Designer Mode"
     '
-    'CurrentQuestionOptionsMnuItem
+    'ViewInstrumentedCodeToolStripMenuItem
     '
-    Me.CurrentQuestionOptionsMnuItem.Name = "CurrentQuestionOptionsMnuItem"
-    Me.CurrentQuestionOptionsMnuItem.Size = New System.Drawing.Size(250, 22)
-    Me.CurrentQuestionOptionsMnuItem.Text = "Current Question Options"
+    Me.ViewInstrumentedCodeToolStripMenuItem.Name = "ViewInstrumentedCodeToolStripMenuItem"
+    Me.ViewInstrumentedCodeToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
+    Me.ViewInstrumentedCodeToolStripMenuItem.Text = "View &Instrumented Code"
     '
-    'CurrentRecordOptionsMnuItem
+    'ViewCodeWithDebugSupportToolStripMenuItem
     '
-    Me.CurrentRecordOptionsMnuItem.Name = "CurrentRecordOptionsMnuItem"
-    Me.CurrentRecordOptionsMnuItem.Size = New System.Drawing.Size(250, 22)
-    Me.CurrentRecordOptionsMnuItem.Text = "Current Record Options"
+    Me.ViewCodeWithDebugSupportToolStripMenuItem.Name = "ViewCodeWithDebugSupportToolStripMenuItem"
+    Me.ViewCodeWithDebugSupportToolStripMenuItem.Size = New System.Drawing.Size(250, 22)
+    Me.ViewCodeWithDebugSupportToolStripMenuItem.Text = "View Code with &Debug Support"
     '
-    'OptionsToolStripMenuItem1
+    'PlugInMenu
     '
-    Me.OptionsToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UserProfileToolStripMenuItem, Me.UserParametersToolStripMenuItem, Me.ToolStripSeparator27})
-    Me.OptionsToolStripMenuItem1.Name = "OptionsToolStripMenuItem1"
-    Me.OptionsToolStripMenuItem1.Size = New System.Drawing.Size(58, 20)
-    Me.OptionsToolStripMenuItem1.Text = "Options"
+    Me.PlugInMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddToolStripMenuItem, Me.ManageToolStripMenuItem, Me.ToolStripSeparator4})
+    Me.PlugInMenu.Name = "PlugInMenu"
+    Me.PlugInMenu.Size = New System.Drawing.Size(58, 20)
+    Me.PlugInMenu.Text = "&PlugIn"
     '
-    'UserProfileToolStripMenuItem
+    'AddToolStripMenuItem
     '
-    Me.UserProfileToolStripMenuItem.Name = "UserProfileToolStripMenuItem"
-    Me.UserProfileToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
-    Me.UserProfileToolStripMenuItem.Text = "User Profile"
+    Me.AddToolStripMenuItem.Name = "AddToolStripMenuItem"
+    Me.AddToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
+    Me.AddToolStripMenuItem.Text = "&Add..."
     '
-    'UserParametersToolStripMenuItem
+    'ManageToolStripMenuItem
     '
-    Me.UserParametersToolStripMenuItem.Name = "UserParametersToolStripMenuItem"
-    Me.UserParametersToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
-    Me.UserParametersToolStripMenuItem.Text = "User Parameters"
+    Me.ManageToolStripMenuItem.Name = "ManageToolStripMenuItem"
+    Me.ManageToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
+    Me.ManageToolStripMenuItem.Text = "&Manage..."
     '
-    'ToolStripSeparator27
+    'ToolStripSeparator4
     '
-    Me.ToolStripSeparator27.Name = "ToolStripSeparator27"
-    Me.ToolStripSeparator27.Size = New System.Drawing.Size(123, 6)
+    Me.ToolStripSeparator4.Name = "ToolStripSeparator4"
+    Me.ToolStripSeparator4.Size = New System.Drawing.Size(123, 6)
     '
-    'ToolsToolStripMenuItem
+    'RunToolStripMenuItem
     '
-    Me.ToolsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CheckSpellingMnuItem, Me.NewRecordToolStripMenuItem, Me.CloneRecordToolStripMenuItem, Me.ToolStripSeparator19, Me.NextToolStripMenuItem1, Me.PrevousToolStripMenuItem1, Me.LastToolStripMenuItem1, Me.FirstToolStripMenuItem1, Me.ToolStripSeparator26, Me.BeginTextDataToolStripMenuItem1, Me.EndOfTextDataMnuItem1, Me.DeleteRecordBookmarksToolStripMenuItem, Me.DeleteRecordToolStripMenuItem1, Me.OpenInNotepadMnuItem})
-    Me.ToolsToolStripMenuItem.Name = "ToolsToolStripMenuItem"
-    Me.ToolsToolStripMenuItem.Size = New System.Drawing.Size(40, 20)
-    Me.ToolsToolStripMenuItem.Text = "Tools"
+    Me.RunToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.IdentifyT, Me.CompileToolStripMenuItem, Me.CompileWithViewPortSupportToolStripMenuItem, Me.ToolStripSeparator11, Me.LoadRam, Me.LoadEEPROM, Me.runRam, Me.runEEPROM, Me.ToolStripSeparator14, Me.ConnectToolStripMenuItem, Me.DisconnectM, Me.SetCOMPortToolStripMenuItem, Me.UploadDataToolStripMenuItem, Me.DownloadDataToolStripMenuItem})
+    Me.RunToolStripMenuItem.Name = "RunToolStripMenuItem"
+    Me.RunToolStripMenuItem.Size = New System.Drawing.Size(40, 20)
+    Me.RunToolStripMenuItem.Text = "&Run"
     '
-    'CheckSpellingMnuItem
+    'IdentifyT
     '
-    Me.CheckSpellingMnuItem.Name = "CheckSpellingMnuItem"
-    Me.CheckSpellingMnuItem.ShortcutKeys = System.Windows.Forms.Keys.F7
-    Me.CheckSpellingMnuItem.Size = New System.Drawing.Size(288, 22)
-    Me.CheckSpellingMnuItem.Text = "Check Spelling"
-    Me.CheckSpellingMnuItem.ToolTipText = "Check the spelling of the current text"
+    Me.IdentifyT.Name = "IdentifyT"
+    Me.IdentifyT.ShortcutKeys = System.Windows.Forms.Keys.F7
+    Me.IdentifyT.Size = New System.Drawing.Size(288, 22)
+    Me.IdentifyT.Text = "&Identify Hardware"
+    Me.IdentifyT.ToolTipText = "Find the connected chip and port"
     '
-    'NewRecordToolStripMenuItem
+    'CompileToolStripMenuItem
     '
-    Me.NewRecordToolStripMenuItem.Name = "NewRecordToolStripMenuItem"
-    Me.NewRecordToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F8
-    Me.NewRecordToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
-    Me.NewRecordToolStripMenuItem.Text = "New Record"
+    Me.CompileToolStripMenuItem.Name = "CompileToolStripMenuItem"
+    Me.CompileToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F8
+    Me.CompileToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.CompileToolStripMenuItem.Text = "&Compile"
     '
-    'CloneRecordToolStripMenuItem
+    'CompileWithViewPortSupportToolStripMenuItem
     '
-    Me.CloneRecordToolStripMenuItem.Name = "CloneRecordToolStripMenuItem"
-    Me.CloneRecordToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F8), System.Windows.Forms.Keys)
-    Me.CloneRecordToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
-    Me.CloneRecordToolStripMenuItem.Text = "Clone Current Record"
+    Me.CompileWithViewPortSupportToolStripMenuItem.Name = "CompileWithViewPortSupportToolStripMenuItem"
+    Me.CompileWithViewPortSupportToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F8), System.Windows.Forms.Keys)
+    Me.CompileWithViewPortSupportToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.CompileWithViewPortSupportToolStripMenuItem.Text = "Compile with &ViewPort Support"
     '
-    'ToolStripSeparator19
+    'ToolStripSeparator11
     '
-    Me.ToolStripSeparator19.Name = "ToolStripSeparator19"
-    Me.ToolStripSeparator19.Size = New System.Drawing.Size(285, 6)
+    Me.ToolStripSeparator11.Name = "ToolStripSeparator11"
+    Me.ToolStripSeparator11.Size = New System.Drawing.Size(285, 6)
     '
-    'NextToolStripMenuItem1
+    'LoadRam
     '
-    Me.NextToolStripMenuItem1.Name = "NextToolStripMenuItem1"
-    Me.NextToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F4
-    Me.NextToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.NextToolStripMenuItem1.Text = "Next"
+    Me.LoadRam.Name = "LoadRam"
+    Me.LoadRam.ShortcutKeys = System.Windows.Forms.Keys.F4
+    Me.LoadRam.Size = New System.Drawing.Size(288, 22)
+    Me.LoadRam.Text = "Load &RAM"
     '
-    'PrevousToolStripMenuItem1
+    'LoadEEPROM
     '
-    Me.PrevousToolStripMenuItem1.Name = "PrevousToolStripMenuItem1"
-    Me.PrevousToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F3
-    Me.PrevousToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.PrevousToolStripMenuItem1.Text = "Previous"
+    Me.LoadEEPROM.Name = "LoadEEPROM"
+    Me.LoadEEPROM.ShortcutKeys = System.Windows.Forms.Keys.F3
+    Me.LoadEEPROM.Size = New System.Drawing.Size(288, 22)
+    Me.LoadEEPROM.Text = "Load &EEPROM"
     '
-    'LastToolStripMenuItem1
+    'runRam
     '
-    Me.LastToolStripMenuItem1.Name = "LastToolStripMenuItem1"
-    Me.LastToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F4), System.Windows.Forms.Keys)
-    Me.LastToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.LastToolStripMenuItem1.Text = "Last"
+    Me.runRam.Name = "runRam"
+    Me.runRam.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F4), System.Windows.Forms.Keys)
+    Me.runRam.Size = New System.Drawing.Size(288, 22)
+    Me.runRam.Text = "Run R&AM"
     '
-    'FirstToolStripMenuItem1
+    'runEEPROM
     '
-    Me.FirstToolStripMenuItem1.Name = "FirstToolStripMenuItem1"
-    Me.FirstToolStripMenuItem1.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F3), System.Windows.Forms.Keys)
-    Me.FirstToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.FirstToolStripMenuItem1.Text = "First"
+    Me.runEEPROM.Name = "runEEPROM"
+    Me.runEEPROM.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F3), System.Windows.Forms.Keys)
+    Me.runEEPROM.Size = New System.Drawing.Size(288, 22)
+    Me.runEEPROM.Text = "Run EE&PROM"
     '
-    'ToolStripSeparator26
+    'ToolStripSeparator14
     '
-    Me.ToolStripSeparator26.Name = "ToolStripSeparator26"
-    Me.ToolStripSeparator26.Size = New System.Drawing.Size(285, 6)
+    Me.ToolStripSeparator14.Name = "ToolStripSeparator14"
+    Me.ToolStripSeparator14.Size = New System.Drawing.Size(285, 6)
     '
-    'BeginTextDataToolStripMenuItem1
+    'ConnectToolStripMenuItem
     '
-    Me.BeginTextDataToolStripMenuItem1.Name = "BeginTextDataToolStripMenuItem1"
-    Me.BeginTextDataToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F9
-    Me.BeginTextDataToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.BeginTextDataToolStripMenuItem1.Text = "Begin Text Data"
+    Me.ConnectToolStripMenuItem.Name = "ConnectToolStripMenuItem"
+    Me.ConnectToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F9
+    Me.ConnectToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.ConnectToolStripMenuItem.Text = "C&onnect"
     '
-    'EndOfTextDataMnuItem1
+    'DisconnectM
     '
-    Me.EndOfTextDataMnuItem1.Name = "EndOfTextDataMnuItem1"
-    Me.EndOfTextDataMnuItem1.ShortcutKeys = System.Windows.Forms.Keys.F6
-    Me.EndOfTextDataMnuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.EndOfTextDataMnuItem1.Text = "End of Text Data"
+    Me.DisconnectM.Name = "DisconnectM"
+    Me.DisconnectM.ShortcutKeys = System.Windows.Forms.Keys.F6
+    Me.DisconnectM.Size = New System.Drawing.Size(288, 22)
+    Me.DisconnectM.Text = "&Disconnect"
     '
-    'DeleteRecordBookmarksToolStripMenuItem
+    'SetCOMPortToolStripMenuItem
     '
-    Me.DeleteRecordBookmarksToolStripMenuItem.Name = "DeleteRecordBookmarksToolStripMenuItem"
-    Me.DeleteRecordBookmarksToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
-    Me.DeleteRecordBookmarksToolStripMenuItem.Text = "Delete Current Record Bookmark"
+    Me.SetCOMPortToolStripMenuItem.Name = "SetCOMPortToolStripMenuItem"
+    Me.SetCOMPortToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.SetCOMPortToolStripMenuItem.Text = "Set &COM Port..."
     '
-    'DeleteRecordToolStripMenuItem1
+    'UploadDataToolStripMenuItem
     '
-    Me.DeleteRecordToolStripMenuItem1.Name = "DeleteRecordToolStripMenuItem1"
-    Me.DeleteRecordToolStripMenuItem1.Size = New System.Drawing.Size(288, 22)
-    Me.DeleteRecordToolStripMenuItem1.Text = "Delete Current Record"
-    Me.DeleteRecordToolStripMenuItem1.TextImageRelation = System.Windows.Forms.TextImageRelation.TextBeforeImage
-    Me.DeleteRecordToolStripMenuItem1.ToolTipText = "Delete current record"
+    Me.UploadDataToolStripMenuItem.Name = "UploadDataToolStripMenuItem"
+    Me.UploadDataToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.UploadDataToolStripMenuItem.Text = "&Upload Data..."
+    Me.UploadDataToolStripMenuItem.TextImageRelation = System.Windows.Forms.TextImageRelation.TextBeforeImage
+    Me.UploadDataToolStripMenuItem.ToolTipText = "Upload a file to the device"
     '
-    'OpenInNotepadMnuItem
+    'DownloadDataToolStripMenuItem
     '
-    Me.OpenInNotepadMnuItem.Name = "OpenInNotepadMnuItem"
-    Me.OpenInNotepadMnuItem.Size = New System.Drawing.Size(288, 22)
-    Me.OpenInNotepadMnuItem.Text = "Open Current Text in Notepad"
+    Me.DownloadDataToolStripMenuItem.Name = "DownloadDataToolStripMenuItem"
+    Me.DownloadDataToolStripMenuItem.Size = New System.Drawing.Size(288, 22)
+    Me.DownloadDataToolStripMenuItem.Text = "Do&wnload Data..."
     '
-    'PreviewToolStripMenuItem
+    'DebugMnu
     '
-    Me.PreviewToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PreviewTextMnuItem, Me.ToolStripSeparator36, Me.PreviewTextNearCursorToolStripMenuItem, Me.ToolStripSeparator37, Me.PreviewTextToShowOpposingSid, Me.ToolStripSeparator39, Me.TransferCodesToolStripMenuItem1, Me.AlphabetizerTaggerToolStripMenuItem, Me.DeepCopyToFormsToolStripMenuItem})
-    Me.PreviewToolStripMenuItem.Name = "PreviewToolStripMenuItem"
-    Me.PreviewToolStripMenuItem.Size = New System.Drawing.Size(54, 20)
-    Me.PreviewToolStripMenuItem.Text = "Preview"
+    Me.DebugMnu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StartDebugM, Me.ToolStripSeparator2, Me.PauseM, Me.ToolStripSeparator3, Me.StopM, Me.ToolStripSeparator10, Me.StepIntoM, Me.StepOverM, Me.StepOutM})
+    Me.DebugMnu.Name = "DebugMnu"
+    Me.DebugMnu.Size = New System.Drawing.Size(54, 20)
+    Me.DebugMnu.Text = "&Debug"
     '
-    'PreviewTextMnuItem
+    'StartDebugM
     '
-    Me.PreviewTextMnuItem.Image = CType(resources.GetObject("PreviewTextMnuItem.Image"), System.Drawing.Image)
-    Me.PreviewTextMnuItem.Name = "PreviewTextMnuItem"
-    Me.PreviewTextMnuItem.ShortcutKeys = System.Windows.Forms.Keys.F5
-    Me.PreviewTextMnuItem.Size = New System.Drawing.Size(179, 22)
-    Me.PreviewTextMnuItem.Text = "Preview Text..."
+    Me.StartDebugM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.StartDebugM.Name = "StartDebugM"
+    Me.StartDebugM.ShortcutKeys = System.Windows.Forms.Keys.F5
+    Me.StartDebugM.Size = New System.Drawing.Size(179, 22)
+    Me.StartDebugM.Text = "&Start Debugging"
     '
-    'ToolStripSeparator36
+    'ToolStripSeparator2
     '
-    Me.ToolStripSeparator36.Name = "ToolStripSeparator36"
-    Me.ToolStripSeparator36.Size = New System.Drawing.Size(176, 6)
+    Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
+    Me.ToolStripSeparator2.Size = New System.Drawing.Size(176, 6)
     '
-    'PreviewTextNearCursorToolStripMenuItem
+    'PauseM
     '
-    Me.PreviewTextNearCursorToolStripMenuItem.Image = CType(resources.GetObject("PreviewTextNearCursorToolStripMenuItem.Image"), System.Drawing.Image)
-    Me.PreviewTextNearCursorToolStripMenuItem.Name = "PreviewTextNearCursorToolStripMenuItem"
-    Me.PreviewTextNearCursorToolStripMenuItem.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F5), System.Windows.Forms.Keys)
-    Me.PreviewTextNearCursorToolStripMenuItem.Size = New System.Drawing.Size(179, 22)
-    Me.PreviewTextNearCursorToolStripMenuItem.Text = "Preview Text Near Cursor"
+    Me.PauseM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.PauseM.Name = "PauseM"
+    Me.PauseM.ShortcutKeys = CType((System.Windows.Forms.Keys.Shift Or System.Windows.Forms.Keys.F5), System.Windows.Forms.Keys)
+    Me.PauseM.Size = New System.Drawing.Size(179, 22)
+    Me.PauseM.Text = "&Pause"
     '
-    'ToolStripSeparator37
+    'ToolStripSeparator3
     '
-    Me.ToolStripSeparator37.Name = "ToolStripSeparator37"
-    Me.ToolStripSeparator37.Size = New System.Drawing.Size(176, 6)
+    Me.ToolStripSeparator3.Name = "ToolStripSeparator3"
+    Me.ToolStripSeparator3.Size = New System.Drawing.Size(176, 6)
     '
-    'PreviewTextToShowOpposingSid
+    'StopM
     '
-    Me.PreviewTextToShowOpposingSid.Image = CType(resources.GetObject("PreviewTextToShowOpposingSid.Image"), System.Drawing.Image)
-    Me.PreviewTextToShowOpposingSid.Name = "PreviewTextToShowOpposingSid"
-    Me.PreviewTextToShowOpposingSid.ShortcutKeys = CType((System.Windows.Forms.Keys.Alt Or System.Windows.Forms.Keys.F5), System.Windows.Forms.Keys)
-    Me.PreviewTextToShowOpposingSid.Size = New System.Drawing.Size(179, 22)
-    Me.PreviewTextToShowOpposingSid.Text = "Current Answer vs Baseline"
+    Me.StopM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.StopM.Name = "StopM"
+    Me.StopM.ShortcutKeys = CType((System.Windows.Forms.Keys.Alt Or System.Windows.Forms.Keys.F5), System.Windows.Forms.Keys)
+    Me.StopM.Size = New System.Drawing.Size(179, 22)
+    Me.StopM.Text = "S&top"
     '
-    'ToolStripSeparator39
+    'ToolStripSeparator10
     '
-    Me.ToolStripSeparator39.Name = "ToolStripSeparator39"
-    Me.ToolStripSeparator39.Size = New System.Drawing.Size(176, 6)
+    Me.ToolStripSeparator10.Name = "ToolStripSeparator10"
+    Me.ToolStripSeparator10.Size = New System.Drawing.Size(176, 6)
     '
-    'TransferCodesToolStripMenuItem1
+    'StepIntoM
     '
-    Me.TransferCodesToolStripMenuItem1.Image = CType(resources.GetObject("TransferCodesToolStripMenuItem1.Image"), System.Drawing.Image)
-    Me.TransferCodesToolStripMenuItem1.Name = "TransferCodesToolStripMenuItem1"
-    Me.TransferCodesToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F10
-    Me.TransferCodesToolStripMenuItem1.Size = New System.Drawing.Size(179, 22)
-    Me.TransferCodesToolStripMenuItem1.Text = "Transfer Codes"
+    Me.StepIntoM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.StepIntoM.Name = "StepIntoM"
+    Me.StepIntoM.ShortcutKeys = System.Windows.Forms.Keys.F10
+    Me.StepIntoM.Size = New System.Drawing.Size(179, 22)
+    Me.StepIntoM.Text = "Step &Into"
     '
-    'AlphabetizerTaggerToolStripMenuItem
+    'StepOverM
     '
-    Me.AlphabetizerTaggerToolStripMenuItem.Image = CType(resources.GetObject("AlphabetizerTaggerToolStripMenuItem.Image"), System.Drawing.Image)
-    Me.AlphabetizerTaggerToolStripMenuItem.Name = "AlphabetizerTaggerToolStripMenuItem"
-    Me.AlphabetizerTaggerToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F11
-    Me.AlphabetizerTaggerToolStripMenuItem.Size = New System.Drawing.Size(179, 22)
-    Me.AlphabetizerTaggerToolStripMenuItem.Text = "Alphabetizer Tagger"
+    Me.StepOverM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.StepOverM.Name = "StepOverM"
+    Me.StepOverM.ShortcutKeys = System.Windows.Forms.Keys.F11
+    Me.StepOverM.Size = New System.Drawing.Size(179, 22)
+    Me.StepOverM.Text = "Step &Over"
     '
-    'DeepCopyToFormsToolStripMenuItem
+    'StepOutM
     '
-    Me.DeepCopyToFormsToolStripMenuItem.Image = CType(resources.GetObject("DeepCopyToFormsToolStripMenuItem.Image"), System.Drawing.Image)
-    Me.DeepCopyToFormsToolStripMenuItem.Name = "DeepCopyToFormsToolStripMenuItem"
-    Me.DeepCopyToFormsToolStripMenuItem.ShortcutKeys = System.Windows.Forms.Keys.F12
-    Me.DeepCopyToFormsToolStripMenuItem.Size = New System.Drawing.Size(179, 22)
-    Me.DeepCopyToFormsToolStripMenuItem.Text = "DeepCopyToForms"
+    Me.StepOutM.Image = New System.Drawing.Bitmap(16, 16)
+    Me.StepOutM.Name = "StepOutM"
+    Me.StepOutM.ShortcutKeys = System.Windows.Forms.Keys.F12
+    Me.StepOutM.Size = New System.Drawing.Size(179, 22)
+    Me.StepOutM.Text = "Step O&ut"
+    '
+    'HelpMenu
+    '
+    Me.HelpMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HelpToolStripMenuItem1, Me.CheckForUpdatesToolStripMenuItem, Me.RegisterProductToolStripMenuItem, Me.ResourcesToolStripMenuItem, Me.ToolStripSeparator1, Me.AboutToolStripMenuItem})
+    Me.HelpMenu.Name = "HelpMenu"
+    Me.HelpMenu.Size = New System.Drawing.Size(44, 20)
+    Me.HelpMenu.Text = "&Help"
     '
     'HelpToolStripMenuItem1
     '
-    Me.HelpToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HelpTopicsMnuItem1, Me.WhatsThisToolStripMenuItem, Me.ContentsMnuItem2, Me.ToolTipsMnuItem, Me.ToolStripSeparator23, Me.AboutToolStripMenuItem1})
     Me.HelpToolStripMenuItem1.Name = "HelpToolStripMenuItem1"
-    Me.HelpToolStripMenuItem1.Size = New System.Drawing.Size(44, 20)
-    Me.HelpToolStripMenuItem1.Text = "Help"
+    Me.HelpToolStripMenuItem1.ShortcutKeys = System.Windows.Forms.Keys.F1
+    Me.HelpToolStripMenuItem1.Size = New System.Drawing.Size(171, 22)
+    Me.HelpToolStripMenuItem1.Text = "&Help"
+    Me.HelpToolStripMenuItem1.ToolTipText = "Show the help"
     '
-    'HelpTopicsMnuItem1
+    'CheckForUpdatesToolStripMenuItem
     '
-    Me.HelpTopicsMnuItem1.Name = "HelpTopicsMnuItem1"
-    Me.HelpTopicsMnuItem1.ShortcutKeys = System.Windows.Forms.Keys.F1
-    Me.HelpTopicsMnuItem1.Size = New System.Drawing.Size(171, 22)
-    Me.HelpTopicsMnuItem1.Text = "Help Topics"
-    Me.HelpTopicsMnuItem1.ToolTipText = "Show the help topics"
+    Me.CheckForUpdatesToolStripMenuItem.Name = "CheckForUpdatesToolStripMenuItem"
+    Me.CheckForUpdatesToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+    Me.CheckForUpdatesToolStripMenuItem.Text = "Check for &Updates"
     '
-    'WhatsThisToolStripMenuItem
+    'RegisterProductToolStripMenuItem
     '
-    Me.WhatsThisToolStripMenuItem.Name = "WhatsThisToolStripMenuItem"
-    Me.WhatsThisToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
-    Me.WhatsThisToolStripMenuItem.Text = "What's This"
+    Me.RegisterProductToolStripMenuItem.Name = "RegisterProductToolStripMenuItem"
+    Me.RegisterProductToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+    Me.RegisterProductToolStripMenuItem.Text = "&Register Product..."
+    Me.RegisterProductToolStripMenuItem.ToolTipText = "Register this copy"
     '
-    'ContentsMnuItem2
+    'ResourcesToolStripMenuItem
     '
-    Me.ContentsMnuItem2.Name = "ContentsMnuItem2"
-    Me.ContentsMnuItem2.Size = New System.Drawing.Size(171, 22)
-    Me.ContentsMnuItem2.Text = "Contents"
-    Me.ContentsMnuItem2.ToolTipText = "Show the help contents"
+    Me.ResourcesToolStripMenuItem.Name = "ResourcesToolStripMenuItem"
+    Me.ResourcesToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+    Me.ResourcesToolStripMenuItem.Text = "R&esources"
     '
-    'ToolTipsMnuItem
+    'ToolStripSeparator1
     '
-    Me.ToolTipsMnuItem.Name = "ToolTipsMnuItem"
-    Me.ToolTipsMnuItem.Size = New System.Drawing.Size(171, 22)
-    Me.ToolTipsMnuItem.Text = "Tooltips Enabled"
-    Me.ToolTipsMnuItem.ToolTipText = "Turn tooltips on or off"
+    Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+    Me.ToolStripSeparator1.Size = New System.Drawing.Size(168, 6)
     '
-    'ToolStripSeparator23
+    'AboutToolStripMenuItem
     '
-    Me.ToolStripSeparator23.Name = "ToolStripSeparator23"
-    Me.ToolStripSeparator23.Size = New System.Drawing.Size(168, 6)
-    '
-    'AboutToolStripMenuItem1
-    '
-    Me.AboutToolStripMenuItem1.Name = "AboutToolStripMenuItem1"
-    Me.AboutToolStripMenuItem1.Size = New System.Drawing.Size(171, 22)
-    Me.AboutToolStripMenuItem1.Text = "About ..."
-    Me.AboutToolStripMenuItem1.ToolTipText = "Show information about the program"
+    Me.AboutToolStripMenuItem.Name = "AboutToolStripMenuItem"
+    Me.AboutToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+    Me.AboutToolStripMenuItem.Text = "&About..."
+    Me.AboutToolStripMenuItem.ToolTipText = "Show information about the program"
     '
     'm1
     '
@@ -1403,39 +1407,38 @@ Partial Class m1
     Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
     Me.ClientSize = New System.Drawing.Size(808, 672)
     Me.Controls.Add(Me.ToolStripContainer1)
-    Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
     Me.Margin = New System.Windows.Forms.Padding(4)
     Me.MinimumSize = New System.Drawing.Size(400, 300)
     Me.Name = "m1"
     Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
     Me.Text = "RoboPlantino"
-    Me.tlpCurrentSelection.ResumeLayout(False)
-    Me.tlpCurrentSelection.PerformLayout()
-    Me.tlpIQselection.ResumeLayout(False)
-    Me.tlpIQselection.PerformLayout()
-    Me.tlpEQcurrent.ResumeLayout(False)
-    Me.tlpEQcurrent.PerformLayout()
-    Me.tlpEXImp.ResumeLayout(False)
-    Me.tlpEXImp.PerformLayout()
-    Me.TableLayoutPanel1.ResumeLayout(False)
-    Me.TableLayoutPanel1.PerformLayout()
     Me.TableLayoutPanel2.ResumeLayout(False)
     Me.TableLayoutPanel2.PerformLayout()
     Me.TableLayoutPanel3.ResumeLayout(False)
     Me.TableLayoutPanel3.PerformLayout()
-    Me.SplitContainer1.Panel2.ResumeLayout(False)
-    Me.SplitContainer1.Panel2.PerformLayout()
-    Me.SplitContainer1.ResumeLayout(False)
-    Me.Panel1.ResumeLayout(False)
-    Me.Panel1.PerformLayout()
-    Me.tlpMsgFilter.ResumeLayout(False)
-    Me.tlpMsgFilter.PerformLayout()
-    Me.tlpRecordNavigation.ResumeLayout(False)
-    Me.tlpRecordNavigation.PerformLayout()
-    Me.tlpInterviewWindow.ResumeLayout(False)
-    Me.tlpInterviewWindow.PerformLayout()
-    Me.StatusStrip1.ResumeLayout(False)
-    Me.StatusStrip1.PerformLayout()
+    Me.TableLayoutPanel6.ResumeLayout(False)
+    Me.TableLayoutPanel6.PerformLayout()
+    Me.TableLayoutPanel7.ResumeLayout(False)
+    Me.TableLayoutPanel7.PerformLayout()
+    Me.TableLayoutPanel1.ResumeLayout(False)
+    Me.TableLayoutPanel1.PerformLayout()
+    Me.TableLayoutPanel4.ResumeLayout(False)
+    Me.TableLayoutPanel4.PerformLayout()
+    Me.TableLayoutPanel10.ResumeLayout(False)
+    Me.TableLayoutPanel10.PerformLayout()
+    Me.SplitContainer2.Panel2.ResumeLayout(False)
+    Me.SplitContainer2.Panel2.PerformLayout()
+    Me.SplitContainer2.ResumeLayout(False)
+    Me.Panel3.ResumeLayout(False)
+    Me.Panel3.PerformLayout()
+    Me.TableLayoutPanel5.ResumeLayout(False)
+    Me.TableLayoutPanel5.PerformLayout()
+    Me.TableLayoutPanel8.ResumeLayout(False)
+    Me.TableLayoutPanel8.PerformLayout()
+    Me.TableLayoutPanel9.ResumeLayout(False)
+    Me.TableLayoutPanel9.PerformLayout()
+    Me.strip.ResumeLayout(False)
+    Me.strip.PerformLayout()
     Me.ToolStripContainer1.BottomToolStripPanel.ResumeLayout(False)
     Me.ToolStripContainer1.BottomToolStripPanel.PerformLayout()
     Me.ToolStripContainer1.ContentPanel.ResumeLayout(False)
@@ -1443,11 +1446,25 @@ Partial Class m1
     Me.ToolStripContainer1.TopToolStripPanel.PerformLayout()
     Me.ToolStripContainer1.ResumeLayout(False)
     Me.ToolStripContainer1.PerformLayout()
-    Me.SplitContainer2.Panel2.ResumeLayout(False)
-    Me.SplitContainer2.ResumeLayout(False)
+    Me.SplitContainer1.Panel2.ResumeLayout(False)
+    Me.SplitContainer1.ResumeLayout(False)
     Me.MenuStrip1.ResumeLayout(False)
     Me.MenuStrip1.PerformLayout()
     Me.ResumeLayout(False)
+    ' The form's handlers in m1.3.vb carry no Handles clause; they are hooked here. The tab
+    ' switch (selected) is hooked by runonce once startup is over.
+    AddHandler Me.Load, AddressOf m1_Load
+    AddHandler Me.FormClosing, AddressOf m1_FormClosing
+    AddHandler Me.Activated, AddressOf m1_Activated
+    AddHandler Me.Deactivate, AddressOf m1_Deactivate
+    AddHandler Me.DragEnter, AddressOf m1_DragEnter
+    AddHandler Me.DragDrop, AddressOf m1_DragDrop
+    AddHandler Me.ResizeEnd, AddressOf setmanresiz
+    AddHandler Me.UpdateFrame.Tick, AddressOf RefreshT_Tick
+    AddHandler Me.RecentFiles.DropDownOpening, AddressOf recordrecent
+    AddHandler Me.ExitToolStripMenuItem.Click, AddressOf closeclicked
+    AddHandler Me.CstatusL.Click, AddressOf connectioninfoclicked
+    AddHandler Me.AaToolStripMenuItem.Click, AddressOf noop
 
     End Sub
 End Class

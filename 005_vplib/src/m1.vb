@@ -170,6 +170,53 @@ Partial Public Class m1
     Friend WithEvents OpenTemplateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
     ''' <summary>
+    ''' The names the code uses for controls declared above: mainTabs, tabcontrol1, TabControl2 and
+    ''' gtabs are all vpTabs (page 0 holds the allW of the IDE tab), statusbar is the strip's first
+    ''' label, pluginsMenuItem the PlugIn menu, recentmenu the Recent Files menu, mLicInfo1 the
+    ''' licence item of the Help menu and RefreshT the UpdateFrame timer.
+    ''' </summary>
+    Friend ReadOnly Property mainTabs As activetabs
+        Get
+            Return CType(vpTabs, activetabs)
+        End Get
+    End Property
+    Friend ReadOnly Property tabcontrol1 As System.Windows.Forms.TabControl
+        Get
+            Return vpTabs
+        End Get
+    End Property
+    Friend ReadOnly Property TabControl2 As System.Windows.Forms.TabControl
+        Get
+            Return vpTabs
+        End Get
+    End Property
+    Friend ReadOnly Property statusbar As System.Windows.Forms.ToolStripStatusLabel
+        Get
+            Return ToolStripStatusLabel3
+        End Get
+    End Property
+    Friend ReadOnly Property pluginsMenuItem As System.Windows.Forms.ToolStripMenuItem
+        Get
+            Return PlugInMenu
+        End Get
+    End Property
+    Friend ReadOnly Property recentmenu As System.Windows.Forms.ToolStripMenuItem
+        Get
+            Return RecentFiles
+        End Get
+    End Property
+    Friend ReadOnly Property mLicInfo1 As System.Windows.Forms.ToolStripMenuItem
+        Get
+            Return RegisterProductToolStripMenuItem
+        End Get
+    End Property
+    Friend ReadOnly Property RefreshT As System.Windows.Forms.Timer
+        Get
+            Return UpdateFrame
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Builds the main window. InitializeComponent has to come first because the menu fields used
     ''' below are Nothing until it has run, and touching them earlier throws NullReferenceException.
     ''' </summary>
@@ -210,4 +257,13 @@ Partial Public Class m1
         MyBase.Dispose(disposing)
     End Sub
 
+End Class
+
+''' <summary>
+''' The main window's tab control. Active is True while its window is the active one (set by the
+''' Activated and Deactivate handlers of m1 and propscope).
+''' </summary>
+Public Class activetabs
+    Inherits System.Windows.Forms.TabControl
+    Public Active As Boolean
 End Class

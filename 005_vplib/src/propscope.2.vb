@@ -10,9 +10,9 @@ Partial Public Class propscope
         Text = t
     End Sub
     ''' <summary>
-    ''' Also runs on form closing and drag-enter. cfg needs at least 0x90 bytes.
+    ''' Shows the card's EEPROM, name and calibration words. cfg needs at least 0x90 bytes.
     ''' </summary>
-    Private Sub test(ByVal b As Object, ByVal c As EventArgs) Handles Me.FormClosing, Me.DragEnter, ExternalCardInfoToolStripMenuItem.Click
+    Private Sub test(ByVal b As Object, ByVal c As EventArgs) Handles ExternalCardInfoToolStripMenuItem.Click
         Using ir = New psInfo
             Dim i As Integer = cfg.Length
             Dim s As String = String.Empty
@@ -346,7 +346,7 @@ Partial Public Class propscope
     ''' Codes 3 and 4 set the x centre and y width. The window tx +/- ty/2 must fit in -1.5..1.5 or
     ''' in 0..4.7.
     ''' </summary>
-    Public Overloads Function setv(ByVal varp As Integer, ByVal v As Double) As Boolean
+    Public Overloads Function setv(ByVal varp As Integer, ByVal v As Double) As Boolean Implements mform.setv
         Try
 
             If varp = 3 Or varp = 4 Then
@@ -431,7 +431,7 @@ Partial Public Class propscope
                 Return loadfw()
         End Select
     End Function
-    Private Sub propscope_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DragDrop, MyBase.Load
+    Private Sub propscope_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             mf = Me
             md = mf
@@ -469,7 +469,7 @@ Partial Public Class propscope
             extd.errmsg(ex, "Prop Scope Load 2", String.Empty)
             Exit Sub
         End Try
-        tabchng(Nothing, Nothing)
+        Tabchange(Nothing, Nothing)
         ' The thread is a background thread, so it does not keep the process alive. Its lower
         ' priority leaves the UI first call on the CPU.
         redrawThread = New System.Threading.Thread(AddressOf PicRedraw)
@@ -491,7 +491,7 @@ Partial Public Class propscope
             End If
             findViews()
             If app_tabs.SelectedIndex = 0 Then
-                tabchng(Nothing, Nothing)
+                Tabchange(Nothing, Nothing)
             Else
                 switchto(0)
             End If

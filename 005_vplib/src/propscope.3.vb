@@ -72,7 +72,7 @@ Partial Public Class propscope
                                 ' restarts so the next check starts from zero.
                                 d.com._port.baudrate = 500000 : d.com._port.discardinbuffer()
                                 d.com.overrun = 0
-                                Invoke(New Globals.doUIThread(AddressOf Tabchange), New Object() {0})
+                                Invoke(New MethodInvoker(Sub() Tabchange(Nothing, Nothing)))
                             End If
                         End If
                     End If
@@ -246,7 +246,7 @@ Partial Public Class propscope
         tabs.TabPages(tabs.SelectedIndex).BorderStyle = BorderStyle.None
     End Sub
 
-    Private Sub propscope_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop, MyBase.Load
+    Private Sub propscope_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         'file is dropped in the scope window - ask to register the use of a new control
         Dim NewFile As String() = DirectCast(e.Data.GetData(DataFormats.FileDrop), String())
         For Each file As String In NewFile
