@@ -444,13 +444,15 @@ Public Class baseGraphV
         xstep = mid - c.cntmid * xo
     End Sub
 
-    ''' <summary>Static drawing: the plot area with its grid, then the traces.</summary>
+    ''' <summary>Static drawing: the plot area with its grid, the traces, then the children (cursors, texts).</summary>
     Public Overrides Sub _Paint(ByVal tgfx As Graphics)
         tgfx.FillRectangle(Brushes.White, scrR)
-        If mygraph Is Nothing Then Return
-        calcscales()
-        _doGrid(tgfx)
-        drawGraph(tgfx)
+        If mygraph IsNot Nothing Then
+            calcscales()
+            _doGrid(tgfx)
+            drawGraph(tgfx)
+        End If
+        paintChildren(tgfx)
     End Sub
 
     ''' <summary>Draws the grid: the divisions of the plot area, time below.</summary>

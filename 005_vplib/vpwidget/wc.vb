@@ -651,34 +651,43 @@ Public MustInherit Class wc
 #End Region
 
 #Region "paint"
-    ''' <summary>Static layer: background image, the widget (_Paint), then the children.</summary>
+    ''' <summary>Static layer: the background image, then the widget (_Paint, which paints the children).</summary>
     Public Overridable Sub _Paintimg(ByVal tgfx As Graphics)
         If bgnd IsNot Nothing Then tgfx.DrawImage(bgnd, scrR)
         _Paint(tgfx)
+    End Sub
+
+    ''' <summary>Dynamic layer: the widget (_PaintF, which paints the children's).</summary>
+    Public Overridable Sub _PaintImgF(ByVal tgfx As Graphics)
+        _PaintF(tgfx)
+    End Sub
+
+    ''' <summary>
+    ''' Static drawing: the part image of the current value (an image widget shows part 0), then the
+    ''' children's static layers. Containers that show only some children (tabs) override it.
+    ''' </summary>
+    Public Overridable Sub _Paint(ByVal tgfx As Graphics)
+        If parts IsNot Nothing AndAlso parts.Length > 0 Then
+            Dim im As Image = parts(Math.Max(0, Math.Min(value, parts.Length - 1)))
+            If im IsNot Nothing Then tgfx.DrawImage(im, scrR)
+        End If
+        paintChildren(tgfx)
+    End Sub
+
+    ''' <summary>The static layers of the children.</summary>
+    Protected Sub paintChildren(ByVal tgfx As Graphics)
         If gChild Is Nothing Then Return
         For Each w As wc In gChild
             w._Paintimg(tgfx)
         Next
     End Sub
 
-    ''' <summary>Dynamic layer: the widget (_PaintF), then the children.</summary>
-    Public Overridable Sub _PaintImgF(ByVal tgfx As Graphics)
-        _PaintF(tgfx)
+    ''' <summary>Dynamic drawing (values): the children's dynamic layers; widget types draw their values.</summary>
+    Public Overridable Sub _PaintF(ByVal tgfx As Graphics)
         If gChild Is Nothing Then Return
         For Each w As wc In gChild
             w._PaintImgF(tgfx)
         Next
-    End Sub
-
-    ''' <summary>Static drawing: the part image of the current value (an image widget shows part 0).</summary>
-    Public Overridable Sub _Paint(ByVal tgfx As Graphics)
-        If parts Is Nothing OrElse parts.Length = 0 Then Return
-        Dim im As Image = parts(Math.Max(0, Math.Min(value, parts.Length - 1)))
-        If im IsNot Nothing Then tgfx.DrawImage(im, scrR)
-    End Sub
-
-    ''' <summary>Dynamic drawing (values); widget types override it.</summary>
-    Public Overridable Sub _PaintF(ByVal tgfx As Graphics)
     End Sub
 
     ''' <summary>Edit-mode decoration of a selected widget: its outline, point handles and size handle.</summary>
