@@ -321,8 +321,9 @@ Public Class TextArea
     End Sub
 End Class
 
-''' <summary>The gutter left of the text: bookmarks, breakpoints and the current-line arrow. A
-''' left click on a line raises the document's BreakpointToggled for that line.</summary>
+''' <summary>The gutter left of the text: bookmarks, breakpoints, the current-line arrow and a
+''' band for block markers. A left click on a line raises the document's BreakpointToggled for
+''' that line.</summary>
 Friend Class IconBar
     Inherits Control
 
@@ -341,6 +342,18 @@ Friend Class IconBar
         If d Is Nothing Then Return
         Dim fh As Integer = _area.TextView.FontHeight
         Dim size As Integer = Math.Min(Width - 4, fh - 2)
+        ' A band at the right edge in each block marker's colour, for boxes that draw no back colour.
+        For Each m As TextMarker In d.MarkerStrategy.Markers
+            If m.TextMarkerType <> TextMarkerType.SolidBlock Then Continue For
+            For l As Integer = d.OffsetToPosition(m.Offset).Y To d.OffsetToPosition(m.Offset + m.Length).Y
+                Dim y As Integer? = _area.LineTop(l)
+                If y.HasValue Then
+                    Using b As New SolidBrush(m.Color)
+                        e.Graphics.FillRectangle(b, Width - 4, y.Value, 4, fh)
+                    End Using
+                End If
+            Next
+        Next
         For Each b As Bookmark In d.BookmarkManager.Marks
             Dim y As Integer? = _area.LineTop(b.LineNumber)
             If y.HasValue Then e.Graphics.FillRectangle(Brushes.SteelBlue, 2, y.Value + 1, Width - 4, fh - 2)
