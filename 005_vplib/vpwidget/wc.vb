@@ -412,16 +412,17 @@ Public MustInherit Class wc
     End Sub
 
     ''' <summary>
-    ''' The widget's XML text (for an error report); start is where the text is looked at, len
-    ''' returns the length of the widget's own start tag, to highlight.
+    ''' The widget's own element as XML text, without its children, for an error report that puts
+    ''' it at position start; len returns its length, the part to highlight.
     ''' </summary>
     Public Function getxml(ByVal start As Integer, ByRef len As Integer) As String
         Dim doc As New xmldocument2
         Dim el As xmlelement2 = toXML(doc)
+        While el.HasChildNodes
+            el.RemoveChild(el.FirstChild)
+        End While
         Dim s As String = el.OuterXml
-        Dim tagEnd As Integer = s.IndexOf(">"c)
-        len = If(tagEnd < 0, s.Length, tagEnd + 1)
-        If start > 0 AndAlso start < s.Length Then Return s.Substring(start)
+        len = s.Length
         Return s
     End Function
 
@@ -449,16 +450,20 @@ Public MustInherit Class wc
 #Region "cfg"
     ''' <summary>
     ''' Writes the widget's settings into the device cfg under name and returns the property types
-    ''' the settings dialog shows (widgets add theirs); the root call (name "") does every widget.
+    ''' the settings dialog shows (widgets add theirs); the root call (name "") does every named widget.
     ''' </summary>
     Public Overridable Function _tocfg(ByVal name As String) As String
-        If gChild IsNot Nothing Then
-            For Each w As wc In gChild
-                w._tocfg(w.name)
-            Next
-        End If
+        tocfgChildren()
         Return String.Empty
     End Function
+
+    ''' <summary>Every named widget below this one writes its settings under its name.</summary>
+    Protected Sub tocfgChildren()
+        If gChild Is Nothing Then Return
+        For Each w As wc In gChild
+            If w.name > String.Empty Then w._tocfg(w.name) Else w.tocfgChildren()
+        Next
+    End Sub
 
     ''' <summary>Applies the widget's cfg entry: labels, min and max.</summary>
     Public Overridable Sub _frcfg(ByVal s As Dictionary(Of String, String))

@@ -60,6 +60,8 @@ Public Class NonFlickerPanel
         Anchor = replaced.Anchor
         BackColor = replaced.BackColor
         BorderStyle = replaced.BorderStyle
+        AutoScroll = replaced.AutoScroll
+        TabIndex = replaced.TabIndex
         Visible = replaced.Visible
         Dim cs(replaced.Controls.Count - 1) As Control
         replaced.Controls.CopyTo(cs, 0)
