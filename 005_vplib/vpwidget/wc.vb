@@ -592,7 +592,7 @@ Public MustInherit Class wc
 
     ''' <summary>
     ''' Hit-test of the edit handles only: a reference point (mdPoint - i), the bottom right corner
-    ''' (mdSize) or the border (mdMove); Nothing elsewhere.
+    ''' (mdSize) or the border (mdMove), the root having only its points; Nothing elsewhere.
     ''' </summary>
     Public Overridable Function _doMoveCtrl(ByVal p As Point) As moveres
         If scrP IsNot Nothing Then
@@ -604,7 +604,7 @@ Public MustInherit Class wc
         End If
         Dim outer As Rectangle = scrR
         outer.Inflate(handle, handle)
-        If Not outer.Contains(p) Then Return Nothing
+        If parent Is Nothing OrElse Not outer.Contains(p) Then Return Nothing
         If Math.Abs(p.X - scrR.Right) <= handle * 2 AndAlso Math.Abs(p.Y - scrR.Bottom) <= handle * 2 Then
             Return New moveres(Cursors.SizeNWSE, Me, mdSize)
         End If
