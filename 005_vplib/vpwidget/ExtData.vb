@@ -35,7 +35,7 @@ Public MustInherit Class ExtData
 
 #Region "State"
     Public allgraphs As New List(Of graphV)
-    Public allmem(65535) As Byte
+    Public allmem(32767) As Byte
     Public altchop As Boolean
     Public appdir As String = ""
     Public autobot As portd
@@ -201,27 +201,6 @@ Public MustInherit Class ExtData
     ''' <summary>The number at the start of an SI text ("4.7k" gives 4.7), invariant culture.</summary>
     Protected Function pval(ByVal s As String) As Double
         Return globals.val(s)
-    End Function
-
-    ''' <summary>Index of the view tab (on the main form) whose text or tag is name, -1 if none.</summary>
-    Protected Overridable Function findtab(ByVal name As String) As Integer
-        Dim f As Control = TryCast(mainform, Control)
-        If f Is Nothing OrElse name Is Nothing Then Return -1
-        Dim todo As New Queue(Of Control)
-        todo.Enqueue(f)
-        While todo.Count > 0
-            Dim c As Control = todo.Dequeue
-            Dim tc As TabControl = TryCast(c, TabControl)
-            If tc IsNot Nothing Then
-                For i As Integer = 0 To tc.TabPages.Count - 1
-                    If tc.TabPages(i).Text = name OrElse CStr(tc.TabPages(i).Tag) = name Then Return i
-                Next
-            End If
-            For Each cc As Control In c.Controls
-                todo.Enqueue(cc)
-            Next
-        End While
-        Return -1
     End Function
 
     ''' <summary>
@@ -391,9 +370,12 @@ Public MustInherit Class ExtData
         Function dothis(ByVal x As Integer, Optional ByVal y As Object = Nothing) As Integer
     End Interface
 
-    ''' <summary>Activation notices sent to the doers (sendactivate).</summary>
+    ''' <summary>
+    ''' Activation notices sent to the doers (sendactivate), numbered apart from the commands
+    ''' doers take (0 stop, 1 pause, 2 reset, 3 new cfg, up to 24 for the editor).
+    ''' </summary>
     Public Enum does
-        activate = 1
+        activate = 100
         actv
         deactive
         activatevp
