@@ -609,7 +609,7 @@ Public Class cfgC
     ''' </summary>
     Public Function getcfgtext(ByVal d As compilerC, ByVal tab As String, ByVal w As wc, ByVal fmt As String) As String
         If w IsNot Nothing AndAlso (globals.extd Is Nothing OrElse Not globals.extd.ignorecfg) Then w._tocfg("")
-        If tab > "" Then Item("v.begin#") = tab
+        If tab > "" Then Item("v.begin#") = tab.ToLower
         If fmt Is Nothing OrElse fmt.IndexOf("{"c) < 0 Then fmt = "'{0}:{1}{2}"
         Dim sb As New StringBuilder
         Dim add = Sub(n As String, v As String) sb.AppendFormat(CultureInfo.InvariantCulture, fmt, n, v, vbCrLF)
@@ -674,13 +674,15 @@ Public Class cfgC
     End Function
 
     ''' <summary>
-    ''' Reads cfg lines (the text form above) into this cfg for device d. Channel definitions
-    ''' replace d's channels; boffset defaults to the channel's position.
+    ''' Reads cfg lines (the text form above) into this cfg for device d: the entries named
+    ''' replace those of the same name, and channel definitions replace d's channels (boffset
+    ''' defaults to the channel's position).
     ''' </summary>
     Public Sub process(ByVal d As compilerC, ByVal lines As String())
         If lines Is Nothing Then Return
         cfgstr = lines
         Dim newch As List(Of extch) = Nothing
+        Dim seen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
         For Each raw As String In lines
             If raw Is Nothing Then Continue For
             Dim line As String = raw.Trim.TrimStart("'"c).Trim
@@ -702,8 +704,8 @@ Public Class cfgC
                     x.parse(value)
                     newch.Add(x)
                 Case Else
-                    sync(name)
-                    views.Remove(name)
+                    ' Items of a name read before are replaced, so reading a cfg again gives it once.
+                    If seen.Add(name) Then remove(name)
                     Dim l As List(Of String) = get_list(name)
                     l.Add(value)
                     put(name, l)

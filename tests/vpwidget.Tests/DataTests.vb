@@ -58,6 +58,8 @@ Public Class DataTests
         Dim text = d.cfg.getcfgtext(d, "", Nothing, "{0}:{1}{2}")
         Dim d2 = newdev()
         d2.cfg.process(d2, split(text, vbCrLF))
+        ' Read twice, the cfg holds each item once.
+        d2.cfg.process(d2, split(text, vbCrLF))
         Assert.Equal("scope", d2.cfg.title)
         Assert.Equal(8, d2.cfg.varlen)
         Assert.Equal({"x", "plain"}, d2.dat.ch.Select(Function(c) c.name).ToArray)
