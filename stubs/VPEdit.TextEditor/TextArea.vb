@@ -124,11 +124,10 @@ Public Class TextArea
         Dim top As Integer = If(keepTop AndAlso shown.Length > 0, FirstVisibleLine, 0)
         syncing = True
         Try
-            Text = Doc.TextContent
+            Rtf = BuildRtf(Doc.TextContent)
             shown = Text
             shownLines = LineSegment.Split(shown)
             painted.Clear()
-            Restyle(0, shown.Length)
             DrawMarkers()
             Caret.Offset = Math.Min(caretOffset, Doc.TextLength)
             ScrollToLine(top, -2)
@@ -178,6 +177,47 @@ Public Class TextArea
         End Try
         _mother.Gutter.Invalidate()
     End Sub
+
+    ''' <summary>The text as RTF in the box's font, coloured by the highlighting: one load for the
+    ''' whole text is much faster than colouring it piece by piece.</summary>
+    Private Function BuildRtf(ByVal text As String) As String
+        Dim spans As New List(Of KeyValuePair(Of Point, Color))
+        Dim h As DefaultHighlightingStrategy = TryCast(Doc.HighlightingStrategy, DefaultHighlightingStrategy)
+        If h IsNot Nothing Then spans = h.GetSpans(text)
+        Dim colors As New List(Of Color)
+        Dim body As New System.Text.StringBuilder
+        Dim si As Integer = 0, spanEnd As Integer = -1
+        For i As Integer = 0 To text.Length - 1
+            If i = spanEnd Then body.Append("}") : spanEnd = -1
+            If spanEnd < 0 AndAlso si < spans.Count AndAlso spans(si).Key.X = i Then
+                If Not colors.Contains(spans(si).Value) Then colors.Add(spans(si).Value)
+                body.Append("{\cf").Append(colors.IndexOf(spans(si).Value) + 1).Append(" ")
+                spanEnd = i + spans(si).Key.Y
+                si += 1
+            End If
+            Dim c As Char = text(i)
+            Select Case c
+                Case "\"c, "{"c, "}"c
+                    body.Append("\"c).Append(c)
+                Case ChrW(13)
+                    If i + 1 >= text.Length OrElse text(i + 1) <> ChrW(10) Then body.Append("\par" & vbLf)
+                Case ChrW(10)
+                    body.Append("\par" & vbLf)
+                Case ChrW(9)
+                    body.Append("\tab ")
+                Case Else
+                    Dim n As Integer = AscW(c)
+                    If n > 127 Then body.Append("\u").Append(If(n > 32767, n - 65536, n)).Append("?") Else body.Append(c)
+            End Select
+        Next
+        If spanEnd >= 0 Then body.Append("}")
+        Dim head As New System.Text.StringBuilder("{\rtf1\ansi\deff0{\fonttbl{\f0\fmodern " & Font.Name & ";}}{\colortbl ;")
+        For Each c As Color In colors
+            head.AppendFormat("\red{0}\green{1}\blue{2};", c.R, c.G, c.B)
+        Next
+        head.Append("}\f0\fs").Append(CInt(Font.SizeInPoints * 2)).Append(" ")
+        Return head.Append(body).Append("}").ToString
+    End Function
 
     ''' <summary>Draws the box range [a, b) plain, then in its highlighting colours.</summary>
     Private Sub Restyle(ByVal a As Integer, ByVal b As Integer)
