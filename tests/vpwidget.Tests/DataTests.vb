@@ -107,4 +107,22 @@ Public Class DataTests
         Assert.Equal({"a", "b"}, split("a,b", ","))
         Assert.Equal(9, inrange(12, 0, 9))
     End Sub
+    <Fact>
+    Public Sub TriggerSettingsAndLogicBits()
+        Dim t As New trigC With {.source = 1, .compare = 1}
+        t.value = 120
+        t.mode = 1
+        Dim t2 As New trigC With {.cfgstr = t.cfgstr}
+        Assert.True(t2.isactive)
+        Assert.Equal(120, t2.v1)
+        Assert.Equal(2, t2.mask)
+        ' A bit cycles: watched for 1, for 0, then not watched.
+        Dim l As New trigC
+        l.doLSAClick(3)
+        Assert.Equal({8, 8}, {l.mask, l.v1})
+        l.doLSAClick(3)
+        Assert.Equal({8, 0}, {l.mask, l.v1})
+        l.doLSAClick(3)
+        Assert.False(l.isactive)
+    End Sub
 End Class
