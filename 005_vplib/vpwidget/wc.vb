@@ -42,6 +42,8 @@ Public MustInherit Class wc
     Public relP As PointF() = New PointF() {}
     Public npts As Integer
     Public ptsStr As String = String.Empty
+    ''' <summary>The point text relP was last taken from (recalc reads ptsStr again only when it differs).</summary>
+    Private ptsRead As String = String.Empty
     Public scrR As Rectangle
     Public scrP As Point() = New Point() {}
     Public scrScale As New PointF(1, 1)
@@ -241,11 +243,21 @@ Public MustInherit Class wc
             relP(i) = New PointF((scrP(i).X - scrR.X) / sx, (scrP(i).Y - scrR.Y) / sy)
         Next
         ptsStr = pts2str(relP)
+        ptsRead = ptsStr
     End Sub
 
-    ''' <summary>Takes the point and label texts again and lays the widget out anew.</summary>
+    ''' <summary>
+    ''' Takes the point text again when it was changed (else the text follows points changed in
+    ''' place), the labels, and lays the widget out anew.
+    ''' </summary>
     Public Sub recalc()
-        relP = str2pts(ptsStr)
+        If ptsStr <> ptsRead Then
+            relP = str2pts(ptsStr)
+            ptsRead = ptsStr
+        Else
+            ptsStr = pts2str(relP)
+            ptsRead = ptsStr
+        End If
         npts = relP.Length
         parselabel(0)
         _ToScreen(lastclip, True)
@@ -325,6 +337,7 @@ Public MustInherit Class wc
         name = el.GetAttribute("name")
         relR = New Rectangle(vali(el.GetAttribute("left")), vali(el.GetAttribute("top")), vali(el.GetAttribute("width")), vali(el.GetAttribute("height")))
         ptsStr = el.GetAttribute("pts")
+        ptsRead = ptsStr
         relP = str2pts(ptsStr)
         npts = relP.Length
         labelstr = el.GetAttribute("labels")
