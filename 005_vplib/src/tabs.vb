@@ -52,7 +52,7 @@ Public Class tabdata
         End Get
         Set(ByVal value As Boolean)
             _unchanged = value
-            mEditor.MenuItem1.Enabled = Not value
+            mEditor.SaveToolStripMenuItem.Enabled = Not value
             ' A tab page may not exist yet, so only the flag and menu are updated then. Example:
             ' nick "main.c" with value False gives the caption "main.c*".
             If Me.mtab IsNot Nothing Then mtab.Text = nick & If(value, String.Empty, "*")
