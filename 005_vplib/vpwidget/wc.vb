@@ -82,6 +82,7 @@ Public MustInherit Class wc
     Public setFunc As doSet
     Public minV As Single = 0
     Public maxV As Single = 100
+    ''' <summary>Child elements a widget keeps as templates (written back instead of its children).</summary>
     Public templatexml As String
     Public cfg As String()
 
@@ -324,7 +325,8 @@ Public MustInherit Class wc
     ''' Builds the widget from its element with graph g (Nothing: the parent's graph; a graph view
     ''' without one takes the main graph or a new one): the common attributes, then the widget's own (_fromXML),
     ''' then, when kids is set, a child widget for each child element (a graph element "pg" becomes
-    ''' the graph of the siblings after it and of its own children).
+    ''' the graph of the siblings after it and of its own children); a widget that kept its child
+    ''' elements as templatexml (the channel editor) builds its children itself.
     ''' </summary>
     Public Sub fromXML(ByVal el As xmlelement2, ByVal g As graphV, ByVal plot As Object, ByVal kids As Boolean)
         If g IsNot Nothing Then mygraph = g
@@ -362,7 +364,7 @@ Public MustInherit Class wc
         br = New SolidBrush(colorP)
         parselabel(0)
         _fromXML(el)
-        If Not kids Then Return
+        If Not kids OrElse templatexml IsNot Nothing Then Return
         Dim cg As graphV = If(TypeOf Me Is graphV, DirectCast(Me, graphV), mygraph)
         For Each n As XmlNode In el.ChildNodes
             Dim x As xmlelement2 = TryCast(n, xmlelement2)
@@ -377,7 +379,7 @@ Public MustInherit Class wc
     Public Overridable Sub _fromXML(ByVal elem As xmlelement2)
     End Sub
 
-    ''' <summary>The widget and its children as an element of doc.</summary>
+    ''' <summary>The widget and its children (or its templatexml) as an element of doc.</summary>
     Public Function toXML(ByVal doc As xmldocument2) As xmlelement2
         Dim el As xmlelement2 = DirectCast(doc.CreateElement(type), xmlelement2)
         _toXML(el)
@@ -403,7 +405,9 @@ Public MustInherit Class wc
         For i As Integer = 0 To Math.Min(nParts, partsfn.Length) - 1
             value2XML(el, "part" & i, partsfn(i))
         Next
-        If gChild IsNot Nothing Then
+        If templatexml IsNot Nothing Then
+            el.InnerXml = templatexml
+        ElseIf gChild IsNot Nothing Then
             For Each w As wc In gChild
                 el.AppendChild(w.toXML(doc))
             Next
