@@ -40,8 +40,11 @@ Public MustInherit Class ExtData
     Public appdir As String = ""
     Public autobot As portd
     Public autoscaledelay As Integer
-    ''' <summary>Number bases offered by the channel editor (combo index -> base; -1 text, -2 float).</summary>
-    Public basecnv() As Integer = {10, 16, 2, -1, -2}
+    ''' <summary>
+    ''' Formats offered by the channel editor, in its list's order (index -> extch.base): decimal,
+    ''' hex, binary, text (-1), signed (-3), float (-2).
+    ''' </summary>
+    Public basecnv() As Integer = {10, 16, 2, -1, -3, -2}
     Public basetype As Type
     Public bigr As Boolean
     Public cfgcurrent() As String = {}

@@ -143,7 +143,7 @@ Public Class extch
     Public type As Integer = datac.DataType.inden
     Public addr As Integer
     Public arrayC As Integer = -1
-    ''' <summary>Number base for display and entry: 10, 16, 2; -1 text, -2 float.</summary>
+    ''' <summary>Format for display and entry: 10, 16, 2; -1 text, -2 float, -3 signed.</summary>
     Public base As Integer = 10
     Public bits As bitsC
     Public blength As Integer = 4
@@ -268,8 +268,8 @@ Public Class extch
     End Function
 
     ''' <summary>
-    ''' Raw v as text in the channel's base: "$1F" hex, "%101" binary, the character for text
-    ''' channels, else the value in user units. b appends the unit.
+    ''' Raw v as text in the channel's format: "$1F" hex, "%101" binary, the character for text
+    ''' channels, signed with its sign, else the value in user units. b appends the unit.
     ''' </summary>
     Public Function inbase(ByVal v As Double, ByVal b As Boolean) As String
         Dim s As String
@@ -277,6 +277,7 @@ Public Class extch
             Case 16 : s = "$" & Convert.ToString(CInt(v), 16).ToUpper
             Case 2 : s = "%" & Convert.ToString(CInt(v), 2)
             Case -1 : s = If(v > 0 AndAlso v < 65536, ChrW(CInt(v)).ToString, "")
+            Case -3 : s = div(v).ToString("+0.#####;-0.#####;0", CultureInfo.InvariantCulture)
             Case Else : s = div(v).ToString("G6", CultureInfo.InvariantCulture)
         End Select
         If b AndAlso unit > "" Then s &= " " & unit
