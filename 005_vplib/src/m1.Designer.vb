@@ -1407,6 +1407,7 @@ Partial Class m1
     Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
     Me.ClientSize = New System.Drawing.Size(808, 672)
     Me.Controls.Add(Me.ToolStripContainer1)
+    Me.MainMenuStrip = Me.MenuStrip1
     Me.Margin = New System.Windows.Forms.Padding(4)
     Me.MinimumSize = New System.Drawing.Size(400, 300)
     Me.Name = "m1"

@@ -20,13 +20,13 @@ Partial Public Class propscope
                 s &= String.Format("{0,3:x2} ", cfg(i))
                 If (i Mod 16 = 15) Then s &= vbCrLf
             Next
-            ir.txt1.Text = s
+            ir.eepromT.Text = s
             s = ""
             ' Only printable bytes, 32 and above, are kept from the name field.
             For i = &H80 To &H8F
                 If (cfg(i) > 31) Then s &= chr(cfg(i))
             Next
-            ir.txt2.Text = s
+            ir.cardt.Text = s
             For i = 0 To &H7F
                 s &= String.Format("{0,3:x2} ", cfg(i))
                 If (i Mod 16 = 15) Then s &= vbCrLf
@@ -37,7 +37,7 @@ Partial Public Class propscope
                 Dim v As Integer = BitConverter.ToInt32(cfg, i)
                 s &= String.Format("{0,10} {1}", v, vbCrLf)
             Next
-            ir.txt3.Text = s
+            ir.calit.Text = s
             ir.ShowDialog(Me)
         End Using
     End Sub
