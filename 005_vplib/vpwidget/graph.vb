@@ -227,11 +227,12 @@ Public Class graphV
     End Sub
 
     ''' <summary>
-    ''' Recomputes the graph: the time base, each channel's samples (the latest ones from the device
+    ''' Recomputes the graph: the trigger's channel (by its source), the time base, each channel's samples (the latest ones from the device
     ''' sample ring, one per x) and its min, max and average over leftx..rightx; then the views.
     ''' </summary>
     Public Sub regraph()
         numch = ch.Count
+        If numch > 0 Then tr.ch = ch(Math.Min(Math.Max(tr.source, 0), numch - 1))
         If xl <= 0 Then xl = 500
         timeScreen = timeDiv * xdivs
         timePixel = timeScreen / xl
