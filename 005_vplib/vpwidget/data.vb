@@ -104,6 +104,8 @@ Public Class datac
         If Not create Then Return Nothing
         Dim c As New extch(myd)
         c.name = name
+        c.ecfgs = name
+        c.gcfgs = name
         c.type = DataType.calc
         c.boffset = ch.Count
         ch.Add(c)
@@ -289,6 +291,9 @@ Public Class extch
         Dim p() As String = s.Trim.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
         If p.Length = 0 Then Return
         name = p(0)
+        ' The editor and graph entries of a channel start out as its name.
+        ecfgs = name
+        gcfgs = name
         For i As Integer = 1 To p.Length - 1
             Dim kv() As String = p(i).Split(New Char() {"="c}, 2)
             If kv.Length = 1 Then
