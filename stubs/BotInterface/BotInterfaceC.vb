@@ -1,84 +1,119 @@
-' Stand-in for BotInterface.BotInterfaceC, the .NET link to a Thymio-II robot through Aseba and
-' Dashel (an outside library and a robot that cannot be had here). It is a simulated robot: it
-' answers on any "ser:name=<port>" target, takes an Aseba source whose blocks are closed, and
-' describes it; it does not run the program, so the values it reports stay 0.
-Imports System.Text.RegularExpressions
+' Stands in for BotInterface.BotInterfaceC (an outside .NET wrapper over the Aseba/Dashel libraries
+' that cannot be had here): the Thymio-II robot link vplib's asebaC drives. It is a plain stand-in
+' with the members asebaC calls. It opens the serial port a Dashel target names ("ser:name=...",
+' "ser:device=..."), asks the node for its description and reads variables with Aseba messages
+' (length, source, type, payload; little-endian words). It holds no Aseba compiler, so load
+' reports that it cannot turn the source into bytecode.
+Imports System.IO.Ports
+Imports System.Linq
+Imports System.Text
 
 Public Class BotInterfaceC
-    Private target As String
-    Private lastError As String = String.Empty
-    Private description As String = String.Empty
+    Private Const GET_DESCRIPTION As Integer = &HA000
+    Private Const GET_VARIABLES As Integer = &HA00B
+    Private Const DESCRIPTION As Integer = &H9000
+    Private Const VARIABLES As Integer = &H9005
 
-    ''' <summary>Connects to a Dashel target such as "ser:name=ttyACM0".</summary>
+    Private port As SerialPort
+    Private node As Integer
+    Private err As String = String.Empty
+
+    ''' <summary>The node found by connect: its name, protocol version and memory sizes.</summary>
+    Public desc As String = String.Empty
+
+    ''' <summary>Opens the Dashel target and waits for the node's description.</summary>
     Public Function connect(ByVal target As String) As Boolean
-        Dim m As Match = Regex.Match(If(target, String.Empty), "^ser:name=(.+)$")
-        If Not m.Success Then
-            lastError = "Cannot connect to target " & target
+        Try
+            Dim dev As String = Nothing
+            For Each kv As String In target.Substring(target.IndexOf(":"c) + 1).Split(";"c)
+                Dim p() As String = kv.Split("="c)
+                If p.Length <> 2 Then Continue For
+                If p(0) = "device" Then dev = p(1)
+                If p(0) = "name" Then
+                    For Each n As String In SerialPort.GetPortNames
+                        If n.IndexOf(p(1), StringComparison.OrdinalIgnoreCase) >= 0 Then dev = n
+                    Next
+                End If
+            Next
+            If Not target.StartsWith("ser:") OrElse dev Is Nothing Then
+                err = "No serial port matches " & target
+                Return False
+            End If
+            port = New SerialPort(dev, 115200) With {.ReadTimeout = 1000, .WriteTimeout = 1000}
+            port.Open()
+            send(GET_DESCRIPTION, 5)
+            Dim r() As Byte = receive(DESCRIPTION)
+            Dim l As Integer = r(0)
+            Dim name As String = Encoding.ASCII.GetString(r, 1, l)
+            desc = String.Format("node {0} ({1}), protocol {2}" & vbLf & "bytecode {3}, stack {4}, variables {5} words" & vbLf,
+                                 name, node, word(r, 1 + l), word(r, 3 + l), word(r, 5 + l), word(r, 7 + l))
+            Return True
+        Catch ex As Exception
+            err = "Can not connect to " & target & ": " & ex.Message
+            If port IsNot Nothing AndAlso port.IsOpen Then port.Close()
             Return False
-        End If
-        Me.target = m.Groups(1).Value
-        lastError = String.Empty
-        Return True
+        End Try
     End Function
 
-    ''' <summary>Loads an Aseba source. Each if, while, for and when needs its end; an error is
-    ''' given as "line L, column C : text", as the Aseba compiler gives it.</summary>
+    ''' <summary>Aseba source has to be compiled to bytecode before it can be sent; this stand-in has no compiler.</summary>
     Public Function load(ByVal file As String) As Boolean
-        If target Is Nothing Then
-            lastError = "Not connected"
-            Return False
-        End If
         If Not IO.File.Exists(file) Then
-            lastError = "Cannot open " & file
-            Return False
+            err = "Can not read " & file
+        Else
+            err = "No Aseba compiler in this stand-in: " & IO.Path.GetFileName(file) & " was not sent to the robot"
         End If
-        Dim lines As String() = IO.File.ReadAllLines(file)
-        Dim open As New Stack(Of Integer())
-        Dim vars As New List(Of String)
-        For i As Integer = 0 To lines.Length - 1
-            Dim code As String = lines(i).Split("#"c)(0)
-            For Each t As Match In Regex.Matches(code, "\b(if|while|for|when|end|var)\b\s*(\w*)")
-                Select Case t.Groups(1).Value
-                    Case "var"
-                        vars.Add(t.Groups(2).Value)
-                    Case "end"
-                        If open.Count = 0 Then
-                            lastError = String.Format("line {0}, column {1} : end without a block to close", i + 1, t.Index + 1)
-                            Return False
-                        End If
-                        open.Pop()
-                    Case Else
-                        open.Push(New Integer() {i + 1, t.Index + 1})
-                End Select
-            Next
-        Next
-        If open.Count > 0 Then
-            Dim p As Integer() = open.Peek()
-            lastError = String.Format("line {0}, column {1} : block is not closed by end", p(0), p(1))
-            Return False
-        End If
-        description = String.Format("Thymio-II on {0}" & vbLf & "program {1}: {2} lines" & vbLf & "variables: {3}" & vbLf,
-                                    target, IO.Path.GetFileName(file), lines.Length, String.Join(" ", vars))
-        lastError = String.Empty
-        Return True
+        Return False
     End Function
 
     Public Function geterr() As String
-        Return lastError
+        Return err
     End Function
 
-    ''' <summary>What was loaded, with LF line ends.</summary>
-    Public ReadOnly Property desc() As String
-        Get
-            Return description
-        End Get
-    End Property
-
-    ''' <summary>Reads count values of node from address start into vals: vals(0) the output
-    ''' code, vals(1) its argument, then the live values. The program does not run here, so all
-    ''' are 0.</summary>
-    Public Sub getv2(ByVal vals() As Integer, Optional ByVal node As Integer = 1, Optional ByVal start As Integer = 92, Optional ByVal count As Integer = 2)
-        If target Is Nothing Then Throw New InvalidOperationException("Not connected")
-        Array.Clear(vals, 0, vals.Length)
+    ''' <summary>
+    ''' Reads vals.Length variables of node nodeid from address start: the first head entries are
+    ''' the program's output code and argument, the rest its live values.
+    ''' </summary>
+    Public Sub getv2(ByVal vals() As Integer, Optional ByVal nodeid As Integer = 1, Optional ByVal start As Integer = 92, Optional ByVal head As Integer = 2)
+        send(GET_VARIABLES, nodeid, start, vals.Length)
+        Dim r() As Byte = receive(VARIABLES)
+        For i As Integer = 0 To Math.Min(vals.Length, (r.Length - 2) \ 2) - 1
+            vals(i) = BitConverter.ToInt16(r, 2 + i * 2)
+        Next
     End Sub
+
+    Private Sub send(ByVal type As Integer, ByVal ParamArray words() As Integer)
+        Dim m As New List(Of Byte)
+        For Each w As Integer In New Integer() {words.Length * 2, 0, type}.Concat(words)
+            m.Add(CByte(w And 255))
+            m.Add(CByte((w >> 8) And 255))
+        Next
+        port.Write(m.ToArray, 0, m.Count)
+    End Sub
+
+    ''' <summary>Reads messages until one of the given type comes and returns its payload.</summary>
+    Private Function receive(ByVal type As Integer) As Byte()
+        Dim until As Date = Now.AddSeconds(2)
+        Do
+            Dim h(5) As Byte
+            fill(h)
+            Dim p(word(h, 0) - 1) As Byte
+            fill(p)
+            If word(h, 4) = type Then
+                If type = DESCRIPTION Then node = word(h, 2)
+                Return p
+            End If
+        Loop While Now < until
+        Throw New TimeoutException("no answer from the robot")
+    End Function
+
+    Private Sub fill(ByVal b() As Byte)
+        Dim got As Integer
+        Do While got < b.Length
+            got += port.Read(b, got, b.Length - got)
+        Loop
+    End Sub
+
+    Private Shared Function word(ByVal b() As Byte, ByVal at As Integer) As Integer
+        Return b(at) Or (CInt(b(at + 1)) << 8)
+    End Function
 End Class
