@@ -634,7 +634,7 @@ Public Module Globals
             End If
             If gr IsNot Nothing Then
                 ' The timer is stopped before Dispose so no tick reaches a disposed control.
-                CType(gr, WidgetBgnd).timer1.Stop()
+                CType(gr, WidgetBgnd).tttimer.Stop()
                 gr.Dispose()
                 gr = Nothing
             End If
@@ -911,6 +911,15 @@ Public Module Globals
     End Function
     Public Sub getURL(ByVal p As String)
         extd.openDos(String.Format(extd.weburl, p))
+    End Sub
+    ''' <summary>
+    ''' F1 on the form opens the online help.
+    ''' </summary>
+    Public Sub SetupHelp(ByVal f As Form)
+        AddHandler f.HelpRequested, Sub(s, e)
+                                        getURL(String.Empty)
+                                        e.Handled = True
+                                    End Sub
     End Sub
     Private Function getEncoderInfo(ByVal b As String) As System.Drawing.Imaging.ImageCodecInfo
         Dim encoders() As System.Drawing.Imaging.ImageCodecInfo

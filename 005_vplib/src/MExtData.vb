@@ -453,8 +453,8 @@ Public Class MExtData
     Public Overrides Sub viewtext(ByVal s As String, ByVal t As String)
         Using vt As New viewText()
             vt.Text = t
-            vt.txt.Text = s
-            vt.txt.SelectionStart = s.Length
+            vt.TextBox1.Text = s
+            vt.TextBox1.SelectionStart = s.Length
             vt.ShowDialog(mf)
         End Using
     End Sub

@@ -80,3 +80,34 @@ Public Module Pages
     ''' </summary>
     Public Const htm_host As String = "buy"
 End Module
+
+''' <summary>
+''' The edition (extd.mode) that shows its registration in About.
+''' </summary>
+Public Enum EMode
+    Pro = 2
+End Enum
+
+''' <summary>
+''' Kinds of channel (extch.type) that a data file fills: device variables and scope frame data.
+''' </summary>
+Public Enum ChanType
+    inden = vpwidget.datac.DataType.inden
+    qs = vpwidget.datac.DataType.qs
+End Enum
+
+''' <summary>
+''' Titles of extd.msg boxes.
+''' </summary>
+Public NotInheritable Class msgIcon
+    Public Const [error] As String = "Error"
+End Class
+
+''' <summary>
+''' A message box over the main window.
+''' </summary>
+Public NotInheritable Class MessageBox2
+    Public Shared Sub Show(ByVal text As String)
+        MessageBox.Show(mf, text)
+    End Sub
+End Class

@@ -13,7 +13,7 @@ Public Class PropDial
         Me.Controls.Add(p)
         ' Fits the rows plus one, capped at 300. For example, 5 rows and font height 13 give 30 +
         ' 6 * 23 = 168.
-        Height = 30 + Math.Min(300, (p.DataGridView1.RowCount + 1) * (p.DataGridView1.Font.Height + 10))
+        Height = 30 + Math.Min(300, (p.dg.RowCount + 1) * (p.dg.Font.Height + 10))
         p.Dock = DockStyle.Fill
     End Sub
   

@@ -286,7 +286,7 @@ Public Class Widget_Library
     Private Sub newB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles newB.Click
         Using a As New newtab
             If a.ShowDialog(Me) <> DialogResult.OK Then Return
-            Dim n As String = pcmb(extd.visdir, String.Format(TAB, a.TextBox1.Text))
+            Dim n As String = pcmb(extd.visdir, String.Format(TAB, a.namet.Text))
             If gr Is Nothing Then
                 extd.msg("Cannot start a new screen", TAGNAME)
                 Return

@@ -27,6 +27,17 @@ Public Enum statt As Integer
     trig = 8
     label = 9
     label2 = 10
+    ' The status widget's names for the same positions.
+    XY_x = cursorx
+    XY_y = cursory
+    chStat1 = ch0
+    chStat2 = ch1
+    chstat = chsel
+    NameCh1 = ch0prop
+    NameCh2 = ch1prop
+    timeBase = rate
+    trigpos = trig
+    mmamode = label
 End Enum
 
 ''' <summary>

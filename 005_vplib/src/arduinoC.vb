@@ -307,9 +307,40 @@ Public Class arduinoC
                 Return String.Format(ag.co(1280445872), name, addr, size)
             End Function
         End Class
+
+        ''' <summary>
+        ''' With the symbol listing (lines of address, size, kind and name), the table is read
+        ''' anew; without it, the symbols read are written to the compiler's log.
+        ''' </summary>
+        Public Shared Sub fx(ByVal c As arduinoC, Optional ByVal lines As List(Of String) = Nothing)
+            If lines Is Nothing Then
+                For Each s As Sym In syms.Values
+                    c.lresult.logm(s.ToString)
+                Next
+                Return
+            End If
+            syms.Clear()
+            For Each l As String In lines
+                Dim f As String() = l.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                Dim a As Integer
+                If f.Length < 4 OrElse Not Integer.TryParse(f(0), Globalization.NumberStyles.HexNumber, Nothing, a) Then Continue For
+                syms(f(3)) = New Sym(f(0), CStr(Integer.Parse(f(1), Globalization.NumberStyles.HexNumber)), f(3), f(2))
+            Next
+        End Sub
     End Class
 
     Private NotInheritable Class BuildCmd : Inherits doscmd
+        ''' <summary>
+        ''' A compiler message "file:line: text": file, line and text become the compile error.
+        ''' </summary>
+        Private Sub fz(ByVal m As Match)
+            With d.lresult.Compile
+                .Filename = m.Groups(1).Value
+                .line = vali(m.Groups(2).Value)
+                .Error = m.Groups(3).Value
+            End With
+        End Sub
+
         Public Overrides Sub errout(ByVal s As String)
             Dim ret As LoadResult
             Dim m As Match
@@ -667,4 +698,10 @@ Public Class arrayupload
         Return True
     End Function
 
+End Class
+
+''' <summary>
+''' An item of the compile's parse list.
+''' </summary>
+Public Class compileParseItem
 End Class

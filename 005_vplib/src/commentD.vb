@@ -22,6 +22,14 @@ Public Class commentD
         Public r As Rectangle
         Public l As String
         Public c As Integer
+
+        ''' <summary>
+        ''' A link of text l drawn at x, y in a box w by h.
+        ''' </summary>
+        Public Sub New(ByVal x As Integer, ByVal y As Integer, ByVal w As Single, ByVal h As Single, ByVal l As String)
+            r = New Rectangle(x, y, CInt(w), CInt(h))
+            Me.l = l
+        End Sub
     End Class
     Private links As List(Of linkc) = New List(Of linkc)
     Public mys As String = String.Empty

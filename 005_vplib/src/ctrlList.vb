@@ -1,15 +1,16 @@
 ''' <summary>
-''' One control of an OpenCV layout entry, as getcfg reads it: kind (label, radio, slider,
-''' checkbox), name, values, position and an optional extra field.
+''' One control of an OpenCV layout entry ("type,name,default,index[,ext]"), as getcfg reads it and
+''' videoGUI builds it: its type (text, filepicker, slide, ...), caption, default value, the index
+''' of the parameter it sets, and the name of its text box.
 ''' </summary>
 Public Class ctrlList
-    Public kind, name, values, pos, extra As String
+    Public type, name, def, idx, ext As String
 
-    Public Sub New(ByVal kind As String, ByVal name As String, ByVal values As String, ByVal pos As String, ByVal extra As String)
-        Me.kind = kind
+    Public Sub New(ByVal type As String, ByVal name As String, ByVal def As String, ByVal idx As String, ByVal ext As String)
+        Me.type = type
         Me.name = name
-        Me.values = values
-        Me.pos = pos
-        Me.extra = extra
+        Me.def = def
+        Me.idx = idx
+        Me.ext = ext
     End Sub
 End Class

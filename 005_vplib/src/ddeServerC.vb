@@ -164,6 +164,13 @@ sk:
     Public Function connectprop(ByVal i As Object) As Boolean 'connect after start prog
         extd.connectProp(CBool(i))
     End Function
+    ''' <summary>
+    ''' The "load(file)" command: compiles the file, loads it into the device and connects.
+    ''' </summary>
+    Private Sub loadprop(ByVal x)
+        d.fn = CStr(x)
+        linkG.loadprop()
+    End Sub
 
     Protected Overrides Function OnExecute(ByVal conversation As DdeConversation, ByVal command As String) As ExecuteResult
 

@@ -37,7 +37,7 @@ Public Class fileio
                 startupopt.endsec = Date.Now.AddSeconds(vali(tmp.Substring(2)))
             ElseIf tmp.EndsWith(".vpnxt") Then
                 Try
-                    addNewComp(tmp)
+                    Plugins.addNewComp(tmp)
                 Catch ex As Exception
                 End Try
 

@@ -420,8 +420,8 @@ Public Class spectrumV
             Try
                 ' Any failure in this block drops the rest of the frame, including the readout.
                 ps = 1024 / mygraph.getSamples(mygraph.selch.ext, dby, 1023)
-                af.ce(dby, 1024, 1)
-                af.cd(dby, 512, smoothopt)
+                Fourier.realft(dby, 1024, 1)
+                Fourier.db(dby, 512, smoothopt)
 
                 Dim state As Brush
 

@@ -445,6 +445,16 @@ Public Class boxV
     Dim nxc As Integer
     Dim nyc As Integer
     Dim gp, gp2 As Drawing2D.GraphicsPath
+    Dim reqs As String = String.Empty
+    ''' <summary>
+    ''' The widget the box belongs to ("req" in its XML; empty for none): the box is drawn only
+    ''' while extd.reqwidget holds it.
+    ''' </summary>
+    Public ReadOnly Property req() As String
+        Get
+            Return reqs
+        End Get
+    End Property
     Public Sub New()
 
 
@@ -474,11 +484,13 @@ Public Class boxV
 
     Public Overrides Sub _toXML(ByVal obj As vpwidget.xmlelement2)
         value2XML(obj, "align", nxa.ToString)
+        If reqs > String.Empty Then value2XML(obj, "req", reqs)
         MyBase._toXML(obj)
     End Sub
 
     Public Overrides Sub _fromXML(ByVal elem As vpwidget.xmlelement2)
         nxa = vpwidget.globals.vali(elem.GetAttribute("align"))
+        reqs = elem.GetAttribute("req")
         MyBase._fromXML(elem)
         ' gp and gp2 are created only here, so calcpath and dobox need _fromXML to have run first.
         gp = New Drawing2D.GraphicsPath

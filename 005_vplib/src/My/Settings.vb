@@ -27,7 +27,7 @@ Friend Module SettingsRoutes
             Return My.MySettings.Default
         End Get
     End Property
-    Friend ReadOnly Property E() As My.MySettings
+    Friend ReadOnly Property pd() As My.MySettings
         Get
             Return My.MySettings.Default
         End Get

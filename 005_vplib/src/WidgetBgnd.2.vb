@@ -1,0 +1,32 @@
+Imports vpwidget
+
+Partial Public Class WidgetBgnd
+    ''' <summary>
+    ''' The context menu of edit mode.
+    ''' </summary>
+    Public ReadOnly Property cmenu() As ContextMenuStrip
+        Get
+            Return rightclick
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Fits the widgets to a surface of size s (extd.scrr) and, with redraw, has all of them
+    ''' painted again.
+    ''' </summary>
+    Public Shared Sub resizeP(ByVal s As Size, ByVal redraw As Boolean)
+        extd.scrr = New Rectangle(Point.Empty, s)
+        If widgets IsNot Nothing Then widgets._ToScreen(extd.scrr, True)
+        If redraw Then extd.bigr = True
+    End Sub
+
+    ''' <summary>
+    ''' Builds the widget tree of a screen document: the root element is the root widget and the
+    ''' elements below it its children. An empty screen (root "vp") gets a plain box as its root.
+    ''' </summary>
+    Public Sub loadwidget(ByVal doc As xmldocument2)
+        Dim root As xmlelement2 = DirectCast(doc.DocumentElement, xmlelement2)
+        widgets = newvisc(Nothing, If(root.Name = "vp", "Box", root.Name))
+        widgets.fromXML(root, Nothing, Nothing, True)
+    End Sub
+End Class
