@@ -286,9 +286,9 @@ Public Class TextArea
     End Sub
 
     ''' <summary>Scrolls so that the line is the first one shown. The box always keeps its caret in
-    ''' view, so the selection stays only when its caret is shown there (or always, when caretLine
-    ''' is -2, and the box then scrolls on to the caret); otherwise the caret goes to the start of
-    ''' caretLine (the top line when -1).</summary>
+    ''' view, so the selection stays only when its caret is shown there or is on caretLine (or
+    ''' always, when caretLine is -2, and the box then scrolls on to the caret); otherwise the caret
+    ''' goes to the start of caretLine (the top line when -1).</summary>
     Friend Sub ScrollToLine(ByVal line As Integer, Optional ByVal caretLine As Integer = -1)
         If line < 0 OrElse line >= shownLines.Count Then Return
         Dim ss As Integer = SelectionStart, sl As Integer = SelectionLength
@@ -299,7 +299,7 @@ Public Class TextArea
         Dim top As Integer = FirstVisibleLine
         Dim visible As Integer = Math.Max(1, ClientSize.Height \ _view.FontHeight - 1)
         Dim cl As Integer = LineOfView(ss + sl)
-        If caretLine = -2 OrElse (cl >= top AndAlso cl < top + visible) Then
+        If caretLine = -2 OrElse cl = caretLine OrElse (cl >= top AndAlso cl < top + visible) Then
             Me.Select(ss, sl)
         Else
             Me.Select(shownLines(If(caretLine >= 0 AndAlso caretLine < shownLines.Count, caretLine, top)).Offset, 0)
