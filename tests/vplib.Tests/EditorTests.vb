@@ -6,19 +6,11 @@ Imports VPEdit.TextEditor
 Imports VPEdit.TextEditor.Document
 
 ''' <summary>The source editor's jobs through Editor (the program's mEditor): open, edit, save and
-''' reopen; find next and previous; bookmarks; a breakpoint set in the gutter; undo and redo.</summary>
+''' reopen; find next and previous; bookmarks; a breakpoint set in the gutter for the debugger;
+''' undo and redo.</summary>
 <Collection("vplib globals")>
 Public Class EditorTests
     Implements IDisposable
-
-    ''' <summary>Records the breakpoint lists the editor hands the debugger.</summary>
-    Private Class RecordingDebugger
-        Inherits vpwidget.Debugger2
-        Public lists As New List(Of List(Of Integer))
-        Public Overrides Sub SyncBreakPoints(ByVal srcIndex As Integer, ByVal lineNume As List(Of Integer))
-            lists.Add(New List(Of Integer)(lineNume))
-        End Sub
-    End Class
 
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpedtest" & Guid.NewGuid.ToString("N"))
 
@@ -107,19 +99,23 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub GutterClickTogglesBreakpointForTheDebugger()
-        open("PUB main" & vbCrLf & "  x := 1" & vbCrLf & "  y := 2" & vbCrLf)
-        Dim dbg As New RecordingDebugger
-        adb = dbg
+    Public Sub GutterClickSetsTheDebuggersOneBreakpoint()
+        open("PUB main" & vbCrLf & "  x := 1" & vbCrLf & "  y := 2" & vbCrLf & "  z := 3" & vbCrLf)
+        vpwidget.globals.d = New PropellerC
+        adb = New debuglogic
         Dim ta As TextArea = area.TextArea
         Dim gutter As Control = area.Controls.Cast(Of Control).First(Function(c) c IsNot ta)
-        Dim y As Integer = ta.GetPositionFromCharIndex(ta.GetFirstCharIndexFromLine(2)).Y + 2
-        Dim click = Sub() GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gutter, {New MouseEventArgs(MouseButtons.Left, 1, 3, y, 0)})
-        click()
-        Assert.Equal({2}, dbg.lists.Last)
-        Assert.Equal({2}, mEditor.np.Document.breakpoints)
-        click()
-        Assert.Empty(dbg.lists.Last)
+        Dim click = Sub(line As Integer)
+                        Dim y As Integer = ta.GetPositionFromCharIndex(ta.GetFirstCharIndexFromLine(line)).Y + 2
+                        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gutter, {New MouseEventArgs(MouseButtons.Left, 1, 3, y, 0)})
+                    End Sub
+        click(1)
+        Assert.Equal({1}, mEditor.mdata.bkpt)
+        click(3)
+        Assert.Equal({3}, mEditor.mdata.bkpt)
+        Assert.Equal({3}, mEditor.np.Document.breakpoints)
+        click(3)
+        Assert.Empty(mEditor.mdata.bkpt)
         Assert.Empty(mEditor.np.Document.breakpoints)
     End Sub
 
