@@ -120,6 +120,19 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub ErrorAndCurrentLineMarksClearOnTheNextEdit()
+        open("PUB main" & vbCrLf & "  x := 1" & vbCrLf & "  y := 2" & vbCrLf)
+        Dim doc As IDocument = mEditor.np.Document
+        mEditor.addIndicator(Editor.indicator.compile, doc.GetLineSegment(2).Offset + 2, 1)
+        Assert.Equal(2, area.Caret.Line)
+        mEditor.addIndicator(Editor.indicator.current, 1)
+        Assert.Equal(area.TextArea.TextView.FontHeight, doc.arrowy)
+        type(0, "x")
+        Assert.Equal(-1, doc.arrowy)
+        Assert.False(doc.MarkerStrategy.Clear())
+    End Sub
+
+    <Fact>
     Public Sub UndoAndRedoAnEdit()
         open("PUB main" & vbCrLf)
         type(3, "LIC")
