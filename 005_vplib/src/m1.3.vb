@@ -165,7 +165,7 @@ Partial Public Class m1
     Private Sub selected(ByVal b As Object, ByVal c As EventArgs)
         Tracer("tab selected " + mainTabs.SelectedTab.Text, 0)
         leaveview()
-        If CStr(mainTabs.SelectedTab.Tag) = vpwidget.bogus.tabName Then
+        If CStr(mainTabs.SelectedTab.Tag) = allviews Then
             With CType(extd.obj(OpenCVBgnd.typeObj), OpenCVBgnd)
                 .source = String.Empty
                 .samesrc = False
@@ -418,9 +418,9 @@ Partial Public Class m1
         Dim y As System.Windows.Forms.TabPage = mainTabs.SelectedTab
         Dim wasediting As Boolean
         Try
-            ' The tab named by bogus.tabName has no widget surface to move, so it only
+            ' The IDE tab (tagged allviews) has no widget surface to move, so it only
             ' maximizes the window.
-            If CStr(y.Tag) = vpwidget.bogus.tabName Then
+            If CStr(y.Tag) = allviews Then
                 WindowState = FormWindowState.Maximized
                 Return
             End If

@@ -1,0 +1,122 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.Serialization
+Imports System.Windows.Forms
+Imports vplib
+Imports vpwidget
+
+''' <summary>The main windows' jobs: m1's tab switch and full screen from its menu, the scope's
+''' timebase and frame reordering, and EZLog's log file.</summary>
+<Collection("vplib globals")>
+Public Class MainWindowTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpmain" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir}
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>A designer control of the form, by its field name.</summary>
+    Private Shared Function ctl(ByVal f As Object, ByVal name As String) As Object
+        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
+    End Function
+
+    <Fact>
+    Public Sub MainWindowSwitchesTabAndGoesFullScreenFromItsMenu()
+        Using m As New m1
+            Dim tabs As TabControl = CType(ctl(m, "vpTabs"), TabControl)
+            For Each t As String In {allviews, "a", "b"}
+                tabs.TabPages.Add(New TabPage(t) With {.Tag = t})
+            Next
+            gtabs = tabs
+            ' allW sends 1000 to go back to the IDE tab; 1xxx selects tab xxx.
+            m.dothis(1002)
+            Assert.Equal(2, tabs.SelectedIndex)
+            m.dothis(1000)
+            Assert.Equal(0, tabs.SelectedIndex)
+            ' On the IDE tab, View > Full Screen only maximizes the window.
+            CType(ctl(m, "FullScreenToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+            Assert.Equal(FormWindowState.Maximized, m.WindowState)
+        End Using
+    End Sub
+
+    Private Shared Function scope() As propscope
+        Return CType(FormatterServices.GetUninitializedObject(GetType(propscope)), propscope)
+    End Function
+
+    <Fact>
+    Public Sub ScopeTimebaseSetsClocksPerSample()
+        d = New compilerC
+        d.cfg.framesamples = 1024
+        extd.propclk = 80000000
+        extd.framegraph = New graphV
+        Dim ps = scope()
+        Dim ts As Double = 0.001
+        ps.updateFrameHz(ts)
+        Assert.Equal(156, extd.framects)
+        Assert.Equal(1024.0 * 156 / 80000000, extd.timeFrame, 12)
+        ' Below 5 clocks a sample the count is raised to 4; 5 to 8 jump to 16.
+        ts = 0.000001 : ps.updateFrameHz(ts)
+        Assert.Equal(4, extd.framects)
+        ts = 6 * 512 / 80000000.0 : ps.updateFrameHz(ts)
+        Assert.Equal(16, extd.framects)
+        ' A zero timebase becomes 0.1 s and is written back.
+        ts = 0 : ps.updateFrameHz(ts)
+        Assert.Equal(0.1, ts)
+        ' From 160000 clocks on the count goes negative and the frame time comes from the rate.
+        ts = 2 : ps.updateFrameHz(ts)
+        Assert.Equal(-CInt(1.05 * 2 * 2 / 1024 * 80000000), extd.framects)
+        Assert.Equal(4.0, extd.timeFrame)
+        Assert.Equal(2.0, extd.framegraph.timeoffset)
+    End Sub
+
+    <Fact>
+    Public Sub ScopeFrameIsReorderedIntoSlots()
+        Const len As Integer = 256
+        extd.qslen = len
+        Dim b(len - 1) As Byte
+        For i As Integer = 0 To (len - &H24 - 16) \ 4 - 1
+            BitConverter.GetBytes(i).CopyTo(b, &H24 + 4 * i)
+        Next
+        BitConverter.GetBytes(10).CopyTo(b, 20)
+        ' Stream positions 370..400 at 10 clocks a bit: the first lands in slot -1, wraps to
+        ' slot 3 and is read from the next group of four, so the output starts one long on.
+        For i As Integer = 0 To 3
+            BitConverter.GetBytes(370 + 10 * i).CopyTo(b, len - 16 + 4 * i)
+        Next
+        Dim ps = scope()
+        ps.getframe(0, b, 0)
+        For i As Integer = 0 To 47
+            Assert.Equal(i + 1, extd.qsdata(i))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LogFileGetsHeaderThenTimedValues()
+        d = New compilerC
+        d.dat = New datac(d)
+        d.cfg.process(d, {"ch:a 0", "ch:b 1"})
+        d.dat.initData()
+        d.dat.nowintidx = 2
+        d.dat.vals(2) = 11 : d.dat.vals(3) = 7
+        Dim fn As String = Path.Combine(dir, "log.csv")
+        Using f As New EZLog
+            GetType(EZLog).GetField("theFilepath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(f, fn)
+            Dim upd As MethodInfo = GetType(EZLog).GetMethod("updatelog", BindingFlags.NonPublic Or BindingFlags.Instance)
+            upd.Invoke(f, {Nothing, Nothing})
+            upd.Invoke(f, {Nothing, Nothing})
+        End Using
+        Dim l = File.ReadAllLines(fn)
+        Assert.Equal(2, l.Length)
+        Assert.Equal("time,a,b", l(0))
+        Dim row = l(1).Split(","c)
+        Assert.True(DateTime.TryParse(row(0), Nothing))
+        Assert.Equal({d.dat.ch(0).inbase(True), d.dat.ch(1).inbase(True)}, row.Skip(1).ToArray())
+    End Sub
+End Class
