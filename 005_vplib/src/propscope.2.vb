@@ -470,6 +470,9 @@ Partial Public Class propscope
             Exit Sub
         End Try
         Tabchange(Nothing, Nothing)
+        ' Hooked once the tabs are in, as m1 does: the first tab added to the empty control
+        ' selects itself before its tag is set. The handler stays for the form's lifetime.
+        AddHandler psTabs.Selected, AddressOf Tabchange
         ' The thread is a background thread, so it does not keep the process alive. Its lower
         ' priority leaves the UI first call on the CPU.
         redrawThread = New System.Threading.Thread(AddressOf PicRedraw)

@@ -198,11 +198,6 @@ Partial Public Class propscope
         ' location under the application folder rather than the working directory.
         fn = Globals.pcmb(Globals.pcmb(vpwidget.globals.extd.appdir, "socket"), "setup")
 
-        ' This must come after InitializeComponent, because psTabs is Nothing until the designer
-        ' code creates it. Selected fires only when a tab becomes selected, and the handler is
-        ' never removed, so it stays for the form's lifetime.
-        AddHandler psTabs.Selected, AddressOf Tabchange
-
     End Sub
 
     'Form overrides dispose to clean up the component list.
