@@ -140,6 +140,7 @@ Partial Class EZLog
         'startB
         '
         Me.startB.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        ' The buttons' pictures are missing from the commit (they show text only); blank placeholders.
         Me.startB.Image = New System.Drawing.Bitmap(16, 16)
         Me.startB.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.startB.Name = "startB"

@@ -1293,6 +1293,7 @@ Partial Class m1
     '
     'StartDebugM
     '
+    ' The Debug menu's pictures are missing from the commit; blank placeholders stand in.
     Me.StartDebugM.Image = New System.Drawing.Bitmap(16, 16)
     Me.StartDebugM.Name = "StartDebugM"
     Me.StartDebugM.ShortcutKeys = System.Windows.Forms.Keys.F5
