@@ -195,9 +195,9 @@ sk:
             Case ac.bt(13), ac.bt(2), ac.bt(45)
                 extd.mainform.poke(command, String.Empty)
             Case Else
-                If command.StartsWith(ac.bt(46)) Then extd.mainform.poke(ac.bt(47), command.Substring(8))
-                If command.StartsWith(ac.bt(39)) Then extd.mainform.poke(ac.bt(16), command.Substring(6))
-                If command.StartsWith(ac.bt(53)) Then extd.mainform.poke(ac.bt(51), command.Substring(7))
+                If command.StartsWith(ac.bt(46), StringComparison.Ordinal) Then extd.mainform.poke(ac.bt(47), command.Substring(8))
+                If command.StartsWith(ac.bt(39), StringComparison.Ordinal) Then extd.mainform.poke(ac.bt(16), command.Substring(6))
+                If command.StartsWith(ac.bt(53), StringComparison.Ordinal) Then extd.mainform.poke(ac.bt(51), command.Substring(7))
                 Dim match As Match = Regex.Match(command, ac.bt(52))
                 If match.Success Then
                     mf.Invoke(New doUIThread(AddressOf loadprop), match.Groups(1).Value)
@@ -237,7 +237,7 @@ sk:
                                 extd.termIdx = (extd.termIdx + 1) Mod 5000
                             Next
                         Case Else
-                            If CStr(item(0)) = s(0) Then
+                            If bs.Contains(item) Then
                                 bt(bs.IndexOf(item)) = s
                                 theTimer.Interval = 0.1
                                 theTimer.Start()

@@ -1,137 +1,138 @@
 Imports System.Text
 Imports System.Threading
-Imports NDde.Server
 Imports vpClient
+Imports vplib
+Imports vpwidget
 Imports Xunit
 
-' A minimal server in the way of 005's ddeServerC (which does not build yet): it answers
-' execute, poke, request and advise for item "n" in formats 1 and 12.
-Public Class TestServer
-    Inherits DdeServer
-    Public executed As New List(Of String)
-    Public poked As New Dictionary(Of String, String)
-    Public stopped As New List(Of String)
-    Public value As Integer = 7
-    Public ReadOnly name As String
+' The device link behind the program's channels: records the last word written at each address.
+Public Class LinkRecorder
+    Inherits ComlinkC
+    Public sent As New Dictionary(Of Integer, Integer)
 
-    Public Sub New(ByVal service As String)
-        MyBase.New(service)
-        name = service
+    Public Overrides Sub Send(ByVal bp As Integer, ByVal sI As Integer, Optional ByVal doflush As Boolean = False)
+        sent(bp) = sI
     End Sub
-
-    Protected Overrides Function OnExecute(ByVal conversation As DdeConversation, ByVal command As String) As ExecuteResult
-        executed.Add(conversation.Topic & ":" & command)
-        Return If(command = "bad", ExecuteResult.NotProcessed, ExecuteResult.Processed)
-    End Function
-
-    Protected Overrides Function OnPoke(ByVal conversation As DdeConversation, ByVal item As String, ByVal data() As Byte, ByVal format As Integer) As PokeResult
-        poked(item) = Encoding.ASCII.GetString(data).TrimEnd(ChrW(0))
-        Return PokeResult.Processed
-    End Function
-
-    Protected Overrides Function OnRequest(ByVal conversation As DdeConversation, ByVal item As String, ByVal format As Integer) As RequestResult
-        If item <> "n" Then Return RequestResult.NotProcessed
-        Return New RequestResult(bytes(format))
-    End Function
-
-    Protected Overrides Function OnStartAdvise(ByVal conversation As DdeConversation, ByVal item As String, ByVal format As Integer) As Boolean
-        Return item = "n"
-    End Function
-
-    Protected Overrides Sub OnStopAdvise(ByVal conversation As DdeConversation, ByVal item As String)
-        stopped.Add(item)
-    End Sub
-
-    Protected Overrides Function OnAdvise(ByVal topic As String, ByVal item As String, ByVal format As Integer) As Byte()
-        Return bytes(format)
-    End Function
-
-    Private Function bytes(ByVal format As Integer) As Byte()
-        If format = 12 Then Return BitConverter.GetBytes(value)
-        Return Encoding.ASCII.GetBytes(value & vbNullChar)
-    End Function
 End Class
 
+' The jobs of vpClient.Main against the program's own DDE server (vplib's ddeServerC), registered
+' as Globals.init registers it outside Mono, serving channels n (11) and m (7).
 Public Class ClientTests
-    Private Shared Function serve() As TestServer
-        Dim s As New TestServer("test" & Guid.NewGuid().ToString("N"))
-        s.Register()
-        Return s
-    End Function
+    Implements IDisposable
 
-    Private Shared Function connected(ByVal s As TestServer) As Main
-        Dim m As New Main(s.name, "get")
+    Private ReadOnly link As New LinkRecorder
+
+    Public Sub New()
+        extd = New MExtData
+        d = New compilerC
+        d.dat = New datac(d)
+        d.cfg.process(d, {"ch:n 0", "ch:m 1"})
+        d.dat.initData()
+        d.dat.nowintidx = 2
+        d.dat.vals(2) = 11 : d.dat.vals(3) = 7
+        d.com = link
+        avisel = New Dictionary(Of String, aviseC)
+        clientl = New Dictionary(Of String, ddeClientC)
+        changed = New Dictionary(Of String, Object)
+        ddeserver = New ddeServerC(newname)
+        ddeserver.Register()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ddeserver.Unregister()
+    End Sub
+
+    ' The form's client: its default service and topic.
+    Private Shared Function connected() As Main
+        Dim m As New Main()
         Assert.StartsWith("connected", m.connect())
         Return m
     End Function
 
+    Private Shared Sub waitFor(ByVal done As Func(Of Boolean))
+        For i As Integer = 1 To 100
+            If done() Then Return
+            Thread.Sleep(50)
+        Next
+    End Sub
+
     <Fact>
-    Public Sub ExecuteReachesServerUntilDisconnected()
-        Dim s As TestServer = serve()
+    Public Sub ExecuteUnadviseClearsHotLinksUnknownWordIsTakenUntilDisconnected()
+        Dim m As Main = connected()
+        Assert.Equal("advising n", m.startAdvise("n", 1))
+        Assert.Equal(1, avisel.Count)
+        Assert.Equal("executed " & ac.bt(54), m.execute(ac.bt(54)))
+        Assert.Empty(avisel)
+        Assert.Equal("executed zzz", m.execute("zzz"))
+        Assert.Equal("disconnected", m.disconnect())
+        Assert.Equal("not connected", m.execute(ac.bt(54)))
+    End Sub
+
+    <Fact>
+    Public Sub RequestGivesChannelValuesAndListOrNothingForOtherFormats()
+        Dim m As Main = connected()
+        Assert.Equal("11,7", m.decode(m.request("n_m", 1), 1))
+        Assert.Equal("requested n_m", m.getlastStatus())
+        Assert.Equal("11,7", m.decode(m.request("n_m", 12), 12))
+        Assert.Equal("n" & ac.bt(0) & "m", m.decode(m.request(ac.bt(56), 1), 1))
+        Assert.Contains("x", m.decode(m.request("x", 1), 1))
+        Assert.Null(m.request("n", 2))
+        Assert.NotEqual("requested n", m.getlastStatus())
+    End Sub
+
+    <Fact>
+    Public Sub PokeWritesChannelOrSetsListSeparator()
+        Dim m As Main = connected()
+        Assert.Equal("poked n", m.poke("n", "5"))
+        Assert.Equal(5, link.sent(d.dat.ch(0).addr))
+        Dim sep As String = ac.bt(0)
         Try
-            Dim m As Main = connected(s)
-            Assert.Equal("executed connect", m.execute("connect"))
-            Assert.Equal({"get:connect"}, s.executed)
-            Assert.NotEqual("executed bad", m.execute("bad"))
-            Assert.Equal("disconnected", m.disconnect())
-            Assert.Equal("not connected", m.execute("connect"))
+            Assert.Equal("poked " & ac.bs(0), m.poke(ac.bs(0), ";"))
+            Assert.Equal("n;m", m.decode(m.request(ac.bt(56), 1), 1))
         Finally
-            s.Unregister()
+            ac.bt(0) = sep
         End Try
     End Sub
 
     <Fact>
-    Public Sub RequestReturnsReplyOrNothingWithStatus()
-        Dim s As TestServer = serve()
-        Try
-            Dim m As Main = connected(s)
-            Assert.Equal("7", m.decode(m.request("n", 12), 12))
-            Assert.Equal("requested n", m.getlastStatus())
-            Assert.Null(m.request("unknown", 1))
-            Assert.NotEqual("requested unknown", m.getlastStatus())
-        Finally
-            s.Unregister()
-        End Try
+    Public Sub AdviseSendsEachFormatUntilStopped()
+        Dim m As Main = connected()
+        Dim got As New Dictionary(Of Integer, String)
+        AddHandler m.advise, Sub(b, f)
+                                 SyncLock got
+                                     got(f) = m.decode(b, f)
+                                 End SyncLock
+                             End Sub
+        Assert.Equal("advising n_m", m.startAdvise("n_m", 1))
+        Assert.Equal("advising n", m.startAdvise("n", 11))
+        Assert.Equal("advising m", m.startAdvise("m", 12))
+        Assert.NotEqual("advising m", m.startAdvise("m", 2))
+        waitFor(Function() got.Count = 3)
+        Assert.Equal("11,7", got(1))
+        Assert.Equal(d.dat.ch(0).tostr(11), got(11))
+        Assert.Equal("7", got(12))
+        For Each i As String In {"n_m", "n", "m"}
+            Assert.Equal("stopped advising " & i, m.stopAdvise(i, 1))
+        Next
+        Assert.Empty(avisel)
     End Sub
 
     <Fact>
-    Public Sub PokeSendsText()
-        Dim s As TestServer = serve()
-        Try
-            Assert.Equal("poked m", connected(s).poke("m", "10000"))
-            Assert.Equal("10000", s.poked("m"))
-        Finally
-            s.Unregister()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub AdviseRaisesUpdatesUntilStopped()
-        Dim s As TestServer = serve()
-        Try
-            Dim m As Main = connected(s)
-            Dim got As New List(Of String)
-            AddHandler m.advise, Sub(b, f)
-                                     SyncLock got
-                                         got.Add(m.decode(b, f))
-                                     End SyncLock
-                                 End Sub
-            Assert.NotEqual("advising other", m.startAdvise("other", 1))
-            Assert.Equal("advising n", m.startAdvise("n", 1))
-            s.value = 9
-            s.Advise("get", "n")
-            For i As Integer = 1 To 100
-                If got.Count > 0 Then Exit For
-                Thread.Sleep(50)
-            Next
-            Assert.Equal("stopped advising n", m.stopAdvise("n", 1))
-            Assert.Equal({"n"}, s.stopped)
-            s.Advise("get", "n")
-            Thread.Sleep(300)
-            Assert.Equal({"9"}, got)
-        Finally
-            s.Unregister()
-        End Try
+    Public Sub RiseAdviseSendsOnlyWhenTriggerCrossesLevel()
+        Dim m As Main = connected()
+        Dim got As New List(Of String)
+        AddHandler m.advise, Sub(b, f)
+                                 SyncLock got
+                                     got.Add(m.decode(b, f))
+                                 End SyncLock
+                             End Sub
+        Assert.Equal("advising rise_n_20_m", m.startAdvise("rise_n_20_m", 1))
+        Thread.Sleep(400)
+        Assert.Empty(got)
+        d.dat.vals(2) = 25
+        waitFor(Function() got.Count > 0)
+        Thread.Sleep(300)
+        Assert.Equal({"7"}, got)
     End Sub
 
     <Fact>

@@ -1,5 +1,6 @@
 ' The other names the code reaches the one settings instance by: each returns My.MySettings.Default.
 <Assembly: Runtime.CompilerServices.InternalsVisibleTo("vplib.Tests")>
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("dotnetClient.Tests")>
 Namespace My
     <HideModuleName()> Friend Module SettingsRoutes
         Friend ReadOnly Property sMy() As MySettings
