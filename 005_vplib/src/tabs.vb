@@ -28,7 +28,7 @@ End Class
 Public Class tabdata
     Public mtab As TabPage
     Public txt As String
-    Public prj As String
+    Public prj As String = String.Empty
     Public pos As Integer
     Public selstart As Integer
     Public selend As Integer

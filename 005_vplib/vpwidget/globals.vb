@@ -97,9 +97,9 @@ Partial Public Module globals
         Return best
     End Function
 
-    ''' <summary>Split by a string separator (space by default); Nothing gives no parts.</summary>
+    ''' <summary>Split by a string separator (space by default); Nothing gives no parts, "" one empty part.</summary>
     Public Function split(ByVal s As String, Optional ByVal sep As String = " ") As String()
-        If s Is Nothing OrElse s = "" Then Return New String() {}
+        If s Is Nothing Then Return New String() {}
         Return s.Split(New String() {sep}, StringSplitOptions.None)
     End Function
 
