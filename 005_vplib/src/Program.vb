@@ -82,5 +82,16 @@ Namespace My
                 Return CType(Me("weburl"), String)
             End Get
         End Property
+
+        ''' <summary>
+        ''' Mono writes a user setting blank unless it was set in this run (its default, a collection
+        ''' changed in place such as etc); setting each again makes Save write what it holds.
+        ''' </summary>
+        Public Overrides Sub Save()
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                If p.Attributes.ContainsKey(GetType(Global.System.Configuration.UserScopedSettingAttribute)) Then Me(p.Name) = Me(p.Name)
+            Next
+            MyBase.Save()
+        End Sub
     End Class
 End Namespace

@@ -22,11 +22,12 @@ Partial Public Class WidgetBgnd
 
     ''' <summary>
     ''' Builds the widget tree of a screen document: the root element is the root widget and the
-    ''' elements below it its children. An empty screen (root "vp") gets a plain box as its root.
+    ''' elements below it its children. A screen file's root "vp" is the screen's image widget (imageV),
+    ''' which the widget library and the tab caption read the screen from.
     ''' </summary>
     Public Sub loadwidget(ByVal doc As xmldocument2)
         Dim root As xmlelement2 = DirectCast(doc.DocumentElement, xmlelement2)
-        widgets = newvisc(Nothing, If(root.Name = "vp", "Box", root.Name))
+        widgets = If(root.Name = "vp", New imageV, newvisc(Nothing, root.Name))
         widgets.fromXML(root, Nothing, Nothing, True)
     End Sub
 End Class
