@@ -669,7 +669,7 @@ Public Class MExtData
     End Sub
 
     Public Overrides Function connectProp(Optional ByVal wait As Boolean = False) As Boolean
-        d.how = compilerC.doS.vp
+        d.how = compilerC.doS.connectlv
         vpwidget.ProgressD.run(md, "Linking ...", 5000,
             AddressOf domatch, "", AddressOf postBget)
     End Function

@@ -15,6 +15,7 @@ Public Class PropellerC : Inherits compilerC
         id = 1
         doconfig = True
         haslivevalues = True
+        canconnect = True
         initvar = "DUMMY"
     End Sub
 

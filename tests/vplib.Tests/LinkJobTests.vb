@@ -1,0 +1,186 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Threading
+Imports vpwidget
+Imports vplib
+
+''' <summary>
+''' A Propeller board on the far end of a socat pseudo-terminal pair: it answers the boot handshake
+''' with the chip's echo and version, takes a boot image and answers status requests.
+''' </summary>
+Public Class PtyBoard
+    Implements IDisposable
+    Public ReadOnly port As String = Path.Combine(Path.GetTempPath(), "vpl_pty_a_" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly dev As String = port.Replace("_a_", "_b_")
+    Private ReadOnly p As Process
+    Public s As FileStream
+
+    Public Sub New()
+        p = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", port, dev)) With {.UseShellExecute = False})
+        Dim sw = Stopwatch.StartNew
+        While Not (File.Exists(port) AndAlso File.Exists(dev)) AndAlso sw.ElapsedMilliseconds < 5000
+            Thread.Sleep(20)
+        End While
+        s = New FileStream(dev, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+    End Sub
+
+    Public Function take(ByVal n As Integer) As Byte()
+        Dim b(n - 1) As Byte, got As Integer
+        While got < n
+            Dim c As Integer = s.Read(b, got, n - got)
+            If c <= 0 Then Exit While
+            got += c
+        End While
+        Return b
+    End Function
+
+    Public Sub put(ByVal b() As Byte)
+        s.Write(b, 0, b.Length) : s.Flush()
+    End Sub
+
+    ''' <summary>The chip's side of the reset handshake: 250 bits of the shared sequence, then its version.</summary>
+    Public Sub answerReset(ByVal version As Integer)
+        take(509)
+        Dim lfsr As Integer = &H50, bits As New List(Of Byte)
+        For i As Integer = 0 To 499
+            bits.Add(CByte((lfsr And 1) Or &HFE))
+            lfsr = ((lfsr << 1) And &HFE) Or (((lfsr >> 7) Xor (lfsr >> 5) Xor (lfsr >> 4) Xor (lfsr >> 1)) And 1)
+        Next
+        Dim r As List(Of Byte) = bits.Skip(250).ToList
+        For i As Integer = 0 To 7
+            r.Add(If((version >> i And 1) = 1, CByte(255), CByte(254)))
+        Next
+        put(r.ToArray)
+    End Sub
+
+    ''' <summary>Reads one long sent 3 bits a byte, in 11 bytes.</summary>
+    Public Function long3() As UInteger
+        Dim b() As Byte = take(11), v As UInteger
+        For k As Integer = 0 To 10
+            v = v Or (CUInt((b(k) And 1) Or ((b(k) >> 2) And 2) Or ((b(k) >> 4) And 4)) << (3 * k))
+        Next
+        Return v
+    End Function
+
+    ''' <summary>Takes a boot image (command and longs) and answers the first status request.</summary>
+    Public Function takeImage(ByRef cmd As UInteger) As Byte()
+        cmd = long3()
+        Dim img As New List(Of Byte)
+        For i As Integer = 1 To CInt(long3())
+            img.AddRange(BitConverter.GetBytes(long3()))
+        Next
+        While take(1)(0) <> 249
+        End While
+        put(New Byte() {254})
+        Return img.ToArray
+    End Function
+
+    ''' <summary>The device's cfg packet: start code, one variables section of varlen bytes, the cfg strings.</summary>
+    Public Function cfgPacket(ByVal varlen As Short, ByVal ParamArray strs() As String) As Byte()
+        Dim m As New MemoryStream, w As New BinaryWriter(m)
+        w.Write(New Byte() {&H5A, &HA5})
+        w.Write(7 Or (1 << 8)) : w.Write(1) : w.Write(80000000)
+        For i As Integer = 0 To 5
+            Dim t As String = If(i < strs.Length, strs(i), "")
+            w.Write(CShort(t.Length)) : w.Write(Text.Encoding.ASCII.GetBytes(t))
+        Next
+        w.Write(varlen) : w.Write(0S)
+        For i As Integer = 1 To 7
+            w.Write(0)
+        Next
+        Return m.ToArray
+    End Function
+
+    ''' <summary>One data packet: the variables, then a terminal character.</summary>
+    Public Function dataPacket(ByVal term As Char, ByVal ParamArray v() As Integer) As Byte()
+        Dim r As New List(Of Byte)({&H5B, &H1A})
+        For Each x As Integer In v
+            r.AddRange(BitConverter.GetBytes(x))
+        Next
+        r.Add(&HA5) : r.Add(CByte(AscW(term)))
+        Return r.ToArray
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        s.Dispose()
+        If Not p.HasExited Then p.Kill()
+        p.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>Build and download (identify, load RAM) and the live link to a Propeller on a serial port.</summary>
+<Collection("vplib globals")>
+Public Class LinkJobTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_lk_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly board As New PtyBoard
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        d = Nothing
+        extd = New MExtData With {.appdir = dir, .dir = dir, .mode = 1, .portlist = New portlC("manual|")}
+        extd.portlist.isautomode = False
+        extd.switchdevice(PropellerC.text, "Board")
+        d.portd = New portd("Board", board.port)
+        linkG = New linkerc
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        d.com.Close()
+        board.Dispose()
+        Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub IdentifyFindsThePropellerOnItsPort()
+        Dim t As Task = Task.Run(Sub() board.answerReset(1))
+        Assert.True(linkG.getversion())
+        t.Wait()
+        Assert.Equal("Propeller Chip version 1 found on Board", d.rslt)
+        Assert.True(d.lresult.found)
+    End Sub
+
+    <Fact>
+    Public Sub LoadRamSendsTheBinaryImage()
+        Dim img() As Byte = {1, 2, 3, 4, &HF0, &HE1, &HD2, &HC3}
+        d.fn = Path.Combine(dir, "p.binary")
+        File.WriteAllBytes(d.fn, img)
+        Dim cmd As UInteger, got() As Byte = Nothing
+        Dim t As Task = Task.Run(Sub()
+                                     board.answerReset(1)
+                                     got = board.takeImage(cmd)
+                                 End Sub)
+        d.how = compilerC.doS.connect
+        Assert.True(linkG.link())
+        t.Wait()
+        Assert.Equal(1UI, cmd)
+        Assert.Equal(img, got)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectTakesTheDeviceCfgAndDecodesItsData()
+        gtabs = New TabControl
+        gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
+        Dim t As Task = Task.Run(Sub()
+                                     Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0,ch:dist 1")
+                                     board.put(c.Concat(c).ToArray)
+                                     ' Streaming starts with command 2.
+                                     Assert.Equal(New Byte() {0, 0, &HAA, 2, &H14}, board.take(5))
+                                     board.put(board.dataPacket("h"c, 5, 6).Concat(board.dataPacket("i"c, 7, -8)).ToArray)
+                                 End Sub)
+        d.how = compilerC.doS.connectlv
+        Assert.True(linkG.link())
+        Assert.True(linkG.processCfg(d, False), d.lresult.config)
+        t.Wait()
+        Assert.Equal("Bot", d.cfg.title)
+        Assert.Same(d.com.cfg, extd.cfgcurrent)
+        Dim sw = Stopwatch.StartNew
+        While d.dat.lookup("dist", False).getdbl() <> -8 AndAlso sw.ElapsedMilliseconds < 3000
+            Thread.Sleep(20)
+        End While
+        Assert.Equal(7.0, d.dat.lookup("speed", False).getdbl())
+        Assert.Equal(-8.0, d.dat.lookup("dist", False).getdbl())
+        Assert.Equal("hi", Text.Encoding.ASCII.GetString(extd.terminalIn, 0, extd.termIdx))
+    End Sub
+End Class
