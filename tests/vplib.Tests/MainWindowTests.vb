@@ -46,6 +46,21 @@ Public Class MainWindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RecentFilesMenuListsTheKeptEntries()
+        Dim old As String = cb.recent
+        Try
+            cb.recent = "a.spin||  ||b.spin"
+            Using m As New m1
+                Dim recent As ToolStripMenuItem = CType(ctl(m, "RecentFiles"), ToolStripMenuItem)
+                recent.ShowDropDown()
+                Assert.Equal({"a.spin", "b.spin"}, recent.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
+            End Using
+        Finally
+            cb.recent = old
+        End Try
+    End Sub
+
     Private Shared Function scope() As propscope
         Return CType(FormatterServices.GetUninitializedObject(GetType(propscope)), propscope)
     End Function
