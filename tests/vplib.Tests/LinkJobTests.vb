@@ -124,6 +124,7 @@ Public Class LinkJobTests
         extd.switchdevice(PropellerC.text, "Board")
         d.portd = New portd("Board", board.port)
         linkG = New linkerc
+        changed = New Dictionary(Of String, Object)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -158,12 +159,12 @@ Public Class LinkJobTests
         Assert.Equal(img, got)
     End Sub
 
-    <Fact>
-    Public Sub ConnectTakesTheDeviceCfgAndDecodesItsData()
+    ''' <summary>Links to the board for live values, as connect does, and waits for the first two packets.</summary>
+    Private Sub connectBoard()
         gtabs = New TabControl
         gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
         Dim t As Task = Task.Run(Sub()
-                                     Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0,ch:dist 1")
+                                     Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0 addr=16,ch:dist 1,ch:name 2 addr=20 base=-1")
                                      board.put(c.Concat(c).ToArray)
                                      ' Streaming starts with command 2.
                                      Assert.Equal(New Byte() {0, 0, &HAA, 2, &H14}, board.take(5))
@@ -173,14 +174,87 @@ Public Class LinkJobTests
         Assert.True(linkG.link())
         Assert.True(linkG.processCfg(d, False), d.lresult.config)
         t.Wait()
-        Assert.Equal("Bot", d.cfg.title)
-        Assert.Same(d.com.cfg, extd.cfgcurrent)
+        waitFor(Function() extd.termIdx = 2)
+    End Sub
+
+    Private Shared Sub waitFor(ByVal c As Func(Of Boolean))
         Dim sw = Stopwatch.StartNew
-        While d.dat.lookup("dist", False).getdbl() <> -8 AndAlso sw.ElapsedMilliseconds < 3000
+        While Not c() AndAlso sw.ElapsedMilliseconds < 3000
             Thread.Sleep(20)
         End While
+    End Sub
+
+    <Fact>
+    Public Sub ConnectTakesTheDeviceCfgAndDecodesItsData()
+        connectBoard()
+        Assert.Equal("Bot", d.cfg.title)
+        Assert.Same(d.com.cfg, extd.cfgcurrent)
         Assert.Equal(7.0, d.dat.lookup("speed", False).getdbl())
         Assert.Equal(-8.0, d.dat.lookup("dist", False).getdbl())
         Assert.Equal("hi", Text.Encoding.ASCII.GetString(extd.terminalIn, 0, extd.termIdx))
+    End Sub
+
+    <Fact>
+    Public Sub ChangingAVariableSendsItToTheDevice()
+        connectBoard()
+        extd.sendStrToCh(d.dat.lookup("speed", False), "300")
+        Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, &H2C, 1, 0, 0, 20}, board.take(11))
+        ' Text goes as words from the channel's address on, ending in a zero word.
+        extd.sendStrToCh(d.dat.lookup("name", False), "ABCD")
+        Assert.Equal(New Byte() {0, 0, &HAA, 11, 20, 0, 65, 66, 67, 68, 20, 0, 0, &HAA, 11, 24, 0, 0, 0, 0, 0, 20}, board.take(22))
+    End Sub
+
+    <Fact>
+    Public Sub TerminalKeySentToTheDevice()
+        connectBoard()
+        extd.sendterm(AscW("x"c))
+        Assert.Equal(New Byte() {0, 0, &HAA, 10, 1, 0, AscW("x"c), 20}, board.take(8))
+    End Sub
+
+    <Fact>
+    Public Sub PausedLinkDropsIncomingData()
+        connectBoard()
+        Dim speed As extch = d.dat.lookup("speed", False)
+        extd.pause()
+        Assert.Equal(1, extd.paused)
+        ' Data that comes while paused is decoded once, to show the state paused on, then dropped.
+        board.put(board.dataPacket("a"c, 11, 0))
+        waitFor(Function() speed.getdbl() = 11)
+        board.put(board.dataPacket("b"c, 12, 0))
+        Thread.Sleep(300)
+        Assert.Equal(11.0, speed.getdbl())
+        extd.pause()
+        Assert.Equal(0, extd.paused)
+        board.put(board.dataPacket("c"c, 13, 0))
+        waitFor(Function() speed.getdbl() = 13)
+        Assert.Equal(13.0, speed.getdbl())
+    End Sub
+
+    <Fact>
+    Public Sub MemoryDumpFillsTheHubMemory()
+        connectBoard()
+        extd.sendcmd(5)
+        Assert.Equal(New Byte() {0, 0, &HAA, 5, &H14}, board.take(5))
+        ' A packet ending in AC starts the dump: 32 blocks of 1024 bytes, each with a separator.
+        Dim mem(32 * 1025 - 1) As Byte
+        For i As Integer = 0 To mem.Length - 1
+            mem(i) = CByte(i Mod 251)
+        Next
+        board.put(board.dataPacket("m"c, 1, 2).Take(10).Concat({CByte(&HAC), CByte(0)}).ToArray)
+        Thread.Sleep(100)
+        board.put(mem)
+        waitFor(Function() extd.newmem)
+        Assert.True(extd.newmem)
+        Assert.Equal(mem.Skip(1025).Take(1024), extd.allmem.Skip(1024).Take(1024))
+        Assert.Equal(mem.Skip(31 * 1025).Take(1024), extd.allmem.Skip(31 * 1024).Take(1024))
+    End Sub
+
+    <Fact>
+    Public Sub CompiledImageExportedAsText()
+        d.fn = Path.Combine(dir, "p.binary")
+        File.WriteAllBytes(d.fn, {1, 2, 3, 250})
+        d.how = compilerC.doS.img2string
+        Assert.True(linkG.link())
+        Assert.Equal("AQID+g==", d.rslt)
     End Sub
 End Class
