@@ -23,11 +23,12 @@ Partial Public Class WidgetBgnd
     ''' <summary>
     ''' Builds the widget tree of a screen document: the root element is the root widget and the
     ''' elements below it its children. A screen file's root "vp" is the screen's image widget (imageV),
-    ''' which the widget library and the tab caption read the screen from.
+    ''' which the widget library and the tab caption read the screen from; it keeps "vp" as its key, so save
+    ''' writes the root back under the name read here.
     ''' </summary>
     Public Sub loadwidget(ByVal doc As xmldocument2)
         Dim root As xmlelement2 = DirectCast(doc.DocumentElement, xmlelement2)
-        widgets = If(root.Name = "vp", New imageV, newvisc(Nothing, root.Name))
+        widgets = If(root.Name = "vp", New imageV With {.type = root.Name}, newvisc(Nothing, root.Name))
         widgets.fromXML(root, Nothing, Nothing, True)
     End Sub
 End Class

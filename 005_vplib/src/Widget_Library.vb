@@ -295,7 +295,6 @@ Public Class Widget_Library
             Try
                 WidgetBgnd.save()
                 Globals.addTab(n)
-                Throw New Exception(String.Empty)
             Catch ex As Exception
                 extd.msg("Unable to create a new screen: " & n, TAGNAME)
             End Try

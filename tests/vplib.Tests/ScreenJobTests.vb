@@ -1,0 +1,185 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports vplib
+Imports vpwidget
+
+''' <summary>The instrument screens' jobs: the screen tabs found in the screens folder, a widget
+''' added from the palette, a widget's properties edited and its type changed, widgets arranged,
+''' the screen saved and a new screen made.</summary>
+<Collection("vplib globals")>
+Public Class ScreenJobTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpscreen" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Path.Combine(dir, "plugins"))
+        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .visdir = dir, .plugindir = Path.Combine(dir, "plugins"), .mode = 1, .running = False}
+        vpwidget.globals.d = New compilerC
+        gettypes()
+        gtabs = New TabControl
+        gtabs.TabPages.Add(New TabPage("first") With {.Tag = "first"})
+        File.WriteAllText(Path.Combine(dir, "maindefs.def"),
+            "<maindefs><libwidgets><group name=""Displays""><textbox name=""Text"" width=""200"" height=""100""/><Box name=""Box"" width=""50"" height=""60""/></group></libwidgets></maindefs>")
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"),
+            "<vp width=""800"" height=""600""><textbox name=""t1"" left=""10"" top=""20"" width=""100"" height=""50""/><textbox name=""t2"" left=""200"" top=""24"" width=""90"" height=""50""/></vp>")
+        File.WriteAllText(Path.Combine(dir, "xdebug.xvp"), "<vp/>")
+        greenL = New Bitmap(8, 8)
+        vlib = New Widget_Library
+        permi = 15
+        extd.scrr = New Rectangle(0, 0, 800, 600)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        vpwidget.globals.extd.editing = False
+        If gr IsNot Nothing Then gr.Dispose()
+        gr = Nothing
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>A designer control (or WithEvents field) of o, by its name.</summary>
+    Private Shared Function ctl(ByVal o As Object, ByVal name As String) As Object
+        Return o.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    ''' <summary>Loads the screens folder into tabs and shows the one named.</summary>
+    Private Function show(ByVal tag As String) As TabPage
+        findViews()
+        Dim t As TabPage = gtabs.TabPages.Cast(Of TabPage).First(Function(p) CStr(p.Tag) = tag)
+        Assert.True(newview(t, t.Tag, t.Name))
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub ScreensFolderGivesTabsAndAScreenShowsItsWidgets()
+        Dim t = show("Scope")
+        Assert.Equal({"first", "Scope"}, gtabs.TabPages.Cast(Of TabPage).Select(Function(p) CStr(p.Tag)).ToArray)
+        Assert.Same(t, gr.Parent)
+        Assert.Equal({"t1", "t2"}, widgets.gChild.Select(Function(w) w.name).ToArray)
+        Assert.IsType(Of textboxV)(widgets.gChild(0))
+    End Sub
+
+    <Fact>
+    Public Sub PaletteDoubleClickAddsTheWidget()
+        show("Scope")
+        vlib.initlib()
+        Dim lv = CType(ctl(vlib, "xml"), ListView)
+        Assert.Equal({"Text", "Box"}, lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray)
+        WidgetBgnd.NewXML(CType(lv.Items(1).Tag, xmlelement2))
+        Dim w = widgets.gChild.Last
+        Assert.IsType(Of boxV)(w)
+        Assert.Same(w, extd.curctrl)
+        Assert.Equal(New Rectangle(100, 100, 50, 60), w.relR)
+    End Sub
+
+    <Fact>
+    Public Sub EditedPropertyRebuildsTheWidgetInPlace()
+        show("Scope")
+        extd.editing = True
+        extd.curctrl = widgets.gChild(0)
+        vlib.read()
+        Dim p = CType(ctl(vlib, "p"), Properties)
+        p.addnv("name", "renamed")
+        vlib.saveVC(p)
+        Dim w = widgets.gChild.Last
+        Assert.Equal("renamed", w.name)
+        Assert.Same(w, extd.curctrl)
+        Assert.Equal(2, widgets.gChild.Count)
+        Assert.Equal(New Rectangle(10, 20, 100, 50), w.relR)
+    End Sub
+
+    ''' <summary>Runs act on the first open form of type T once a modal dialog is up.</summary>
+    Private Shared Sub whenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                If f Is Nothing Then Return
+                                tm.Stop()
+                                act(f)
+                            End Sub
+        tm.Start()
+    End Sub
+
+    Private Function click(ByVal o As Object, ByVal name As String) As Object
+        Dim c = ctl(o, name)
+        c.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Return c
+    End Function
+
+    <Fact>
+    Public Sub TypeDialogListsEveryWidgetTypeByGroupAndReturnsThePick()
+        whenShown(Of WidgetDialog)(Sub(f)
+                                       Dim lv = CType(ctl(f, "lv"), ListView)
+                                       Assert.Equal(widgetl.Count, lv.Items.Count)
+                                       Dim it = lv.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Box")
+                                       Assert.Equal("box", it.Group.Header)
+                                       it.Selected = True
+                                       click(f, "OK_Button")
+                                   End Sub)
+        Assert.Equal("Box", gettypew("textbox"))
+    End Sub
+
+    <Fact>
+    Public Sub AlignSnapsTheSelectionToTheFirstWidgetsEdges()
+        show("Scope")
+        extd.editing = True
+        extd.curctrl = widgets.gChild(0)
+        extd.ctrll.AddRange(widgets.gChild)
+        click(gr, "AlignToolStripMenuItem")
+        Assert.Equal(New Rectangle(200, 20, 90, 50), widgets.gChild(1).relR)
+        click(gr, "SizeToolStripMenuItem")
+        Assert.Equal(New Size(100, 50), widgets.gChild(1).relR.Size)
+        click(gr, "DeleteToolStripMenuItem")
+        Assert.Empty(widgets.gChild)
+    End Sub
+
+    <Fact>
+    Public Sub AddToDefaultKeepsTheWidgetAndRevertBringsItBack()
+        show("Scope")
+        File.WriteAllText(Path.Combine(dir, "defs.xml"), "<vp/>")
+        extd.editing = True
+        Dim w = widgets.gChild(0)
+        extd.curctrl = w
+        click(gr, "SetAsDefaultToolStripMenuItem")
+        w.relR = New Rectangle(1, 2, 3, 4)
+        click(gr, "RevertToDefaultToolStripMenuItem")
+        Assert.NotSame(w, extd.curctrl)
+        Assert.Equal("t1", extd.curctrl.name)
+        Assert.Equal(New Rectangle(10, 20, 100, 50), extd.curctrl.relR)
+        Assert.DoesNotContain(w, widgets.gChild)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheScreenBackAsItIsRead()
+        show("Scope")
+        permi = 31
+        widgets.gChild(0).name = "changed"
+        click(vlib, "saveB")
+        Dim t = show("Scope")
+        Assert.Equal({"changed", "t2"}, widgets.gChild.Select(Function(w) w.name).ToArray)
+        Assert.Equal(New Rectangle(200, 24, 90, 50), widgets.gChild(1).relR)
+    End Sub
+
+    <Fact>
+    Public Sub NewScreenIsSavedAndGetsItsTab()
+        show("Scope")
+        whenShown(Of newtab)(Sub(f)
+                                 CType(ctl(f, "namet"), TextBox).Text = "Meter"
+                                 click(f, "OK_Button")
+                             End Sub)
+        click(vlib, "newB")
+        Assert.True(File.Exists(Path.Combine(dir, "xMeter.xvp")))
+        Assert.Contains("Meter", gtabs.TabPages.Cast(Of TabPage).Select(Function(p) CStr(p.Tag)))
+    End Sub
+
+    <Fact>
+    Public Sub ScreenPictureIsThePageWithAFrame()
+        Dim t = show("Scope")
+        t.Size = New Size(100, 50)
+        gtabs.SelectedTab = t
+        Dim b = makepic()
+        Assert.Equal(New Size(106, 56), b.Size)
+        Assert.Equal(Color.Black.ToArgb, b.GetPixel(2, 2).ToArgb)
+    End Sub
+End Class
