@@ -42,6 +42,14 @@ Partial Public Class WidgetBgnd
         AddHandler MouseUp, AddressOf graph_mouseup
         AddHandler MouseDown, AddressOf Me.graph_mousedown
         AddHandler tttimer.Tick, AddressOf Ooh
+        ' The screen's own functions, bound by layoutwithcfg to widgets whose selector names them.
+        For Each f In {New wc.funcEntry With {.name = "MainSwitch", .g = AddressOf getMainSwitch, .s = AddressOf setMainSwitch},
+                       New wc.funcEntry With {.name = "pause", .g = AddressOf getpause, .s = AddressOf setpause},
+                       New wc.funcEntry With {.name = "AltChop", .g = AddressOf getAltChop, .s = AddressOf setAltChop},
+                       New wc.funcEntry With {.name = "formfile", .s = AddressOf setformfile},
+                       New wc.funcEntry With {.name = "Print", .s = AddressOf doPrint}}
+            wc.funcs(f.name) = f
+        Next
     End Sub
     Public Shared Sub bestsize(ByVal olds As Size)
         mf.Size = New Size(mf.Width - gr.Width + olds.Width, mf.Height - gr.Height + olds.Height)

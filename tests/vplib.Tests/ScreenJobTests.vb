@@ -23,7 +23,7 @@ Public Class ScreenJobTests
         File.WriteAllText(Path.Combine(dir, "maindefs.def"),
             "<maindefs><libwidgets><group name=""Displays""><textbox name=""Text"" width=""200"" height=""100""/><Box name=""Box"" width=""50"" height=""60""/></group></libwidgets></maindefs>")
         File.WriteAllText(Path.Combine(dir, "1Scope.xvp"),
-            "<vp width=""800"" height=""600""><textbox name=""t1"" left=""10"" top=""20"" width=""100"" height=""50""/><textbox name=""t2"" left=""200"" top=""24"" width=""90"" height=""50""/></vp>")
+            "<vp width=""800"" height=""600""><textbox name=""t1"" left=""10"" top=""20"" width=""100"" height=""50""/><textbox name=""t2"" selector=""AltChop"" left=""200"" top=""24"" width=""90"" height=""50""/></vp>")
         File.WriteAllText(Path.Combine(dir, "xdebug.xvp"), "<vp/>")
         greenL = New Bitmap(8, 8)
         vlib = New Widget_Library
@@ -181,5 +181,15 @@ Public Class ScreenJobTests
         Dim b = makepic()
         Assert.Equal(New Size(106, 56), b.Size)
         Assert.Equal(Color.Black.ToArgb, b.GetPixel(2, 2).ToArgb)
+    End Sub
+    <Fact>
+    Public Sub WidgetSelectingAScreenFunctionIsBoundToIt()
+        show("Scope")
+        Dim w = widgets.gChild(1)
+        w.setFunc(w.varp, "On")
+        Assert.True(extd.altchop)
+        Assert.Equal("On", w.getFunc(w.varp, 3))
+        w.setFunc(w.varp, "Off")
+        Assert.False(extd.altchop)
     End Sub
 End Class
