@@ -749,7 +749,8 @@ Public Class MExtData
         End If
         libdir = pcmb(appdir, NewLib)
         visdir = pcmb(appdir, VisDir)
-        plugindir = pcmb(appdir, pluginS)
+        ' plugindir ends with a separator: file names are appended to it directly.
+        plugindir = pcmb(appdir, pluginS) & IO.Path.DirectorySeparatorChar
         cfgdir = pcmb(appdir, cfgS)
         Dim su As Boolean
         ' Reading a setting throws ConfigurationException when the user settings file cannot be

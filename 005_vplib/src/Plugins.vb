@@ -230,8 +230,8 @@ Public Class Plugins
         Dim ss As String = pL.SelectedItem.ToString
 
         ' Concatenated directly, so plugindir must end with a separator: "C:\p\" and "foo" give
-        ' "C:\p\foo.zip".
-        Dim dir As String = String.Format("{0}{1}.zip", vpwidget.globals.extd.plugindir, ss)
+        ' "C:\p\foo.vplug", the archive addNewComp kept.
+        Dim dir As String = String.Format("{0}{1}.{2}", vpwidget.globals.extd.plugindir, ss, sf.vplug)
 
         unzip(dir)
 
@@ -268,7 +268,7 @@ Public Class Plugins
 
                     p = f.Name
                     'take out the extension 
-                    p = p.Substring(0, p.Length - 4)
+                    p = Path.GetFileNameWithoutExtension(p)
                     pL.Items.Add(p)
 
                 Catch ex As Exception
@@ -316,7 +316,7 @@ Public Class Plugins
 
             Try
                 p = f.Name
-                p = p.Substring(0, p.Length - 4)
+                p = Path.GetFileNameWithoutExtension(p)
 
                 ' Item text must equal the help file's base name, because showinfo rebuilds the
                 ' path from sender.ToString.
