@@ -624,7 +624,9 @@ Public Class debuglogic
                 ' brace comment into the next line. p2 receives the first colon column outside
                 ' strings and comments, or -1 if there is none.
                 step1(line, com, p2)
-                ma = Regex.Match(line, "^ *(var|pub|con|dat|obj|pri|pub) ")
+                ' A section header: its indent, keyword (any case, as Spin writes PUB) and the rest,
+                ' the groups step2 reads.
+                ma = Regex.Match(line, "^( *)(var|pub|con|dat|obj|pri)\b(.*)", RegexOptions.IgnoreCase)
 
                 If ma.Success Then
                     step2(ma, i, catr, pubr, firstinpub, splt)
