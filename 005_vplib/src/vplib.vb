@@ -19,8 +19,8 @@ Public Class bodeV
     Dim curbodeidx As Integer
     Dim phasearr(100) As Integer
     Dim magarr(100) As Double
-    Dim gridphase As GridS
-    Dim gridmag As GridS
+    Dim gridphase As New GridS
+    Dim gridmag As New GridS
     Dim bodet As System.Threading.Thread
 
     Public Sub New()

@@ -189,6 +189,8 @@ Public MustInherit Class wc
             fontP = scalefont(fontr, Math.Min(scrScale.X, scrScale.Y))
             br = New SolidBrush(colorP)
             dopics()
+            ' Points first: widgets that size themselves in _updateRect without the base draw from them.
+            dopoints()
             _updateRect(clip, recurse)
             If recurse AndAlso gChild IsNot Nothing Then
                 For Each w As wc In gChild
@@ -496,13 +498,19 @@ Public MustInherit Class wc
 
     ''' <summary>
     ''' After a layout is loaded: every widget of the tree takes its cfg entry (by its name) and the
-    ''' registered functions named by its varname.
+    ''' registered functions or the device channel named by its varname.
     ''' </summary>
     Public Sub layoutwithcfg()
         Dim fe As funcEntry = Nothing
         If varname > String.Empty AndAlso funcs.TryGetValue(varname, fe) Then
             If fe.g IsNot Nothing Then getFunc = fe.g
             If fe.s IsNot Nothing Then setFunc = fe.s
+        ElseIf varname > String.Empty AndAlso d IsNot Nothing AndAlso d.dat IsNot Nothing AndAlso d.dat.lookupInt(varname) >= 0 Then
+            ' A selector naming a device channel: the widget shows and sends that channel.
+            varp = d.dat.lookupInt(varname)
+            vvarp = varp
+            getFunc = AddressOf readV
+            setFunc = AddressOf send
         End If
         If name > String.Empty AndAlso d IsNot Nothing AndAlso d.cfg IsNot Nothing AndAlso d.cfg.hasEntry(name) Then
             _frcfg(d.cfg.getEntry(name))
