@@ -167,7 +167,8 @@ Partial Public Class m1
         inmsg = False
     End Sub
     Private Sub undoclicked(ByVal b As Object, ByVal c As EventArgs) Handles UndoToolStripMenuItem.Click
-        mdproute(772)
+        ' While a screen is edited, undo takes back the last widget edit (the snapshot of mouse down).
+        If Not mdproute(772) Then extd.reset()
     End Sub
     Private Sub redoclicked(ByVal b As Object, ByVal c As EventArgs) Handles RedoToolStripMenuItem.Click
         mdproute(773)

@@ -192,4 +192,18 @@ Public Class ScreenJobTests
         w.setFunc(w.varp, "Off")
         Assert.False(extd.altchop)
     End Sub
+    <Fact>
+    Public Sub UndoWhileEditingTakesBackTheLastWidgetEdit()
+        show("Scope")
+        Using m As New m1
+            extd.editing = True
+            extd.addUndo()
+            extd.ctrll.Add(widgets.gChild(0))
+            click(gr, "DeleteToolStripMenuItem")
+            Assert.Single(widgets.gChild)
+            click(m, "UndoToolStripMenuItem")
+            Assert.Equal({"t1", "t2"}, widgets.gChild.Select(Function(w) w.name).ToArray)
+            Assert.Equal(New Rectangle(10, 20, 100, 50), widgets.gChild(0).relR)
+        End Using
+    End Sub
 End Class
