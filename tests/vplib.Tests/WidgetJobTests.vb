@@ -97,4 +97,17 @@ Public Class WidgetJobTests
         sw._doclick(New Point(5, 5))
         Assert.Equal(Tuple.Create(addr, 0), link.sent.Last)
     End Sub
+    <Fact>
+    Public Sub WidgetLibraryInThePluginFolderAddsItsTypes()
+        File.Copy(GetType(boxV).Assembly.Location, Path.Combine(extd.plugindir, "vpmore.dll"))
+        Try
+            doDlls()
+            Dim t = widgetl("Box")
+            Assert.Equal("boxV", t.Name)
+            Assert.NotSame(GetType(boxV), t)
+            Assert.IsAssignableFrom(Of wc)(newvisc(Nothing, "Box"))
+        Finally
+            gettypes()
+        End Try
+    End Sub
 End Class
