@@ -87,6 +87,13 @@ Public Class ScreenJobTests
         Assert.Same(w, extd.curctrl)
         Assert.Equal(2, widgets.gChild.Count)
         Assert.Equal(New Rectangle(10, 20, 100, 50), w.relR)
+        ' The type row (the last) rebuilds it as another widget type.
+        vlib.read()
+        p.addnv("type", "Box")
+        vlib.saveVC(p)
+        Assert.IsType(Of boxV)(extd.curctrl)
+        Assert.Equal("renamed", extd.curctrl.name)
+        Assert.Equal(2, widgets.gChild.Count)
     End Sub
 
     ''' <summary>Runs act on the first open form of type T once a modal dialog is up.</summary>
