@@ -103,4 +103,33 @@ Public Class DebuggerJobTests
         dl.DoUpdateVar("speed", "12", wl)
         Assert.Contains(Tuple.Create(c.addr, 12), link.sent)
     End Sub
+    <Fact>
+    Public Sub IdeButtonsDriveTheDebuggerOfTheOpenSpinFile()
+        Dim layout = Path.Combine(dir, "plugins", req._extdui)
+        Directory.CreateDirectory(layout)
+        File.WriteAllText(Path.Combine(layout, req._embeddxml), "<allwindow><split split=""50""><tabs/><call title=""Call""/></split></allwindow>")
+        extd.plugindir = Path.Combine(dir, "plugins")
+        extd.hasDebug = True
+        linkG = New linkerc
+        Using f As New Form
+            mf = f
+            Dim w As New allW
+            f.Controls.Add(w)
+            Dim h = w.Handle
+            Dim fn = Path.Combine(dir, "main.spin")
+            File.WriteAllText(fn, "PUB main" & vbCrLf & "  a := 1" & vbCrLf)
+            w.selectFile(fn, String.Empty)
+            Assert.IsType(Of debuglogic)(adb)
+            d.connected = True
+            w.playb.PerformClick()
+            Assert.True(extd.spinrun)
+            Assert.Equal(0, lastCommand())
+            w.pauseb.PerformClick()
+            Assert.Equal(3, lastCommand())
+            w.stopb.PerformClick()
+            Assert.False(extd.spinrun)
+        End Using
+        mf = Nothing
+        mdbg = Nothing
+    End Sub
 End Class
