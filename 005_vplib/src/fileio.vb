@@ -31,13 +31,13 @@ Public Class fileio
                 i += 1
                 startupopt.logf = sall(i)
             ElseIf tmp.StartsWith("-ra") Then
-                ' The value is read from the same argument, after its first two characters.
-                startupopt.rate = vali(tmp.Substring(2))
+                ' The value is read from the same argument, after the option: "-ra100" gives 100.
+                startupopt.rate = vali(tmp.Substring(3))
             ElseIf tmp.StartsWith("-ti") Then
-                startupopt.endsec = Date.Now.AddSeconds(vali(tmp.Substring(2)))
+                startupopt.endsec = Date.Now.AddSeconds(vali(tmp.Substring(3)))
             ElseIf tmp.EndsWith(".vpnxt") Then
                 Try
-                    Plugins.addNewComp(tmp)
+                    Plugins.addNewComp(sall(i))
                 Catch ex As Exception
                 End Try
 
@@ -700,7 +700,7 @@ Public Class fileio
 
         Dim writer As BinaryWriter = Nothing
         Dim curi As Integer
-        Dim curscale As Double
+        Dim curscale As Single
         Dim h As Integer
         Try
             writer = New BinaryWriter(New FileStream(fileName, FileMode.Create))
@@ -751,7 +751,7 @@ Public Class fileio
                     For i As Integer = 0 To .numch - 1
                         abk(writer, .ch(i).ext.name, curi, matfmt.msingle)
                         For j As Integer = 1 To curi
-                            writer.Write(.ch(i).forx(h))
+                            writer.Write(CSng(.ch(i).forx(.leftx + j - 1)))
                         Next
                     Next
                 End With
