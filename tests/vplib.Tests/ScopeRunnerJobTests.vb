@@ -1,0 +1,196 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Runtime.Serialization
+Imports vplib
+Imports vpwidget
+
+''' <summary>A link that keeps what is written to the device: "addr=value", "!" when synced, "cmd n".</summary>
+Public Class RecordingLink
+    Inherits ComlinkC
+    Public sent As New List(Of String)
+    Public Overrides Sub Send(ByVal bp As Integer, ByVal sI As Integer, Optional ByVal doflush As Boolean = False)
+        sent.Add(bp & "=" & sI & If(doflush, "!", ""))
+    End Sub
+    Public Overrides Sub Sendcmd(ByVal sI As Byte, Optional ByVal doflush As Boolean = False)
+        sent.Add("cmd " & sI)
+    End Sub
+End Class
+
+''' <summary>The PropScope's jobs (settings, probe gains, calibration) and the robot runners.</summary>
+<Collection("vplib globals")>
+Public Class ScopeRunnerJobTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_sr_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly link As New RecordingLink
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        extd = New MExtData With {.appdir = dir, .dir = dir, .mode = 1}
+        d = device(New PropellerC, link, "c0", "c1", "c2", "c3", "c4", "c5", "c6", "c7", "c8", "c9", "c10", "c11", "c12", "vin addr=200")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>A device with the channels named (each in order) and values 0, 10, 20, ... on them.</summary>
+    Private Shared Function device(ByVal c As compilerC, ByVal com As ComlinkC, ByVal ParamArray chs() As String) As compilerC
+        c.com = com
+        com.myd = c
+        c.dat = New datac(c)
+        c.cfg.process(c, chs.Select(Function(s, i) "ch:" & s.Split(" "c)(0) & " " & i & s.Substring(s.Split(" "c)(0).Length)).ToArray)
+        c.dat.initData()
+        For i As Integer = 0 To chs.Length - 1
+            c.dat.vals(i) = 10 * i
+        Next
+        Return c
+    End Function
+
+    ''' <summary>The scope form as the program holds it (mpscope), without its window.</summary>
+    Private Shared Function scope() As propscope
+        Dim ps = CType(FormatterServices.GetUninitializedObject(GetType(propscope)), propscope)
+        ps.psadc = New propscopeadc
+        mpscope = ps
+        Return ps
+    End Function
+
+    ''' <summary>The scope's frame graph with its two traces on channels 8 and 9.</summary>
+    Private Shared Sub framegraph()
+        extd.framegraph = New graphV
+        extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(8)})
+        extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(9)})
+        extd.frametrigger = extd.framegraph.tr
+    End Sub
+
+    ''' <summary>An EEPROM image: calibration words at the scaler offsets, name "PS1" at 0x80.</summary>
+    Private Shared Function eeprom() As String
+        Dim b(&H8F) As Byte
+        For Each o As Integer In {48, 52, 24, 28, 72, 76}
+            BitConverter.GetBytes(CShort(100)).CopyTo(b, o)
+            BitConverter.GetBytes(CShort(510)).CopyTo(b, o + 12)
+        Next
+        For Each o As Integer In {96, 100, 104, 108}
+            BitConverter.GetBytes(CShort(512)).CopyTo(b, o)
+        Next
+        b(&H80) = AscW("P"c) : b(&H81) = AscW("S"c) : b(&H82) = AscW("1"c)
+        Return New String(b.Select(Function(x) ChrW(x)).ToArray)
+    End Function
+
+    <Fact>
+    Public Sub ScopeSettingWritesTriggerDelayAndFrameRegisters()
+        Dim ps = scope()
+        framegraph()
+        extd.doeeprom(eeprom())
+        extd.qslen = 1464 : extd.qsptr = 1000 : extd.propclk = 80000000
+        d.connected = True
+        d.cfg.framesamples = 1024
+        d.dat.ch(4).editValue = 1
+        extd.data("pvert2") = "0.5"
+        extd.framegraph.timeScreen = 0.002
+        With extd.frametrigger
+            .isactive = True : .v1 = 5 : .v2 = 6 : .mask = 7
+            .ch = extd.framegraph.ch(0)
+        End With
+        ' The x centre 0.5 with width 1 spans 0..1: it is kept and the frame goes to the scope.
+        Assert.True(ps.setv(3, 0.5))
+        Assert.Equal(0.5, d.dat.ch(3).editValue)
+        Assert.Equal({"1004=5", "1008=6", "1016=4", "1000=7", "996=" & (1000 + 160000), "1020=312", "cmd 3"}, link.sent.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ProbeGainScalesTheVerticalSetting()
+        Dim ps = scope()
+        framegraph()
+        extd.doeeprom(eeprom())
+        Dim old = {Global.vplib.My.MySettings.Default.pgain1, Global.vplib.My.MySettings.Default.pgain2, Global.vplib.My.MySettings.Default.pvert1, Global.vplib.My.MySettings.Default.ptime}
+        Try
+            Global.vplib.My.MySettings.Default.pvert1 = "1" : Global.vplib.My.MySettings.Default.ptime = 0.01
+            ps.changegain(2, 3)
+            ps.initverts()
+            ' 1 V a division through a x2 probe is 0.5 at the input, shown as 1 again.
+            Assert.Equal(2.0, d.dat.ch(8).pgain)
+            Assert.Equal(1.0, extd.data("voltsPerDiv0"))
+            Assert.Equal(16, ps.psadc.curscalercfg(0))
+            Assert.Equal(0.01, extd.framegraph.timescale)
+        Finally
+            Global.vplib.My.MySettings.Default.pgain1 = old(0) : Global.vplib.My.MySettings.Default.pgain2 = old(1) : Global.vplib.My.MySettings.Default.pvert1 = old(2) : Global.vplib.My.MySettings.Default.ptime = old(3)
+            Global.vplib.My.MySettings.Default.Save()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CardCalibrationMapsTheReadings()
+        Dim ps = scope()
+        extd.doeeprom(eeprom())
+        Assert.True(extd.hasdac)
+        Assert.Equal(CByte(AscW("P"c)), ps.cfg(&H80))
+        ' Readings 100 and 510 are 4.1 apart and 512 reads 0: 0.01 a count.
+        ps.psadc.hwadjust(40)
+        Assert.Equal(-5.12, d.dat.ch(8).vmin, 9)
+        Assert.Equal(5.11, d.dat.ch(8).vmax, 9)
+    End Sub
+
+    <Fact>
+    Public Sub PropellerRobotCommandsGoThroughVin()
+        Dim r As New propsimc
+        GetType(propsimc).GetField("cp", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(r, d)
+        r.servo(1, 90)
+        r.sound(440, 100)
+        Assert.Equal({"204=1", "208=90", "212=0", "200=2!", "204=440", "208=100", "212=0", "200=8!"}, link.sent.ToArray)
+        Assert.Equal(30, r.getval(3, 0, 0))
+        Assert.Equal(30, r.getval(10, 0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub ArduinoBoardCommandsGoThroughVprobots()
+        Dim sim = device(New arduinoC, link, "c0", "vprobots addr=300")
+        Dim r As New ardsimc
+        GetType(ardsimc).GetField("sim", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(r, sim)
+        r.setmotor(50, -50)
+        Assert.Equal({"304=50", "308=-50", "312=0", "300=9!"}, link.sent.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub NxtRunnerDrivesTheBrickItFinds()
+        Using brick As New PtyBoard
+            extd.portlist = New portlC("manual|")
+            extd.portlist.isautomode = False
+            d.portd = New portd("nxt", brick.port)
+            nxt = New NKH.MindSqualls.BlockAdapter
+            ' The brick answers each telegram: its name, its firmware, then the tone.
+            Dim got As New List(Of Byte())
+            ' On its own thread: the brick link's reads need the thread pool.
+            Dim t As New Threading.Thread(
+                Sub()
+                    For Each reply As Byte() In {New Byte() {&H9B, 0, 78, 88, 84, 0}, New Byte() {&H88, 0, 0, 1, 28, 1}, New Byte() {3, 0}}
+                        Dim h() As Byte = brick.take(2)
+                        got.Add(brick.take(h(0)))
+                        brick.put(New Byte() {CByte(reply.Length + 1), 0, 2}.Concat(reply).ToArray)
+                    Next
+                End Sub)
+            t.Start()
+            Dim r As New nxtSimC
+            r.connect("", Nothing)
+            r.sound(440, 100)
+            t.Join(5000)
+            Assert.True(r.isconnected)
+            Assert.Equal(New Byte() {0, 3, &HB8, 1, 100, 0}, got(2))
+            r.close()
+        End Using
+        ' With no brick, a command says so.
+        Assert.Equal("No Nxt found", Assert.ThrowsAny(Of Exception)(Sub() Call New nxtSimC().servo(1, 90)).Message)
+    End Sub
+
+    <Fact>
+    Public Sub BrickStateIsPainted()
+        Dim r As New propsimc
+        d.hw = runC.phw.demo
+        GetType(propsimc).GetField("cp", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(r, d)
+        Using b As New Bitmap(400, 300), g = Graphics.FromImage(b)
+            r.paint(g, SystemFonts.DefaultFont)
+            ' Channel 1 holds 10: the first row's second bar is grey (100-10)*255\100.
+            Assert.Equal(Color.FromArgb(229, 229, 229).ToArgb, b.GetPixel(185 + 15, 5).ToArgb)
+        End Using
+    End Sub
+End Class
