@@ -1,0 +1,109 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports vpwidget
+Imports vplib
+
+''' <summary>Saving the shown data (CSV, MATLAB), streaming it to a file, and the config file.</summary>
+<Collection("vplib globals")>
+Public Class DataJobTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_dj_" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        d = Nothing
+        extd = New MExtData With {.appdir = dir, .dir = dir, .datadir = dir, .mode = 0}
+        extd.switchdevice(PropellerC.text, "Data")
+        d.cfg.process(d, {"title:Rig", "ch:volts 0 unit=V"})
+        gtabs = New TabControl
+        gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
+        gtabs.TabPages.Add(New TabPage("scope") With {.Tag = "scope"})
+        gtabs.SelectedIndex = 1
+        mf = New Form
+        Dim g As New graphV With {.xl = 2}
+        g.ch.Add(New graphCh With {.ext = d.dat.ch(0), .forx = {1.5, 2.25, 3}})
+        g.numch = 1
+        extd.allgraphs.Add(g)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mf.Dispose()
+        Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub ShownDataSavedAsCsvWithItsCfg()
+        Dim f As String = Path.Combine(dir, "run.csv")
+        fileio.doSave(f, 0, True)
+        Assert.Equal({"title:Rig", "ch:volts 0 unit=V", "v.begin#:scope", "index,time(us)", "time,volts", "micro,V",
+                      "0,1.5", "20,2.25", "40,3"}, File.ReadAllLines(f))
+    End Sub
+
+    <Fact>
+    Public Sub ShownDataSavedAsMatlabSingles()
+        Dim f As String = Path.Combine(dir, "run.mat")
+        fileio.doSave(f, 0, True)
+        Using r As New BinaryReader(File.OpenRead(f))
+            ' Each variable: type 10 (single), rows, 1 column, real, name length, name, then the rows.
+            Dim vars As New Dictionary(Of String, Single())
+            While r.BaseStream.Position < r.BaseStream.Length
+                Dim h() As Integer = Enumerable.Range(0, 5).Select(Function(i) r.ReadInt32).ToArray
+                Assert.Equal({10, 1, 0}, {h(0), h(2), h(3)})
+                Dim name As String = New String(r.ReadChars(h(4))).TrimEnd(ChrW(0))
+                vars(name) = Enumerable.Range(0, h(1)).Select(Function(i) r.ReadSingle).ToArray
+            End While
+            Assert.Equal({"t0", "dt", "stopfile", "volts"}, vars.Keys.ToArray)
+            Assert.Equal(0.00002F, vars("dt")(0))
+            Assert.Equal(0.00004F, vars("stopfile")(0))
+            Assert.Equal({1.5F, 2.25F}, vars("volts"))
+        End Using
+    End Sub
+
+    ''' <summary>A control of a designer form, by its field name.</summary>
+    Private Shared Function ctl(ByVal f As Object, ByVal name As String) As Object
+        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
+    End Function
+
+    <Fact>
+    Public Sub StreamSavesTheDataEveryInterval()
+        Dim f As String = Path.Combine(dir, "stream.csv")
+        Dim sets As Object = GetType(MExtData).Assembly.GetType("vplib.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Dim oldf As String = sets.saveFile, olda As Boolean = sets.appendFile
+        sets.saveFile = f
+        sets.appendFile = True
+        Using s As New StreamC
+            Try
+                CType(ctl(s, "SaveC"), CheckBox).Checked = True
+                s.start(1000, False)
+                Thread.Sleep(1500)
+                ' As on closing: the program stops running, then the stream thread is ended.
+                extd.running = False
+                s.StreamThread.Abort()
+                s.StreamThread.Join()
+            Finally
+                sets.saveFile = oldf
+                sets.appendFile = olda
+            End Try
+        End Using
+        ' The first pass writes the header, the second appends its rows.
+        Dim l() As String = File.ReadAllLines(f)
+        Assert.Single(l, "index,time(us)")
+        Assert.Equal(2, l.Count(Function(x) x = "20,2.25"))
+    End Sub
+
+    <Fact>
+    Public Sub ConfigFileSavedAndReadBack()
+        Dim f As String = Path.Combine(dir, "rig.cfg")
+        fileio.savecfg(f)
+        d.cfg.clear(Nothing)
+        d.dat.ch.Clear()
+        gtabs.SelectedIndex = 0
+        fileio.readcfg(f)
+        Assert.Equal("Rig", d.cfg.title)
+        Assert.Equal("V", Assert.Single(d.dat.ch).unit)
+        ' The tab shown when saving is the start view.
+        Assert.Equal(1, gtabs.SelectedIndex)
+    End Sub
+End Class
