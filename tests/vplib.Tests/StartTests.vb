@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
@@ -18,6 +19,7 @@ Public Class StartTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        startupopt = New startupc
         Directory.Delete(dir, True)
     End Sub
 
@@ -55,36 +57,38 @@ Public Class StartTests
 
     <Fact>
     Public Sub StartOpensTheCommandLineFileInTheEditor()
-        Dim fn As String = Path.Combine(dir, "Hello.spin")
+        ' The program as a user starts it, with its own (new) user folder: once the file is open in
+        ' the editor it is the first of the recent files in the saved settings.
+        Dim fn As String = Path.Combine(dir, "Hello.spin"), home As String = Path.Combine(dir, "home")
         File.WriteAllText(fn, "PUB main" & vbCrLf)
-        Dim opened As String = Nothing, failed As Exception = Nothing
-        Dim t As New Thread(
-            Sub()
-                Try
-                    mdbg = Nothing
-                    Dim f As Form = Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
-                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
-                    AddHandler poll.Tick,
-                        Sub()
-                            If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 Then Return
-                            opened = CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn
-                            If opened <> fn Then Return
-                            poll.Stop()
-                            f.Dispose()
-                            Application.ExitThread()
-                        End Sub
-                    poll.Start()
-                    Application.Run(f)
-                Catch ex As Exception
-                    failed = ex
-                End Try
-            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        t.Join(60000)
-        Assert.Null(failed)
-        extd.running = False
-        Assert.Equal(fn, opened)
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "vplib.exe")
+        Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+        Dim psi As New ProcessStartInfo(If(mono, "mono", exe), String.Format(If(mono, """{0}"" ", "") & """{1}""", exe, fn))
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
+        psi.EnvironmentVariables("HOME") = home
+        psi.EnvironmentVariables.Remove("XDG_DATA_HOME")
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim recent As String = String.Empty
+        Using p As Process = Process.Start(psi)
+            p.BeginOutputReadLine()
+            p.BeginErrorReadLine()
+            Try
+                Dim until As Date = Date.Now.AddSeconds(60)
+                While Not recent.Contains(fn) AndAlso Not p.HasExited AndAlso Date.Now < until
+                    Thread.Sleep(200)
+                    For Each cfg In If(Directory.Exists(home), Directory.GetFiles(home, "user.config", SearchOption.AllDirectories), {})
+                        Try
+                            recent = File.ReadAllText(cfg)
+                        Catch ex As IOException
+                        End Try
+                    Next
+                End While
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+        Assert.Contains("<value>" & fn, recent)
     End Sub
 End Class
