@@ -106,4 +106,10 @@ Public Class DataJobTests
         ' The tab shown when saving is the start view.
         Assert.Equal(1, gtabs.SelectedIndex)
     End Sub
+
+    <Fact>
+    Public Sub ShownDataCopiedAsText()
+        Assert.Equal("0" & vbTab & "1.5" & vbTab & vbCrLf & "1" & vbTab & "2.25" & vbTab & vbCrLf & "2" & vbTab & "3" & vbTab & vbCrLf,
+                     fileio.getdata().Replace(Environment.NewLine, vbCrLf))
+    End Sub
 End Class

@@ -164,7 +164,7 @@ Public Class LinkJobTests
         gtabs = New TabControl
         gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
         Dim t As Task = Task.Run(Sub()
-                                     Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0 addr=16,ch:dist 1,ch:name 2 addr=20 base=-1")
+                                     Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0 addr=16,ch:dist 1,ch:name 2 addr=20 base=-1,reset:speed;;;;250")
                                      board.put(c.Concat(c).ToArray)
                                      ' Streaming starts with command 2.
                                      Assert.Equal(New Byte() {0, 0, &HAA, 2, &H14}, board.take(5))
@@ -256,5 +256,19 @@ Public Class LinkJobTests
         d.how = compilerC.doS.img2string
         Assert.True(linkG.link())
         Assert.Equal("AQID+g==", d.rslt)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultsSentOnceAfterConnect()
+        connectBoard()
+        ' As the watch does on the first data: the cfg's reset entries give the defaults.
+        For Each sx As String In d.cfg.get_cfglist("reset")
+            Call New editCh().parse(sx)
+        Next
+        Dim speed As extch = d.dat.lookup("speed", False)
+        extd.sendDefaults()
+        Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
+        Assert.Equal(250.0, speed.editValue)
+        Assert.Equal(0, speed.setVal)
     End Sub
 End Class
