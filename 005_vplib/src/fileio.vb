@@ -190,8 +190,9 @@ Public Class fileio
             ' Strips any carriage return still inside the line.
             tmp = r.ReadLine.Replace(Chr(13), String.Empty)
             ' The marker line is consumed but not returned, leaving the reader at the first line
-            ' after it. If no marker is present, the whole file is returned.
-            If tmp.ToLower.StartsWith("[data]") Then
+            ' after it: [data], or in data files the "index" heading savecsv and savecsvgen write.
+            ' If no marker is present, the whole file is returned.
+            If tmp.ToLower.StartsWith("[data]") OrElse (csv AndAlso tmp.StartsWith("index")) Then
                 Exit While
             End If
             rval.Add(tmp)

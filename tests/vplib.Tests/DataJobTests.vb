@@ -14,7 +14,7 @@ Public Class DataJobTests
     Public Sub New()
         Directory.CreateDirectory(dir)
         d = Nothing
-        extd = New MExtData With {.appdir = dir, .dir = dir, .datadir = dir, .mode = 0}
+        extd = New QuietExt With {.appdir = dir, .dir = dir, .datadir = dir, .mode = 0}
         extd.switchdevice(PropellerC.text, "Data")
         d.cfg.process(d, {"title:Rig", "ch:volts 0 unit=V"})
         gtabs = New TabControl
@@ -27,6 +27,14 @@ Public Class DataJobTests
         g.numch = 1
         extd.allgraphs.Add(g)
     End Sub
+
+    ''' <summary>Messages fail the test instead of waiting in a dialog.</summary>
+    Private Class QuietExt
+        Inherits MExtData
+        Public Overrides Sub msg(ByVal str As String, Optional ByVal r As String = "Error")
+            Throw New Exception(str)
+        End Sub
+    End Class
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mf.Dispose()
@@ -111,5 +119,31 @@ Public Class DataJobTests
     Public Sub ShownDataCopiedAsText()
         Assert.Equal("0" & vbTab & "1.5" & vbTab & vbCrLf & "1" & vbTab & "2.25" & vbTab & vbCrLf & "2" & vbTab & "3" & vbTab & vbCrLf,
                      fileio.getdata().Replace(Environment.NewLine, vbCrLf))
+    End Sub
+
+    <Fact>
+    Public Sub GeneratorWaveformSavedAndLoadedBack()
+        Dim g As New generator
+        For i As Integer = 0 To 599
+            g.b(i) = CByte(i Mod 256)
+        Next
+        Dim f As String = Path.Combine(dir, "wave.csv")
+        g.save(f)
+        Dim g2 As New generator
+        g2.load(f)
+        Assert.Equal(g.b, g2.b)
+    End Sub
+
+    <Fact>
+    Public Sub SavedCsvOpenedBackAsRecordedData()
+        Dim f As String = Path.Combine(dir, "run.csv")
+        fileio.doSave(f, 0, True)
+        d.cfg.clear(Nothing)
+        d.dat.ch.Clear()
+        fileio.opencsv(f, ","c)
+        Assert.Equal("V", Assert.Single(d.dat.ch).unit)
+        Assert.Equal(3, d.dat.nowintidx)
+        Assert.Equal({2, 2, 3}, d.dat.vals.Take(3))
+        Assert.True(extd.infile)
     End Sub
 End Class
