@@ -10,6 +10,7 @@ Public Class DataJobTests
     Implements IDisposable
 
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_dj_" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly oldmf As Form = mf
 
     Public Sub New()
         Directory.CreateDirectory(dir)
@@ -38,6 +39,7 @@ Public Class DataJobTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mf.Dispose()
+        mf = oldmf
         Directory.Delete(dir, True)
     End Sub
 
