@@ -148,6 +148,9 @@ Public Class dsoV
 
 	Public Overrides Function _updateRect(ByVal clip As Rectangle, Optional ByVal recurse As Boolean = True) As Boolean
 		MyBase._updateRect(clip, recurse)
+		' The scope laid out is the frame graph the scope settings and probe gains act on (fromcfg
+		' clears it before the layout).
+		vpwidget.globals.extd.framegraph = mygraph : vpwidget.globals.extd.frametrigger = mygraph.tr
 		mygraph.regraph()
 		Return False
 	End Function

@@ -8,9 +8,10 @@ Public Class linkerc
   Private cbackup As String
   Private cfgbackup As String
   ''' <summary>
-  ''' Indexed by d.how, so the entries must follow the order of the compilerC.doS values.
+  ''' Indexed by d.how, so the entries must follow the order of the compilerC.doS values. The
+  ''' list is a hidden string; one empty text per step stands behind it where it reads shorter.
   ''' </summary>
-  Private st() As String = co(1280506895).Split(","c)
+  Private st() As String = (co(1280506895) & New String(","c, [Enum].GetNames(GetType(compilerC.doS)).Length)).Split(","c)
 
   Public Function loadprop() As Boolean
     d.how = compilerC.doS.loadcfg

@@ -545,11 +545,14 @@ Partial Public Class propscope
 
     ''' <summary>
     ''' Loads the scope firmware (fn, the setup image under appdir) into the Propeller and links
-    ''' to it; 1 when the link succeeded, else 0.
+    ''' to it under the progress dialog, whose end hands the result to the linker (linkdone takes
+    ''' the scope's cfg); 1 when the link succeeded.
     ''' </summary>
     Function loadfw() As Integer
         d.fn = fn
-        Return If(linkG.loadprop(), 1, 0)
+        Dim r As Integer
+        ProgressD.run(md, "Loading ...", 30000, AddressOf linkG.loadprop, String.Empty, Sub(ByRef v As Integer) r = v)
+        Return r
     End Function
 
     Public Function geth() As String Implements vpwidget.mform.geth

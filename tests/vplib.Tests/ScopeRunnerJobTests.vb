@@ -25,7 +25,7 @@ Public Class ScopeRunnerJobTests
     Private ReadOnly link As New RecordingLink
 
     Public Sub New()
-        Directory.CreateDirectory(dir)
+        Directory.CreateDirectory(Path.Combine(dir, "lib"))
         extd = New MExtData With {.appdir = dir, .dir = dir, .mode = 1}
         d = device(New PropellerC, link, "c0", "c1", "c2", "c3", "c4", "c5", "c6", "c7", "c8", "c9", "c10", "c11", "c12", "vin addr=200")
     End Sub
@@ -55,12 +55,13 @@ Public Class ScopeRunnerJobTests
         Return ps
     End Function
 
-    ''' <summary>The scope's frame graph with its two traces on channels 8 and 9.</summary>
+    ''' <summary>The scope view laid out, its graph's two traces on channels 8 and 9.</summary>
     Private Shared Sub framegraph()
-        extd.framegraph = New graphV
+        Dim v As New dsoV With {.mygraph = New graphV}
+        v._ToScreen(New Rectangle(0, 0, 400, 300))
+        Assert.Same(v.mygraph, extd.framegraph)
         extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(8)})
         extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(9)})
-        extd.frametrigger = extd.framegraph.tr
     End Sub
 
     ''' <summary>An EEPROM image: calibration words at the scaler offsets, name "PS1" at 0x80.</summary>
@@ -76,6 +77,43 @@ Public Class ScopeRunnerJobTests
         b(&H80) = AscW("P"c) : b(&H81) = AscW("S"c) : b(&H82) = AscW("1"c)
         Return New String(b.Select(Function(x) ChrW(x)).ToArray)
     End Function
+
+    <Fact>
+    Public Sub ScopeLoadsItsFirmwareAndLinks()
+        Using board As New PtyBoard
+            d = Nothing
+            extd.portlist = New portlC("manual|")
+            extd.portlist.isautomode = False
+            extd.switchdevice(PropellerC.text, "Board")
+            d.portd = New portd("Board", board.port)
+            ' As the scope's Load leaves the device.
+            d.custom = New customC.nodeC("propscope") With {.maxbaud = 2000000}
+            gtabs = New TabControl
+            gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
+            linkG = New linkerc
+            Dim ps = scope()
+            ps.fn = Path.Combine(dir, "setup")
+            File.WriteAllText(ps.fn, "PUB main" & vbCrLf & "  repeat" & vbCrLf)
+            Dim cmd As UInteger, img() As Byte = Nothing
+            Dim t As New Threading.Thread(
+                Sub()
+                    board.answerReset(1)
+                    img = board.takeImage(cmd)
+                    Dim c() As Byte = board.cfgPacket(8, "title:Scope", "varlen:8,ch:a 0")
+                    board.put(c.Concat(c).ToArray)
+                End Sub)
+            t.Start()
+            md = Nothing
+            Assert.Equal(1, ps.loadfw())
+            t.Join(5000)
+            Assert.Equal(1UI, cmd)
+            Assert.NotEmpty(img)
+            ' The linker took the scope's cfg as the one in use.
+            Assert.Equal("Scope", d.cfg.title)
+            Assert.Same(d.com.cfg, extd.cfgcurrent)
+            d.com.Close()
+        End Using
+    End Sub
 
     <Fact>
     Public Sub ScopeSettingWritesTriggerDelayAndFrameRegisters()
