@@ -1,5 +1,6 @@
 Imports System.Diagnostics
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports vpwidget
 Imports vplib
@@ -270,5 +271,32 @@ Public Class LinkJobTests
         Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
         Assert.Equal(250.0, speed.editValue)
         Assert.Equal(0, speed.setVal)
+    End Sub
+
+    <Fact>
+    Public Sub PortChosenInThePortManagerIsUsedAndKept()
+        Dim sets As Object = GetType(MExtData).Assembly.GetType("vplib.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Dim oldcfg As String = sets.portcfg
+        Try
+            extd.portlist = New portlC("manual|" & New portd("Bench", board.port).cfg())
+            d.portd = New portd("None", "/dev/vpl_none")
+            PortManager.init(Nothing, Nothing)
+            Using p As New PortManager
+                Dim bf As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                GetType(PortManager).GetMethod("populatefromlist", bf).Invoke(p, Nothing)
+                Dim l As ListBox = CType(GetType(PortManager).GetProperty("ListBox2", bf).GetValue(p), ListBox)
+                ' The ports present on this machine are offered.
+                Assert.Contains("Bench (" & board.port & ")", l.Items.Cast(Of String))
+                Assert.DoesNotContain(d.portd.list, l.Items.Cast(Of String))
+                l.SelectedItem = "Bench (" & board.port & ")"
+                GetType(PortManager).GetMethod("OK_Button_Click", bf).Invoke(p, {Nothing, Nothing})
+            End Using
+            Assert.Equal(board.port, d.portd.port)
+            Assert.Equal("Using Bench", PortManager.portdrop.Text)
+            Assert.Equal(extd.portlist.text, sets.portcfg)
+        Finally
+            sets.portcfg = oldcfg
+            sets.Save()
+        End Try
     End Sub
 End Class
