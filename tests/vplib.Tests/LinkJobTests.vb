@@ -63,6 +63,13 @@ Public Class PtyBoard
         Return v
     End Function
 
+    ''' <summary>Answers the next status request (249) as done.</summary>
+    Public Sub answerStatus()
+        While take(1)(0) <> 249
+        End While
+        put(New Byte() {254})
+    End Sub
+
     ''' <summary>Takes a boot image (command and longs) and answers the first status request.</summary>
     Public Function takeImage(ByRef cmd As UInteger) As Byte()
         cmd = long3()
@@ -70,9 +77,7 @@ Public Class PtyBoard
         For i As Integer = 1 To CInt(long3())
             img.AddRange(BitConverter.GetBytes(long3()))
         Next
-        While take(1)(0) <> 249
-        End While
-        put(New Byte() {254})
+        answerStatus()
         Return img.ToArray
     End Function
 
@@ -298,5 +303,36 @@ Public Class LinkJobTests
             sets.portcfg = oldcfg
             sets.Save()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub LoadEepromWaitsForEraseProgramAndVerify()
+        d.fn = Path.Combine(dir, "p.binary")
+        File.WriteAllBytes(d.fn, {9, 8, 7, 6})
+        Dim cmd As UInteger, got() As Byte = Nothing
+        Dim t As Task = Task.Run(Sub()
+                                     board.answerReset(1)
+                                     got = board.takeImage(cmd)
+                                     board.answerStatus()
+                                     board.answerStatus()
+                                 End Sub)
+        d.how = compilerC.doS.connect
+        d.toEEPROM = True
+        Assert.True(linkG.link())
+        t.Wait()
+        Assert.Equal(3UI, cmd)
+        Assert.Equal(New Byte() {9, 8, 7, 6}, got)
+    End Sub
+
+    <Fact>
+    Public Sub IdentifyRejectsABoardThatDoesNotEchoTheSequence()
+        Dim t As Task = Task.Run(Sub()
+                                     board.take(509)
+                                     board.put(Enumerable.Repeat(CByte(255), 258).ToArray)
+                                 End Sub)
+        Assert.False(linkG.getversion())
+        t.Wait()
+        Assert.Equal("", d.rslt)
+        Assert.False(d.lresult.found)
     End Sub
 End Class
