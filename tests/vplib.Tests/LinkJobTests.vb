@@ -335,4 +335,24 @@ Public Class LinkJobTests
         Assert.Equal("", d.rslt)
         Assert.False(d.lresult.found)
     End Sub
+
+    <Fact>
+    Public Sub BluetoothPortLoadsTheImageOverTheRunningLink()
+        d.portd.bluetooth = "20,64"
+        d.fn = Path.Combine(dir, "p.binary")
+        File.WriteAllBytes(d.fn, {5, 6, 7})
+        Dim got() As Byte = Nothing
+        Dim t As Task = Task.Run(Sub()
+                                     ' Length request, then the image after its header and length; each is acknowledged with 42.
+                                     Assert.Equal(New Byte() {0, 0, &HAA, 1, &H14}, board.take(5))
+                                     board.put({42})
+                                     got = board.take(8)
+                                     board.put({42})
+                                     Assert.Equal(New Byte() {35, 33}, board.take(2))
+                                 End Sub)
+        d.how = compilerC.doS.connect
+        Assert.True(linkG.link())
+        t.Wait()
+        Assert.Equal(New Byte() {35, 165, 90, 3, 0, 5, 6, 7}, got)
+    End Sub
 End Class
