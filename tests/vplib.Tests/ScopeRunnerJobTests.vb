@@ -79,6 +79,38 @@ Public Class ScopeRunnerJobTests
     End Function
 
     <Fact>
+    Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
+        Dim failed As Exception = Nothing, started As Boolean
+        Dim t As New Threading.Thread(
+            Sub()
+                Try
+                    Dim f As Form = Program.start({"vplib.exe", "propscope"}, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
+                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
+                    ' Once the firmware load has run its course (its progress dialog closed).
+                    AddHandler poll.Tick,
+                        Sub()
+                            If d.how <> compilerC.doS.loadcfg OrElse Application.OpenForms.Count > 1 Then Return
+                            poll.Stop()
+                            started = extd.framegraph IsNot Nothing AndAlso mpscope Is f
+                            f.Dispose()
+                            Application.ExitThread()
+                        End Sub
+                    poll.Start()
+                    Application.Run(f)
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        t.Join(60000)
+        extd.running = False
+        Assert.Null(failed)
+        Assert.True(started)
+    End Sub
+
+    <Fact>
     Public Sub ScopeLoadsItsFirmwareAndLinks()
         Using board As New PtyBoard
             d = Nothing
