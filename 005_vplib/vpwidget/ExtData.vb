@@ -428,6 +428,8 @@ Public MustInherit Class ExtData
                 globals.extd.tv.len = len
                 globals.extd.tv.data = data
             End If
+            ' A scope frame section's length is the one the link's frame readers step by.
+            If q = 2 AndAlso globals.extd IsNot Nothing Then globals.extd.qslen = len
             Return len + initres
         End Function
 

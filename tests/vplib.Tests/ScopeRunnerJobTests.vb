@@ -148,6 +148,61 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
+    Public Sub ScopeFrameFromTheLinkIsReordered()
+        Using board As New PtyBoard
+            d = Nothing
+            extd.portlist = New portlC("manual|")
+            extd.portlist.isautomode = False
+            extd.switchdevice(PropellerC.text, "Board")
+            d.portd = New portd("Board", board.port)
+            d.custom = New customC.nodeC("propscope") With {.maxbaud = 2000000}
+            linkG = New linkerc
+            gtabs = New TabControl
+            gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
+            scope()
+            extd.framegraph = New graphV
+            ' The cfg names one section, a scope frame (type 2) of 256 bytes.
+            Const len As Integer = 256
+            Dim m As New MemoryStream, w As New BinaryWriter(m)
+            w.Write(New Byte() {&H5A, &HA5}) : w.Write(7 Or (2 << 8)) : w.Write(1) : w.Write(80000000)
+            For i As Integer = 0 To 5
+                w.Write(0S)
+            Next
+            w.Write(CShort(len)) : w.Write(0S)
+            For i As Integer = 1 To 7
+                w.Write(0)
+            Next
+            ' The frame: a header with its counter at 32 and 10 clocks a bit at 20, the four streams'
+            ' longs, their positions last (as in ScopeFrameIsReorderedIntoSlots).
+            Dim f(len - 1) As Byte
+            For i As Integer = 0 To (len - &H24 - 16) \ 4 - 1
+                BitConverter.GetBytes(i).CopyTo(f, &H24 + 4 * i)
+            Next
+            BitConverter.GetBytes(10).CopyTo(f, 20)
+            BitConverter.GetBytes(1).CopyTo(f, 32)
+            For i As Integer = 0 To 3
+                BitConverter.GetBytes(370 + 10 * i).CopyTo(f, len - 16 + 4 * i)
+            Next
+            Dim t As Task = Task.Run(Sub()
+                                         board.put(m.ToArray.Concat(m.ToArray).ToArray)
+                                         board.take(5)
+                                         board.put(New Byte() {&H5B, &H1A}.Concat(f).Concat({CByte(&HA5), CByte(0)}).ToArray)
+                                     End Sub)
+            d.how = compilerC.doS.connectlv
+            Assert.True(linkG.link())
+            Assert.True(linkG.processCfg(d, False), d.lresult.config)
+            t.Wait(5000)
+            Dim sw = Diagnostics.Stopwatch.StartNew
+            While extd.qsdata(0) <> 1 AndAlso sw.ElapsedMilliseconds < 3000
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Equal(len, extd.qslen)
+            Assert.Equal({1, 2, 3, 4}, extd.qsdata.Take(4).ToArray)
+            d.com.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ScopeSettingWritesTriggerDelayAndFrameRegisters()
         Dim ps = scope()
         framegraph()
