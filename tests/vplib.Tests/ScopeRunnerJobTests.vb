@@ -27,7 +27,7 @@ Public Class ScopeRunnerJobTests
     Public Sub New()
         Directory.CreateDirectory(Path.Combine(dir, "lib"))
         extd = New MExtData With {.appdir = dir, .dir = dir, .mode = 1}
-        d = device(New PropellerC, link, "c0", "c1", "c2", "c3", "c4", "c5", "c6", "c7", "c8", "c9", "c10", "c11", "c12", "vin addr=200")
+        d = device(New PropellerC, link, "c0", "c1", "c2", "c3 addr=40", "c4", "c5", "c6", "c7", "c8", "c9", "c10", "c11", "c12", "vin addr=200")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -224,6 +224,16 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
+    Public Sub ScopeWindowTooWideMovesItsCentre()
+        Dim ps = scope()
+        d.dat.ch(3).editValue = 1
+        ' Width 4 about 1 fits neither -1.5..1.5 nor 0..4.7; about 2 it fits the second.
+        Assert.True(ps.setv(4, 4))
+        Assert.Equal("40=2!", link.sent(0))
+        Assert.Equal(4.0, d.dat.ch(4).editValue)
+    End Sub
+
+    <Fact>
     Public Sub ProbeGainScalesTheVerticalSetting()
         Dim ps = scope()
         framegraph()
@@ -250,6 +260,10 @@ Public Class ScopeRunnerJobTests
         extd.doeeprom(eeprom())
         Assert.True(extd.hasdac)
         Assert.Equal(CByte(AscW("P"c)), ps.cfg(&H80))
+        ' A card with no name has no DAC.
+        extd.doeeprom(New String(ChrW(0), &H90))
+        Assert.False(extd.hasdac)
+        extd.doeeprom(eeprom())
         ' Readings 100 and 510 are 4.1 apart and 512 reads 0: 0.01 a count.
         ps.psadc.hwadjust(40)
         Assert.Equal(-5.12, d.dat.ch(8).vmin, 9)
