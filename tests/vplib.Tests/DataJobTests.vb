@@ -9,6 +9,8 @@ Imports vplib
 Public Class DataJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_dj_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly oldmf As Form = mf
 
@@ -41,6 +43,7 @@ Public Class DataJobTests
         mf.Dispose()
         mf = oldmf
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     <Fact>

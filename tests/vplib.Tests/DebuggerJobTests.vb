@@ -9,6 +9,8 @@ Imports vpwidget
 Public Class DebuggerJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     ''' <summary>A link that keeps every word written as (address, value).</summary>
     Private Class RecordingLink
         Inherits ComlinkC
@@ -43,6 +45,7 @@ Public Class DebuggerJobTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>The command word (at dbptr + 8) of the last command written.</summary>

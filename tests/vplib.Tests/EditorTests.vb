@@ -12,6 +12,8 @@ Imports VPEdit.TextEditor.Document
 Public Class EditorTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpedtest" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
@@ -21,6 +23,7 @@ Public Class EditorTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>Opens text as a file in a new tab, as the program opens a file.</summary>

@@ -119,6 +119,8 @@ End Class
 Public Class LinkJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_lk_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly board As New PtyBoard
 
@@ -137,6 +139,7 @@ Public Class LinkJobTests
         d.com.Close()
         board.Dispose()
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     <Fact>

@@ -11,6 +11,8 @@ Imports vpwidget
 Public Class MainWindowTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpmain" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
@@ -20,6 +22,7 @@ Public Class MainWindowTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>A designer control of the form, by its field name.</summary>

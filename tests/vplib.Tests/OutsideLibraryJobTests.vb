@@ -7,6 +7,8 @@ Imports vplib
 Public Class OutsideLibraryJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_ol_" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
@@ -18,6 +20,7 @@ Public Class OutsideLibraryJobTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.SetCurrentDirectory(Path.GetTempPath())
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     Private Function spin(ByVal name As String, ByVal ParamArray lines() As String) As String

@@ -11,6 +11,8 @@ Imports vpwidget
 Public Class PluginJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpplug" & Guid.NewGuid.ToString("N"))
     Private ReadOnly plugins As String = Path.Combine(dir, "plugins") & Path.DirectorySeparatorChar
 
@@ -31,6 +33,7 @@ Public Class PluginJobTests
         mf = Nothing
         mfvp = Nothing
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>A plug-in archive (password "v+p") holding the named entries, each with its name as text.</summary>

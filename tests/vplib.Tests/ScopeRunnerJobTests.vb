@@ -21,6 +21,8 @@ End Class
 Public Class ScopeRunnerJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_sr_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly link As New RecordingLink
 
@@ -32,6 +34,7 @@ Public Class ScopeRunnerJobTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>A device with the channels named (each in order) and values 0, 10, 20, ... on them.</summary>

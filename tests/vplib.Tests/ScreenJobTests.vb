@@ -11,6 +11,8 @@ Imports vpwidget
 Public Class ScreenJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpscreen" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
@@ -36,6 +38,7 @@ Public Class ScreenJobTests
         If gr IsNot Nothing Then gr.Dispose()
         gr = Nothing
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>A designer control (or WithEvents field) of o, by its name.</summary>

@@ -7,6 +7,8 @@ Imports vplib
 Public Class SettingsLicenceStringTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly s As vplib.My.MySettings = vplib.My.MySettings.Default
 
     Public Sub New()
@@ -19,6 +21,7 @@ Public Class SettingsLicenceStringTests
         Globals.clearEtc("firstuse")
         s.emailReg = String.Empty
         s.codeReg = String.Empty
+        leftAsFound.Dispose()
     End Sub
 
     <Fact>

@@ -11,6 +11,8 @@ Imports vpwidget
 Public Class StartTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vplib_Start_" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
@@ -21,6 +23,7 @@ Public Class StartTests
     Public Sub Dispose() Implements IDisposable.Dispose
         startupopt = New startupc
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     <Fact>

@@ -9,6 +9,8 @@ Imports vpwidget
 Public Class WidgetJobTests
     Implements IDisposable
 
+    Private ReadOnly leftAsFound As New ProgramGlobals
+
     ''' <summary>A link that keeps every word written as (address, value).</summary>
     Private Class RecordingLink
         Inherits ComlinkC
@@ -40,6 +42,7 @@ Public Class WidgetJobTests
         gr.Dispose()
         gr = Nothing
         Directory.Delete(dir, True)
+        leftAsFound.Dispose()
     End Sub
 
     ''' <summary>
