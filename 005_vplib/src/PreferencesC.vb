@@ -70,9 +70,9 @@ Public Class PreferencesC
             For Each s As String In folderL.Items
                 ol.Add(s)
             Next
-            ' Entries are joined with "|" here and split on "|" in fillfields, so a folder
-            ' round-trips only if it contains no "|".
-            cb.otherfirmware = String.Join("|", ol.ToArray)
+            ' Entries are joined with ";" here, as the file pane (filesP) splits and writes them,
+            ' and split on ";" in fillfields, so a folder round-trips only if it contains no ";".
+            cb.otherfirmware = String.Join(";", ol.ToArray)
             cb.Save()
             mfiles.upd()
         Catch ex As Exception
@@ -147,8 +147,9 @@ Public Class PreferencesC
                     baudB.SelectedIndex = 4
             End Select
             Dim o As ListBox = folderL
+            o.Items.Clear()
             ' An empty setting splits into one empty string, which is added as a blank entry.
-            For Each s As String In cb.otherfirmware.Split("|"c)
+            For Each s As String In cb.otherfirmware.Split(";"c)
                 o.Items.Add(s)
             Next
             o = Nothing

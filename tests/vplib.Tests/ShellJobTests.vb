@@ -1,0 +1,332 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports vplib
+Imports vpwidget
+
+''' <summary>The application shell's jobs: registration, the trial nag, exit, the Edit menu's
+''' clipboard routing, connection info, preferences, About, the web pages, error and message
+''' reporting and the main-form callbacks.</summary>
+<Collection("vplib globals")>
+Public Class ShellJobTests
+    Implements IDisposable
+
+    Private ReadOnly leftAsFound As New ProgramGlobals
+    Private ReadOnly oldd As compilerC = d
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpshell" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly s As vplib.My.MySettings = vplib.My.MySettings.Default
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .visdir = AppDomain.CurrentDomain.BaseDirectory}
+        linkG = New linkerc
+        Globals.clearEtc("firstuse")
+        s.emailReg = String.Empty
+        s.codeReg = String.Empty
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Globals.clearEtc("firstuse")
+        s.emailReg = String.Empty
+        s.codeReg = String.Empty
+        Directory.Delete(dir, True)
+        d = oldd
+        leftAsFound.Dispose()
+    End Sub
+
+    Private Shared Function ctl(ByVal f As Object, ByVal name As String) As Object
+        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
+    End Function
+
+    Private Shared Sub click(ByVal f As Object, ByVal name As String)
+        Dim c = ctl(f, name)
+        If TypeOf c Is ToolStripItem Then CType(c, ToolStripItem).PerformClick() Else CType(c, Button).PerformClick()
+    End Sub
+
+    ''' <summary>Runs act on the first open form of type T while a modal loop shows it.</summary>
+    Private Shared Function whenShown(Of T As Form)(ByVal act As Action(Of T)) As Windows.Forms.Timer
+        Dim tm As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Stop()
+                                act(f)
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    ''' <summary>A page of extd.weburl: a script that notes its start in the file "opened".</summary>
+    Private Function page(ByVal name As String) As String
+        extd.weburl = Path.Combine(dir, "{0}page")
+        Dim fn = Path.Combine(dir, name & "page")
+        File.WriteAllText(fn, "#!/bin/sh" & vbLf & "echo " & name & " > '" & Path.Combine(dir, "opened") & "'" & vbLf)
+        Process.Start("chmod", "+x '" & fn & "'").WaitForExit()
+        Return Path.Combine(dir, "opened")
+    End Function
+
+    Private Shared Function waitFile(ByVal fn As String) As String
+        For i = 1 To 100
+            If File.Exists(fn) AndAlso New FileInfo(fn).Length > 0 Then Return File.ReadAllText(fn).Trim
+            Thread.Sleep(50)
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub RegisterDialogKeepsWhatIsTypedAndACodeThatDoesNotVerifyRegistersNothing()
+        Using m As New m1
+            md = m : mf = m
+            Dim stays As Boolean
+            whenShown(Of Reg)(Sub(r)
+                                  CType(ctl(r, "emailT"), TextBox).Text = " user@example.com "
+                                  CType(ctl(r, "codeT"), TextBox).Text = "AAAA"
+                                  click(r, "regB")
+                                  stays = r.Visible
+                                  click(r, "Cancel_Button")
+                              End Sub)
+            extd.showreg(String.Empty)
+            Assert.True(stays)
+        End Using
+        Assert.Equal("user@example.com", s.emailReg)
+        Assert.Equal("AAAA", s.codeReg)
+        Dim msg As String = Nothing
+        Assert.False(Register.amIregistered(msg))
+    End Sub
+
+    <Fact>
+    Public Sub TrialNagShowsTheDaysLeftAndBuyOpensThePurchasePage()
+        Dim opened = page(htm_host)
+        Using n As New Ng
+            Assert.Equal(CStr(Register.trialDays), CStr(ctl(n, "Label4").Text))
+            n.Show()
+            click(n, "Button1")
+            Assert.False(n.Visible)
+        End Using
+        Assert.Equal(htm_host, waitFile(opened))
+    End Sub
+
+    <Fact>
+    Public Sub CheckForUpdatesOpensTheWebSite()
+        Dim opened = page(String.Empty)
+        Using m As New m1
+            click(m, "CheckForUpdatesToolStripMenuItem")
+        End Using
+        Assert.Equal(String.Empty, waitFile(opened))
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsVersionLicenceTextAndLogo()
+        extd.mode = EMode.Pro
+        Using a As New About
+            a.Show()
+            Assert.Contains(GetType(m1).Assembly.GetName.Version.Major & "." & GetType(m1).Assembly.GetName.Version.Minor, CStr(ctl(a, "LabelProductName").Text))
+            Assert.Equal(Register.rgstrgetAbout(), CStr(ctl(a, "LabelVersion").Text))
+            Assert.NotNull(CType(ctl(a, "LogoPictureBox"), PictureBox).Image)
+        End Using
+    End Sub
+    ''' <summary>Starts the program with a source file as a user does, runs act on its window once the
+    ''' file is open in the editor, then ends the message loop if act has not closed the window.</summary>
+    Private Function runMain(ByVal act As Action(Of Form)) As String
+        Dim fn As String = Path.Combine(dir, "Main.spin")
+        File.WriteAllText(fn, "PUB main" & vbCrLf)
+        Dim failed As Exception = Nothing, ran As Boolean
+        Dim t As New Thread(
+            Sub()
+                Try
+                    mdbg = Nothing : d = Nothing
+                    Dim f As Form = Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
+                    AddHandler poll.Tick, Sub()
+                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> fn Then Return
+                                              poll.Stop()
+                                              ran = True
+                                              Try
+                                                  act(f)
+                                              Catch ex As Exception
+                                                  failed = ex
+                                              End Try
+                                              If Not f.IsDisposed Then f.Dispose() : Application.ExitThread()
+                                          End Sub
+                    poll.Start()
+                    Application.Run(f)
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        If Not t.Join(60000) Then Throw New TimeoutException(Globals.getTrace())
+        extd.running = False
+        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+        If Not ran Then Throw New Exception("the file did not open: " & Globals.getTrace())
+        Return fn
+    End Function
+
+    <Fact>
+    Public Sub ExitSavesTheOpenFileAndNagsTheTrialUser()
+        s.spinFname = String.Empty
+        Dim days As String = Nothing, closed As Boolean
+        Dim fn = runMain(Sub(f)
+                             whenShown(Of Ng)(Sub(n)
+                                                  days = n.Controls.Find("Label4", True)(0).Text
+                                                  n.Close()
+                                              End Sub)
+                             click(f, "ExitToolStripMenuItem")
+                             closed = f.IsDisposed
+                         End Sub)
+        Assert.True(closed)
+        Assert.Equal(fn, s.spinFname)
+        Assert.Equal(CStr(Register.daysleft()), days)
+    End Sub
+
+    <Fact>
+    Public Sub EditMenuCutsAndPastesInTheEditor()
+        Dim after As String = Nothing
+        runMain(Sub(f)
+                    f.ActiveControl = mEditor.np
+                    mEditor.np.ActiveTextAreaControl.SelectionManager.SetSelection(New VPEdit.TextEditor.Document.TextLocation(0, 0), New VPEdit.TextEditor.Document.TextLocation(3, 0))
+                    click(f, "CutToolStripMenuItem")
+                    after = mEditor.np.Text
+                    click(f, "PasteToolStripMenuItem")
+                    click(f, "PasteToolStripMenuItem")
+                    after &= "|" & mEditor.np.Text
+                End Sub)
+        Assert.Equal(" main" & vbCrLf & "|PUBPUB main" & vbCrLf, after)
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionLabelShowsDeviceAndPort()
+        d = New compilerC With {.name = "Propeller", .portd = New portd("Board", "/dev/ttyUSB0")}
+        Dim info As String = Nothing
+        Using m As New m1
+            whenShown(Of ConnectionInfo)(Sub(c)
+                                             info = c.Controls.OfType(Of TextBox).First.Text
+                                             c.Close()
+                                         End Sub)
+            click(m, "CstatusL")
+        End Using
+        Assert.Contains("Propeller", info)
+        Assert.Contains("/dev/ttyUSB0", info)
+    End Sub
+
+    <Fact>
+    Public Sub MainFormCallbacksNameTheDeviceSetTheTitleAndGoToTheEditor()
+        d = New compilerC With {.name = "Propeller", .portd = New portd("Board", "/dev/ttyUSB0")}
+        Using m As New m1
+            mf = m
+            Dim tabs As TabControl = CType(ctl(m, "vpTabs"), TabControl)
+            For Each t As String In {allviews, "a"}
+                tabs.TabPages.Add(New TabPage(t) With {.Tag = t})
+            Next
+            gtabs = tabs
+            Assert.NotEqual(IntPtr.Zero, m.Handle)
+            Assert.Equal("Propeller, Board", m.geth())
+            m.settitle("Prog.spin")
+            Assert.Equal("Prog.spin", m.Text)
+            tabs.SelectedIndex = 1
+            m1.gotoedit()
+            Assert.Equal(0, tabs.SelectedIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreferencesSaveTheFieldsDefaultResetsThemAndLayoutsClear()
+        s.autoL = "10" : s.baud = 115200 : s.tabs = 4
+        s.otherfirmware = "/opt/fw;/opt/fw2"
+        Dim folders As String() = Nothing, kept As String = Nothing, saved As Byte, tabsize As String = Nothing, layouts As Integer = -1
+        runMain(Sub(m)
+                    whenShown(Of PreferencesC)(Sub(f)
+                                                   kept = s.otherfirmware
+                                                   folders = CType(ctl(f, "folderL"), ListBox).Items.Cast(Of String).ToArray
+                                                   CType(ctl(f, "tabsize"), TextBox).Text = "50"
+                                                   click(f, "OK_Button")
+                                               End Sub)
+                    click(m, "ProgramPreferencesToolStripMenuItem")
+                    saved = s.tabs
+                    mdbg.layouts("editor") = 40
+                    whenShown(Of PreferencesC)(Sub(f)
+                                                   click(f, "Button3")
+                                                   layouts = mdbg.layouts.Count
+                                                   click(f, "defaultB")
+                                                   tabsize = CType(ctl(f, "tabsize"), TextBox).Text
+                                                   folders = folders.Concat({"-"}).Concat(CType(ctl(f, "folderL"), ListBox).Items.Cast(Of String)).ToArray
+                                                   click(f, "Cancel_Button")
+                                               End Sub)
+                    click(m, "ProgramPreferencesToolStripMenuItem")
+                End Sub)
+        Assert.Equal(CByte(20), saved)
+        Assert.Equal(0, layouts)
+        Assert.Equal(s.tabs.ToString, tabsize)
+        ' The firmware folders are the setting's, one a line as the file pane keeps them; then
+        ' the default's (none).
+        Assert.StartsWith("/opt/fw;/opt/fw2", kept)
+        Assert.Equal(kept.Split(";"c).Concat({"-", ""}), folders)
+    End Sub
+
+    <Fact>
+    Public Sub ErrorReportShowsTheMessageAndAbortClosesTheMainWindow()
+        extd.running = True
+        Dim body As String = Nothing
+        Using m As New Form
+            mf = m : md = m
+            m.Show()
+            whenShown(Of ErrMsg)(Sub(e)
+                                     body = CType(GetType(ErrMsg).GetField("body", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(e), RichTextBox).Text
+                                     For Each b In e.Controls.OfType(Of FlowLayoutPanel).First.Controls.OfType(Of Button)()
+                                         If b.DialogResult = DialogResult.Abort Then b.PerformClick()
+                                     Next
+                                 End Sub)
+            Assert.False(extd.errmsg(New Exception("boom"), "while testing"))
+            Assert.True(m.IsDisposed)
+        End Using
+        Assert.Contains("while testing", body)
+        Assert.Contains("boom", body)
+    End Sub
+
+    <Fact>
+    Public Sub UserErrorCarriesItsHelpLinkOnTheWebSite()
+        extd.running = True
+        extd.weburl = "http://127.0.0.1/{0}"
+        Dim link As String = Nothing, text As String = Nothing
+        Using m As New Form
+            mf = m : md = m
+            m.Show()
+            whenShown(Of UserErrMsg)(Sub(e)
+                                         link = e.link.Text
+                                         text = e.t.Text
+                                         e.Close()
+                                     End Sub)
+            extd.errmsg(New vpex("no such channel", "chan"), "config")
+            Assert.False(m.IsDisposed)
+        End Using
+        Assert.Equal("no such channel", text)
+        Assert.Equal("http://127.0.0.1/?type=conf&content=chan", link)
+    End Sub
+
+    <Fact>
+    Public Sub MessageAndTextViewShowTheirText()
+        extd.weburl = "http://127.0.0.1/{0}"
+        Dim shown As String = Nothing, link As String = Nothing
+        Using m As New Form
+            mf = m
+            m.Show()
+            whenShown(Of LMsg)(Sub(l)
+                                   shown = l.Text & ":" & l.TextBox1.Text
+                                   link = l.LinkLabel1.Text
+                                   l.Close()
+                               End Sub)
+            extd.msgl("port busy", "ports", "Note")
+            whenShown(Of viewText)(Sub(v)
+                                       v.Button1.PerformClick()
+                                       v.Close()
+                                   End Sub)
+            extd.viewtext("line 1" & vbCrLf & "line 2", "Listing")
+        End Using
+        Assert.Equal("Note:port busy", shown)
+        Assert.Equal("http://127.0.0.1/?type=lsc&content=ports", link)
+        Assert.Equal("line 1" & vbCrLf & "line 2", Clipboard.GetText)
+    End Sub
+End Class
