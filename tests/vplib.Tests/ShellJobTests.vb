@@ -16,6 +16,7 @@ Public Class ShellJobTests
     Private ReadOnly oldd As compilerC = d
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpshell" & Guid.NewGuid.ToString("N"))
     Private ReadOnly s As vplib.My.MySettings = vplib.My.MySettings.Default
+    Private ReadOnly main As String = Path.Combine(dir, "Main.spin")
 
     Public Sub New()
         Directory.CreateDirectory(dir)
@@ -86,7 +87,7 @@ Public Class ShellJobTests
                                   stays = r.Visible
                                   click(r, "Cancel_Button")
                               End Sub)
-            extd.showreg(String.Empty)
+            click(m, "RegisterProductToolStripMenuItem")
             Assert.True(stays)
         End Using
         Assert.Equal("user@example.com", s.emailReg)
@@ -126,24 +127,25 @@ Public Class ShellJobTests
             Assert.NotNull(CType(ctl(a, "LogoPictureBox"), PictureBox).Image)
         End Using
     End Sub
-    ''' <summary>Starts the program with a source file as a user does, runs act on its window once the
-    ''' file is open in the editor, then ends the message loop if act has not closed the window.</summary>
-    Private Function runMain(ByVal act As Action(Of Form)) As String
-        Dim fn As String = Path.Combine(dir, "Main.spin")
-        File.WriteAllText(fn, "PUB main" & vbCrLf)
+    ''' <summary>Starts the program with the source file main as a user does (first runs on its thread
+    ''' before the window loads), runs act on the window once the file is open in the editor and ends
+    ''' the message loop if act has not closed the window; False when the file never opened.</summary>
+    Private Function runMain(ByVal act As Action(Of Form), Optional ByVal first As Action = Nothing) As Boolean
+        File.WriteAllText(main, "PUB main" & vbCrLf)
         Dim failed As Exception = Nothing, ran As Boolean
         Dim t As New Thread(
             Sub()
                 Try
                     mdbg = Nothing : d = Nothing
-                    Dim f As Form = Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim f As Form = Program.start({"vplib.exe", main}, AppDomain.CurrentDomain.BaseDirectory)
+                    If first IsNot Nothing Then first()
                     Dim poll As New Windows.Forms.Timer With {.Interval = 100}
                     AddHandler poll.Tick, Sub()
-                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> fn Then Return
+                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> main Then Return
                                               poll.Stop()
                                               ran = True
                                               Try
-                                                  act(f)
+                                                  If act IsNot Nothing Then act(f)
                                               Catch ex As Exception
                                                   failed = ex
                                               End Try
@@ -161,31 +163,41 @@ Public Class ShellJobTests
         If Not t.Join(60000) Then Throw New TimeoutException(Globals.getTrace())
         extd.running = False
         If failed IsNot Nothing Then Throw New Exception("in the program", failed)
-        If Not ran Then Throw New Exception("the file did not open: " & Globals.getTrace())
-        Return fn
+        Return ran
     End Function
+
+    <Fact>
+    Public Sub StartWithTheTrialOverAsksForARegistrationAndEndsWithoutOne()
+        Globals.setETC("firstuse", Date.UtcNow.AddDays(-(Register.trialDays + 1)).ToString("o"))
+        Dim asked As Boolean
+        Assert.False(runMain(Nothing, Sub() whenShown(Of Reg)(Sub(r)
+                                                                  asked = True
+                                                                  click(r, "Cancel_Button")
+                                                              End Sub)))
+        Assert.True(asked)
+    End Sub
 
     <Fact>
     Public Sub ExitSavesTheOpenFileAndNagsTheTrialUser()
         s.spinFname = String.Empty
         Dim days As String = Nothing, closed As Boolean
-        Dim fn = runMain(Sub(f)
+        Assert.True(runMain(Sub(f)
                              whenShown(Of Ng)(Sub(n)
                                                   days = n.Controls.Find("Label4", True)(0).Text
                                                   n.Close()
                                               End Sub)
                              click(f, "ExitToolStripMenuItem")
                              closed = f.IsDisposed
-                         End Sub)
+                         End Sub))
         Assert.True(closed)
-        Assert.Equal(fn, s.spinFname)
+        Assert.Equal(main, s.spinFname)
         Assert.Equal(CStr(Register.daysleft()), days)
     End Sub
 
     <Fact>
     Public Sub EditMenuCutsAndPastesInTheEditor()
         Dim after As String = Nothing
-        runMain(Sub(f)
+        Assert.True(runMain(Sub(f)
                     f.ActiveControl = mEditor.np
                     mEditor.np.ActiveTextAreaControl.SelectionManager.SetSelection(New VPEdit.TextEditor.Document.TextLocation(0, 0), New VPEdit.TextEditor.Document.TextLocation(3, 0))
                     click(f, "CutToolStripMenuItem")
@@ -193,7 +205,7 @@ Public Class ShellJobTests
                     click(f, "PasteToolStripMenuItem")
                     click(f, "PasteToolStripMenuItem")
                     after &= "|" & mEditor.np.Text
-                End Sub)
+                End Sub))
         Assert.Equal(" main" & vbCrLf & "|PUBPUB main" & vbCrLf, after)
     End Sub
 
@@ -237,7 +249,7 @@ Public Class ShellJobTests
         s.autoL = "10" : s.baud = 115200 : s.tabs = 4
         s.otherfirmware = "/opt/fw;/opt/fw2"
         Dim folders As String() = Nothing, kept As String = Nothing, saved As Byte, tabsize As String = Nothing, layouts As Integer = -1
-        runMain(Sub(m)
+        Assert.True(runMain(Sub(m)
                     whenShown(Of PreferencesC)(Sub(f)
                                                    kept = s.otherfirmware
                                                    folders = CType(ctl(f, "folderL"), ListBox).Items.Cast(Of String).ToArray
@@ -256,7 +268,7 @@ Public Class ShellJobTests
                                                    click(f, "Cancel_Button")
                                                End Sub)
                     click(m, "ProgramPreferencesToolStripMenuItem")
-                End Sub)
+                End Sub))
         Assert.Equal(CByte(20), saved)
         Assert.Equal(0, layouts)
         Assert.Equal(s.tabs.ToString, tabsize)
