@@ -77,23 +77,26 @@ Public Class ShellJobTests
 
     <Fact>
     Public Sub RegisterDialogKeepsWhatIsTypedAndACodeThatDoesNotVerifyRegistersNothing()
+        Dim stays As Boolean, kept As String = Nothing, registered As Boolean = True
         Using m As New m1
             md = m : mf = m
-            Dim stays As Boolean
             whenShown(Of Reg)(Sub(r)
                                   CType(ctl(r, "emailT"), TextBox).Text = " user@example.com "
                                   CType(ctl(r, "codeT"), TextBox).Text = "AAAA"
                                   click(r, "regB")
                                   stays = r.Visible
+                                  kept = s.emailReg & "/" & s.codeReg
+                                  registered = Register.amIregistered(Nothing)
+                                  ' Clearing the registration empties what was kept.
+                                  click(r, "regrs")
                                   click(r, "Cancel_Button")
                               End Sub)
             click(m, "RegisterProductToolStripMenuItem")
             Assert.True(stays)
         End Using
-        Assert.Equal("user@example.com", s.emailReg)
-        Assert.Equal("AAAA", s.codeReg)
-        Dim msg As String = Nothing
-        Assert.False(Register.amIregistered(msg))
+        Assert.Equal("user@example.com/AAAA", kept)
+        Assert.False(registered)
+        Assert.Equal(String.Empty, s.emailReg & s.codeReg)
     End Sub
 
     <Fact>
