@@ -144,7 +144,7 @@ Partial Class PreferencesC
         '
         Me.baudB.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.baudB.FormattingEnabled = True
-        Me.baudB.Items.AddRange(New Object() {"1 seconds", "10 seconds", "100 seconds", "1000 seconds", "10000 seconds", "1000 seconds"})
+        Me.baudB.Items.AddRange(New Object() {"1M", "460.8k", "230.4k", "115.2k", "9600", "38400"})
         Me.baudB.Location = New System.Drawing.Point(224, 15)
         Me.baudB.Name = "baudB"
         Me.baudB.Size = New System.Drawing.Size(101, 21)
