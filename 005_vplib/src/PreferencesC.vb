@@ -117,6 +117,7 @@ Public Class PreferencesC
             ContrastT.Text = cb.contrast
             GammaT.Text = cb.gamma
             tabsize.Text = cb.tabs.ToString()
+            sampleT.Text = cb.sampleI.ToString()
             maintainBAK.Checked = cb.maintainBAK
             moveOld.Checked = cb.moveOld
             links.urlp = cb.helplinks

@@ -249,9 +249,9 @@ Public Class ShellJobTests
 
     <Fact>
     Public Sub PreferencesSaveTheFieldsDefaultResetsThemAndLayoutsClear()
-        s.autoL = "10" : s.baud = 115200 : s.tabs = 4
+        s.autoL = "10" : s.baud = 115200 : s.tabs = 4 : s.sampleI = 5
         s.otherfirmware = "/opt/fw;/opt/fw2"
-        Dim folders As String() = Nothing, kept As String = Nothing, saved As Byte, baud As Integer, tabsize As String = Nothing, layouts As Integer = -1
+        Dim folders As String() = Nothing, kept As String = Nothing, saved As Byte, baud, sample As Integer, tabsize As String = Nothing, layouts As Integer = -1
         Assert.True(runMain(Sub(m)
                     whenShown(Of PreferencesC)(Sub(f)
                                                    kept = s.otherfirmware
@@ -261,7 +261,7 @@ Public Class ShellJobTests
                                                End Sub)
                     click(m, "ProgramPreferencesToolStripMenuItem")
                     saved = s.tabs
-                    baud = s.baud
+                    baud = s.baud : sample = s.sampleI
                     mdbg.layouts("editor") = 40
                     whenShown(Of PreferencesC)(Sub(f)
                                                    click(f, "Button3")
@@ -274,7 +274,9 @@ Public Class ShellJobTests
                     click(m, "ProgramPreferencesToolStripMenuItem")
                 End Sub))
         Assert.Equal(CByte(20), saved)
+        ' What the dialog shows and OK did not change is saved as it was.
         Assert.Equal(115200, baud)
+        Assert.Equal(5, sample)
         Assert.Equal(0, layouts)
         Assert.Equal(s.tabs.ToString, tabsize)
         ' The firmware folders are the setting's, one a line as the file pane keeps them; then
