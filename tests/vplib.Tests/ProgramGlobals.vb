@@ -15,7 +15,9 @@ Friend NotInheritable Class ProgramGlobals
     Private ReadOnly _mf As Form = live(mf), _md As Control = live(md), _dialogC As Control = live(dialogC)
     Private ReadOnly _mfvp As m1 = live(mfvp), _mpscope As propscope = live(mpscope)
     Private ReadOnly _gtabs As TabControl = live(gtabs), _gr As UserControl = live(gr), _vlib As Widget_Library = live(vlib)
-    Private ReadOnly _widgets As wc = widgets, _linkG As linkerc = linkG
+    Private ReadOnly _widgets As wc = widgets, _linkG As linkerc = linkG, _stream As StreamC = live(stream)
+    ' A start of the program leaves its redraw thread here; a close before the next start's is made looks at it.
+    Private ReadOnly _redrawThread As Threading.Thread = redrawThread
     ' The program's module a starts once extd is set, as in the program; before that it is left alone
     ' (its fields are touched only in the methods below, as the runtime may start it on compiling them).
     Private ReadOnly started As Boolean = extd IsNot Nothing
@@ -44,7 +46,7 @@ Friend NotInheritable Class ProgramGlobals
 
     Private Shared Sub ready()
         mf = live(mf) : md = live(md) : dialogC = live(dialogC) : mfvp = live(mfvp)
-        mpscope = live(mpscope) : gtabs = live(gtabs) : gr = live(gr) : vlib = live(vlib)
+        mpscope = live(mpscope) : gtabs = live(gtabs) : gr = live(gr) : vlib = live(vlib) : stream = live(stream)
         If extd IsNot Nothing Then readyPanels()
     End Sub
 
@@ -59,7 +61,8 @@ Friend NotInheritable Class ProgramGlobals
     Public Sub Dispose() Implements IDisposable.Dispose
         If extd IsNot Nothing Then extd.running = False
         mf = _mf : md = _md : dialogC = _dialogC : mfvp = _mfvp : mpscope = _mpscope
-        gtabs = _gtabs : gr = _gr : vlib = _vlib : widgets = _widgets : linkG = _linkG
+        gtabs = _gtabs : gr = _gr : vlib = _vlib : widgets = _widgets : linkG = _linkG : stream = _stream
+        redrawThread = _redrawThread
         If started Then restorePanels()
         ready()
     End Sub
