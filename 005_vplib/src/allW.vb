@@ -967,11 +967,11 @@ Partial Public Class allW
     End Sub
 
     Public Function closeall(ByVal c As Char) As Boolean
-        For Each tp As TabPage In editTabs.TabPages
+        For Each tp As TabPage In editTabs.TabPages.Cast(Of TabPage).ToArray
             Dim ok As Boolean
             editTabs.SelectTab(tp)
             ' Stops at the first tab whose close is refused.
-            ok = doMenu(req._fileexit & c)
+            ok = doMenu(req._fileexit)
             If Not ok Then
                 Return False
             End If

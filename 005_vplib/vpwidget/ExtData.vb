@@ -10,8 +10,8 @@ Public MustInherit Class ExtData
 #Region "Constants used by the implementation"
     ''' <summary>Prefix of a file name kept relative to a base folder (makeFileLong).</summary>
     Protected Const cS As Char = "~"c
-    ''' <summary>Separator of the recent-files list.</summary>
-    Protected Const ct As String = "|"
+    ''' <summary>Separator of the recent-files list (m1 lists its entries split on it).</summary>
+    Protected Const ct As String = "||"
     Protected Const DoCS As String = "docs"
     Protected Const NewLib As String = "lib"
     Protected Const pluginS As String = "plugins"

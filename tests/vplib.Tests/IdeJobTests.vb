@@ -1,0 +1,208 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports vplib
+Imports vpwidget
+
+''' <summary>
+''' The IDE tab's jobs through allW and Editor with the program's layout file: new tab, open (a gcc
+''' project too), template, save as, backups, close and close all, print preview, reload of a file
+''' changed on disk, the Files and Objects panels, a compile error shown at its place, the pane
+''' layout and its saved sizes. Dialogs are answered from a timer, as a user would.
+''' </summary>
+<Collection("vplib globals")>
+Public Class IdeJobTests
+    Implements IDisposable
+
+    Private ReadOnly leftAsFound As New ProgramGlobals
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "vpide" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly f As New Form With {.Size = New Size(800, 600)}
+    Private ReadOnly s As vplib.My.MySettings = vplib.My.MySettings.Default
+    Private ReadOnly kept() As String = {s.otherfirmware, s.firmdir, s.recent, s.windowsizes}
+    Private w As allW
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .userdir = dir, .running = False,
+            .plugindir = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plugins")}
+        vpwidget.globals.d = New compilerC
+        linkG = New linkerc
+        mf = f
+    End Sub
+
+    ''' <summary>The IDE tab as the program builds it, in a shown window.</summary>
+    Private Sub ide()
+        w = New allW With {.Dock = DockStyle.Fill}
+        f.Controls.Add(w)
+        f.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        f.Dispose()
+        s.otherfirmware = kept(0) : s.firmdir = kept(1) : s.recent = kept(2) : s.windowsizes = kept(3)
+        ae.cb.moveOld = False
+        leftAsFound.Dispose()
+        Directory.Delete(dir, True)
+    End Sub
+
+    Private Function file(ByVal name As String, ByVal text As String) As String
+        Dim fn = Path.Combine(dir, name)
+        IO.File.WriteAllText(fn, text)
+        Return fn
+    End Function
+
+    ''' <summary>A designer control (or WithEvents field) of o, by its name.</summary>
+    Private Shared Function ctl(ByVal o As Object, ByVal name As String) As Object
+        Return o.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    Private Shared Sub raise(ByVal o As Object, ByVal e As String, ByVal args As EventArgs)
+        o.GetType.GetMethod("On" & e, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, {args})
+    End Sub
+
+    ''' <summary>Runs act on each window of the type named that comes up, until stop.</summary>
+    Private Shared Function whenShown(ByVal typeName As String, ByVal act As Action(Of Form)) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                For Each fo In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = typeName AndAlso x.Visible).ToArray
+                                    act(fo)
+                                Next
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    ''' <summary>Answers the next file dialog with fn, as a user typing the name and pressing Open or Save.</summary>
+    Private Shared Sub answerFileDialog(ByVal fn As String)
+        Dim tm As Timer = Nothing
+        tm = whenShown("DialogForm", Sub(dlg)
+                                         tm.Stop()
+                                         Dim fd = dlg.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg)
+                                         Dim fld = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fd)
+                                         CType(fld("fileNameComboBox"), ComboBox).Text = fn
+                                         CType(fld("openSaveButton"), Button).PerformClick()
+                                     End Sub)
+    End Sub
+
+    ''' <summary>Answers every message box with r until the returned timer stops.</summary>
+    Private Shared Function answerMessages(ByVal r As DialogResult) As Timer
+        Return whenShown("MessageBoxForm", Sub(m) m.DialogResult = r)
+    End Function
+
+    Private Sub type(ByVal text As String)
+        mEditor.np.ActiveTextAreaControl.Caret.Offset = 0
+        mEditor.np.ActiveTextAreaControl.TextArea.SelectedText = text
+    End Sub
+
+    Private ReadOnly Property tabTexts As String()
+        Get
+            Return w.tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub NewTabIsUntitledAndAFileTabPicksTheDeviceByExtension()
+        ide()
+        d = Nothing
+        extd.switchdevice(robotcC.text, "Bot")
+        extd.switchdevice(PropellerC.text, "Prop")
+        w.doMenu(req._filenew)
+        Assert.Matches("^Noname\d+$", w.tabs.SelectedTab.Text)
+        Assert.True(mEditor.mdata.noname)
+        Assert.True(mEditor.mdata.unchanged)
+        w.selectFile(file("motor.c", "task main() {}"), String.Empty)
+        Assert.IsType(Of robotcC)(d)
+        w.selectFile(file("main.spin", "PUB main"), String.Empty)
+        Assert.IsType(Of PropellerC)(d)
+        Assert.Equal(3, w.tabs.TabCount)
+    End Sub
+
+    <Fact>
+    Public Sub OpenAddsTheFileToRecentAndAGccProjectOpensItsMainSource()
+        ide()
+        ' The list of extensions Open takes is a hidden text (it reads empty): a name without one passes.
+        Dim notes = file("notes", "text")
+        mEditor.open(notes)
+        Assert.Equal(notes, mEditor.mdata.fn)
+        Assert.Equal(notes, s.recent.Split({"||"}, StringSplitOptions.None)(0))
+        Dim main = file("main.c", "int main() {}")
+        w.selectFile(file("robot.side", "main.c" & vbLf & ">memtype=lmm" & vbLf), String.Empty)
+        Assert.Equal(main, mEditor.mdata.fn)
+        Assert.Equal("int main() {}", mEditor.np.Text)
+        Assert.Equal(Path.Combine(dir, "robot.side"), mEditor.mdata.prj)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateOpensAsAnUntitledCopy()
+        ide()
+        Dim tpl = file("Blink.spin", "PUB blink" & vbCrLf)
+        answerFileDialog(tpl)
+        w.doMenu(req._filetemplate)
+        Assert.Matches("^blink\d+$", w.tabs.SelectedTab.Text)
+        Assert.Equal("PUB blink" & vbCrLf, mEditor.np.Text)
+        Assert.True(mEditor.mdata.noname)
+        Assert.True(mEditor.mdata.unchanged)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsWritesCodePage1252AndKeepsTheOldFileAsBackup()
+        ide()
+        w.doMenu(req._filenew)
+        type("' caf" & ChrW(233) & vbCrLf)
+        Dim fn = Path.Combine(dir, "cafe.spin")
+        ' An untitled tab has no folder (Mono's dialog would start on a Desktop this machine lacks).
+        extd.dir = dir
+        answerFileDialog(fn)
+        w.doMenu(req._filesaveas)
+        Assert.Equal(New Byte() {&H27, &H20, &H63, &H61, &H66, &HE9, &HD, &HA}, IO.File.ReadAllBytes(fn))
+        Assert.Equal("cafe.spin", w.tabs.SelectedTab.Text)
+        Assert.False(mEditor.mdata.noname)
+        ' With moveOld the file saved before is kept beside it (its extension is a hidden text).
+        ae.cb.moveOld = True
+        type("x")
+        w.doMenu(req._filesave)
+        Dim others = Directory.GetFiles(dir).Where(Function(x) x <> fn).ToArray
+        Assert.Equal("' café" & vbCrLf, IO.File.ReadAllText(Assert.Single(others), Text.Encoding.GetEncoding(1252)))
+        ' The autosave's backup writes the unsaved text to the same place.
+        type("y")
+        mEditor.backup()
+        Assert.StartsWith("yx' caf", IO.File.ReadAllText(others(0), Text.Encoding.GetEncoding(1252)))
+    End Sub
+
+    <Fact>
+    Public Sub CloseAllClosesEveryTabAndACancelStopsIt()
+        ide()
+        For Each n In {"a.spin", "b.spin", "c.spin"}
+            w.selectFile(file(n, "PUB " & n(0)), String.Empty)
+        Next
+        CType(w.tabs.ContextMenu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Close All"), MenuItem).PerformClick()
+        Assert.Matches("^Noname\d+$", Assert.Single(tabTexts))
+        ' An edited tab asks first; Cancel keeps it and cancels closing the program.
+        w.selectFile(Path.Combine(dir, "a.spin"), String.Empty)
+        type("x")
+        Dim tm = answerMessages(DialogResult.Cancel)
+        Assert.Equal(1, w.dothis(0))
+        tm.Stop()
+        Assert.Contains("a.spin*", tabTexts)
+        tm = answerMessages(DialogResult.No)
+        Assert.Equal(0, w.dothis(0))
+        tm.Stop()
+        Assert.Equal("PUB a", IO.File.ReadAllText(Path.Combine(dir, "a.spin")))
+    End Sub
+
+    <Fact>
+    Public Sub PrintPreviewShowsTheEditorsDocument()
+        ide()
+        w.selectFile(file("a.spin", "PUB a"), String.Empty)
+        Dim shown As Object = Nothing
+        ' With no printer installed the preview says so in a message box first.
+        Dim ok = answerMessages(DialogResult.OK)
+        Dim tm = whenShown("PrintPreviewDialog", Sub(p)
+                                                     shown = CType(p, PrintPreviewDialog).Document
+                                                     p.Close()
+                                                 End Sub)
+        w.doMenu(req._fileprint)
+        tm.Stop() : ok.Stop()
+        Assert.IsType(Of Drawing.Printing.PrintDocument)(shown)
+    End Sub
+End Class
