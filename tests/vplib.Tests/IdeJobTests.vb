@@ -205,4 +205,16 @@ Public Class IdeJobTests
         tm.Stop() : ok.Stop()
         Assert.IsType(Of Drawing.Printing.PrintDocument)(shown)
     End Sub
+
+    <Fact>
+    Public Sub LayoutBuildsThePanesAndKeepsTheSavedSplit()
+        s.windowsizes = "l=30"
+        ide()
+        Assert.IsType(Of callP)(mcall)
+        Assert.IsType(Of terminalP)(mtermp)
+        Assert.InRange(w.splitroot.panel1.Width * 100 \ w.splitroot.Width, 29, 30)
+        w.layouts("l") = 40
+        w.dothis(0)
+        Assert.Equal("l=40", s.windowsizes)
+    End Sub
 End Class
