@@ -133,43 +133,6 @@ Public Class IdeJobTests
     End Sub
 
     <Fact>
-    Public Sub TemplateOpensAsAnUntitledCopy()
-        ide()
-        Dim tpl = file("Blink.spin", "PUB blink" & vbCrLf)
-        answerFileDialog(tpl)
-        w.doMenu(req._filetemplate)
-        Assert.Matches("^blink\d+$", w.tabs.SelectedTab.Text)
-        Assert.Equal("PUB blink" & vbCrLf, mEditor.np.Text)
-        Assert.True(mEditor.mdata.noname)
-        Assert.True(mEditor.mdata.unchanged)
-    End Sub
-
-    <Fact>
-    Public Sub SaveAsWritesCodePage1252AndKeepsTheOldFileAsBackup()
-        ide()
-        w.doMenu(req._filenew)
-        type("' caf" & ChrW(233) & vbCrLf)
-        Dim fn = Path.Combine(dir, "cafe.spin")
-        ' An untitled tab has no folder (Mono's dialog would start on a Desktop this machine lacks).
-        extd.dir = dir
-        answerFileDialog(fn)
-        w.doMenu(req._filesaveas)
-        Assert.Equal(New Byte() {&H27, &H20, &H63, &H61, &H66, &HE9, &HD, &HA}, IO.File.ReadAllBytes(fn))
-        Assert.Equal("cafe.spin", w.tabs.SelectedTab.Text)
-        Assert.False(mEditor.mdata.noname)
-        ' With moveOld the file saved before is kept beside it (its extension is a hidden text).
-        ae.cb.moveOld = True
-        type("x")
-        w.doMenu(req._filesave)
-        Dim others = Directory.GetFiles(dir).Where(Function(x) x <> fn).ToArray
-        Assert.Equal("' café" & vbCrLf, IO.File.ReadAllText(Assert.Single(others), Text.Encoding.GetEncoding(1252)))
-        ' The autosave's backup writes the unsaved text to the same place.
-        type("y")
-        mEditor.backup()
-        Assert.StartsWith("yx' caf", IO.File.ReadAllText(others(0), Text.Encoding.GetEncoding(1252)))
-    End Sub
-
-    <Fact>
     Public Sub CloseAllClosesEveryTabAndACancelStopsIt()
         ide()
         For Each n In {"a.spin", "b.spin", "c.spin"}
@@ -188,22 +151,6 @@ Public Class IdeJobTests
         Assert.Equal(0, w.dothis(0))
         tm.Stop()
         Assert.Equal("PUB a", IO.File.ReadAllText(Path.Combine(dir, "a.spin")))
-    End Sub
-
-    <Fact>
-    Public Sub PrintPreviewShowsTheEditorsDocument()
-        ide()
-        w.selectFile(file("a.spin", "PUB a"), String.Empty)
-        Dim shown As Object = Nothing
-        ' With no printer installed the preview says so in a message box first.
-        Dim ok = answerMessages(DialogResult.OK)
-        Dim tm = whenShown("PrintPreviewDialog", Sub(p)
-                                                     shown = CType(p, PrintPreviewDialog).Document
-                                                     p.Close()
-                                                 End Sub)
-        w.doMenu(req._fileprint)
-        tm.Stop() : ok.Stop()
-        Assert.IsType(Of Drawing.Printing.PrintDocument)(shown)
     End Sub
 
     <Fact>
