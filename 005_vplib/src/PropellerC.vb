@@ -427,6 +427,7 @@ Public Class PropellerC : Inherits compilerC
         If extd.mode = 0 Then
             mobjects.clr()
             mobjects.updt(extd.compileInfo & vbCrLF)
+            mobjects.upd()
         End If
         ' List mode reports success even when compiling failed.
         If d.how = doS.lst Then Return True

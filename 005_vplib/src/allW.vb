@@ -425,7 +425,7 @@ Partial Public Class allW
                     extd.mainform.dothis(1000)
                     docompileplus(compilerC.doS.build, True, False, False)
 
-                Case 4, 5 'check files
+                Case ExtData.does.activatevp, ExtData.does.deactivatevp 'check files
                     hfwselect()
 
                 Case 14

@@ -37,7 +37,7 @@ Public Class newwiz
 
             newvars = {file.Text, cmode.Text, cfreq.Text, vars.Text, spt, ept}
 
-            detvars = "str_repeater".Split()
+            detvars = "file mode frequency variables first last".Split()
             Me.res = String.Empty
             Dim q As String
 

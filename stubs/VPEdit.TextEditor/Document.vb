@@ -183,8 +183,10 @@ Namespace Document
         Private _bookmarks As BookmarkManager
         Private _arrowy As Integer = -1
         Private _breakpoints As New List(Of Integer)
-        ' Each edit is kept as (offset, removed text, inserted text).
+        ' Each edit is kept as (offset, removed text, inserted text, the editor update it was made in).
         Private undoList As New List(Of String())
+        ''' <summary>Number of the editor update (BeginUpdate to EndUpdate) now open, 0 if none; its edits are one undo step.</summary>
+        Friend update As Integer
         Private redoList As New List(Of String())
 
         Public Event BreakpointToggled(ByVal sender As Object, ByVal e As DocumentEventArgs) Implements IDocument.BreakpointToggled
@@ -297,11 +299,11 @@ Namespace Document
             Replace(offset, length, String.Empty)
         End Sub
 
-        ''' <summary>Replaces length characters at offset by text, as one step of the undo history.</summary>
+        ''' <summary>Replaces length characters at offset by text, as one step of the undo history (with the update's other edits).</summary>
         Friend Sub Replace(ByVal offset As Integer, ByVal length As Integer, ByVal text As String)
             If text Is Nothing Then text = String.Empty
             If length = 0 AndAlso text.Length = 0 Then Return
-            undoList.Add(New String() {CStr(offset), content.Substring(offset, length), text})
+            undoList.Add(New String() {CStr(offset), content.Substring(offset, length), text, CStr(update)})
             redoList.Clear()
             SetText(offset, length, text)
         End Sub
@@ -322,6 +324,7 @@ Namespace Document
             dst.Add(op)
             Dim off As Integer = CInt(op(0))
             SetText(off, op(newi).Length, op(oldi))
+            If op(3) <> "0" AndAlso src.Count > 0 AndAlso src(src.Count - 1)(3) = op(3) Then Return Replay(src, dst, oldi, newi)
             Return off + op(oldi).Length
         End Function
 

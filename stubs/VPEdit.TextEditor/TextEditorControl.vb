@@ -16,6 +16,7 @@ Public Class TextEditorControl
     Private _fileName As String
     Private _tabsToSpaces As Boolean
     Private updateLevel As Integer
+    Private Shared updates As Integer
     ''' <summary>Printed at the top of each page.</summary>
     Public hdr As String = String.Empty
     ''' <summary>Printed at the bottom of each page.</summary>
@@ -116,14 +117,16 @@ Public Class TextEditorControl
         End Get
     End Property
 
+    ''' <summary>The document's edits until the outermost update ends are undone as one step.</summary>
     Public Sub BeginUpdate()
         updateLevel += 1
+        If updateLevel = 1 Then updates += 1 : doc.update = updates
     End Sub
 
     ''' <summary>Repaints once the outermost update ends.</summary>
     Public Sub EndUpdate()
         updateLevel = Math.Max(0, updateLevel - 1)
-        If updateLevel = 0 Then Refresh()
+        If updateLevel = 0 Then doc.update = 0 : Refresh()
     End Sub
 
     Public Overrides Sub Refresh()
