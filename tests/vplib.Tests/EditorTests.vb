@@ -145,4 +145,27 @@ Public Class EditorTests
         mEditor.doop(773)
         Assert.Equal("PUBLIC main" & vbCrLf, mEditor.np.Text)
     End Sub
+
+    <Fact>
+    Public Sub ReplaceAllIsUndoneInOneStep()
+        open("x := a" & vbCrLf & "y := a + b" & vbCrLf)
+        mEditor.searchFindMenuItem_Click()
+        Dim fr As FindAndReplaceForm = Application.OpenForms.OfType(Of FindAndReplaceForm).First
+        fr.LookFor = "a"
+        fr.Controls.OfType(Of TextBox)()(1).Text = "c"
+        ' The count of replacements is shown in a message box, answered as a user would.
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                For Each m In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToArray
+                                    m.DialogResult = DialogResult.OK
+                                Next
+                            End Sub
+        tm.Start()
+        fr.Controls.OfType(Of Button).First(Function(b) b.Text = "Replace all").PerformClick()
+        tm.Stop()
+        fr.Hide()
+        Assert.Equal("x := c" & vbCrLf & "y := c + b" & vbCrLf, mEditor.np.Text)
+        mEditor.doop(772)
+        Assert.Equal("x := a" & vbCrLf & "y := a + b" & vbCrLf, mEditor.np.Text)
+    End Sub
 End Class

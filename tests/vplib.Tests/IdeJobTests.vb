@@ -164,4 +164,88 @@ Public Class IdeJobTests
         w.dothis(0)
         Assert.Equal("l=40", s.windowsizes)
     End Sub
+
+    ''' <summary>Starts the program with the file fn as a user does and runs act on its window once
+    ''' the file is open in the editor.</summary>
+    Private Sub runProgram(ByVal fn As String, ByVal act As Action(Of Form))
+        Dim failed As Exception = Nothing
+        Dim t As New Threading.Thread(
+            Sub()
+                Try
+                    mdbg = Nothing : d = Nothing
+                    Dim m As Form = Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Timer With {.Interval = 100}
+                    AddHandler poll.Tick, Sub()
+                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> fn Then Return
+                                              poll.Stop()
+                                              Try
+                                                  act(m)
+                                              Catch ex As Exception
+                                                  failed = ex
+                                              End Try
+                                              m.Dispose()
+                                              Application.ExitThread()
+                                          End Sub
+                    poll.Start()
+                    Application.Run(m)
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Assert.True(t.Join(60000), Globals.getTrace())
+        extd.running = False
+        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+    End Sub
+
+    <Fact>
+    Public Sub AFileChangedOnDiskIsOfferedForReloadWhenTheWindowIsActivated()
+        Dim fn = file("main.spin", "PUB main")
+        Dim shown As String = Nothing
+        runProgram(fn, Sub(m)
+                           IO.File.WriteAllText(fn, "PUB changed")
+                           IO.File.SetLastWriteTime(fn, Date.Now.AddMinutes(1))
+                           Dim tm = answerMessages(DialogResult.Yes)
+                           raise(m, "Activated", EventArgs.Empty)
+                           tm.Stop()
+                           shown = mEditor.np.Text
+                       End Sub)
+        Assert.Equal("PUB changed", shown)
+    End Sub
+
+    <Fact>
+    Public Sub WizardWritesANewSourceFromItsFields()
+        Dim made As String = Nothing
+        runProgram(file("main.spin", "PUB main"),
+                   Sub(m)
+                       Dim tm As Timer = Nothing
+                       tm = whenShown("newwiz", Sub(wz)
+                                                    tm.Stop()
+                                                    wz.Controls.Find("file", True)(0).Text = "Motor"
+                                                    CType(wz.Controls.Find("lang", True)(0), ComboBox).SelectedItem = "py"
+                                                    CType(wz.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                                                End Sub)
+                       CType(ctl(m, "WizardToolStripMenuItem"), ToolStripItem).PerformClick()
+                       made = mEditor.np.Text
+                   End Sub)
+        Assert.Contains("# Motor: a Blocking class run at 50hz, with the attributes a:int,x:mstring", made)
+        Assert.Contains("    first_attribute = ""a:int""" & vbCrLf & "    last_attribute = ""x:mstring""", made)
+    End Sub
+
+    <Fact>
+    Public Sub CompileShowsTheNewBuildsObjects()
+        file("child.spin", "PUB go")
+        Dim objects() As String = Nothing
+        runProgram(file("main.spin", "OBJ" & vbLf & "  c : ""child""" & vbLf & "PUB main" & vbLf & "  c.go" & vbLf),
+                   Sub(m)
+                       Dim tm = answerMessages(DialogResult.OK)
+                       CType(ctl(m, "CompileToolStripMenuItem"), ToolStripItem).PerformClick()
+                       tm.Stop()
+                       Dim tree = CType(ctl(mobjects, "TreeView2"), TreeView)
+                       objects = tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text).ToArray
+                   End Sub)
+        Assert.Equal({"child.spin"}, objects)
+    End Sub
 End Class
