@@ -6,7 +6,7 @@ Imports VPEdit.TextEditor
 Imports VPEdit.TextEditor.Document
 
 ''' <summary>The source editor's jobs through Editor (the program's mEditor): open, edit, save and
-''' reopen; find next and previous; bookmarks; a breakpoint set in the gutter for the debugger;
+''' reopen; find next and previous; Replace all; bookmarks; a breakpoint set in the gutter for the debugger;
 ''' undo and redo.</summary>
 <Collection("vplib globals")>
 Public Class EditorTests

@@ -6,7 +6,7 @@ Imports vpwidget
 
 ''' <summary>
 ''' The IDE tab's jobs through allW and Editor with the program's layout file: new tab, open (a gcc
-''' project too), template, save as, backups, close and close all, print preview, reload of a file
+''' project too), template, the code wizard, save as, backups, close and close all, print preview, reload of a file
 ''' changed on disk, the Files and Objects panels, a compile error shown at its place, the pane
 ''' layout and its saved sizes. Dialogs are answered from a timer, as a user would.
 ''' </summary>
