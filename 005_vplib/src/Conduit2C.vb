@@ -94,6 +94,13 @@ Partial Public Class Conduit2C
                     If q = 0 Then
                         extd.tv.extra = g
                     End If
+                    ' A scope frame section's register base, the hub address the scope settings are
+                    ' written around, is the cfg's qsptr item.
+                    If q = 2 Then
+                        For Each c As String In cfgl
+                            If c.Trim.StartsWith("qsptr:") Then extd.qsptr = vali(c.Trim.Substring(6))
+                        Next
+                    End If
                 End If
                 n = n + 4
             Next

@@ -363,6 +363,7 @@ Public Class MExtData
                 d.com.Send(extd.qsptr, 0, False)
                 d.com.Send(extd.qsptr + 16, 0, False)
             End If
+            frametriggered = .tr.isactive
             Dim scpx As Boolean = False
             updateFrameHz(.timeScreen)
             d.com.Send(extd.qsptr + 20, extd.framects, False)

@@ -162,6 +162,10 @@ Public Class dsoV
 		Dim yv As Double
 		base = grid.Left
 		Try
+			' The scope's traces take the last frame each time they are drawn.
+			For Each c In mygraph.ch
+				If c.ext.isframe Then mygraph.fillFromFrame(c)
+			Next
 			gfx.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 			For chn As Integer = 0 To mygraph.numch - 1
 				Dim gch = mygraph.ch(chn)

@@ -233,6 +233,7 @@ Partial Public Class propscope
                         ' the delay. horz = 0 adds two screens.
                         sincx0 = (1 - .horz / &H8000) * 2.0
                     End With
+                    extd.frametriggered = True
                     With extd.framegraph
                         If .timeScreen < 5.1E-07 Then
                             hdelay = 3981
@@ -284,10 +285,12 @@ Partial Public Class propscope
                     ' With the trigger inactive, or if setup throws, hs is set to 0.
                     extd.sendcmd(0, False)
                     extd.send(hs, 0, False)
+                    extd.frametriggered = False
                 End If
             Catch
                 extd.sendcmd(0, False)
                 extd.send(hs, 0, False)
+                extd.frametriggered = False
             End Try
             ' The sample count and command 3 are always sent after the trigger registers.
             extd.send(TS, extd.framects, False)

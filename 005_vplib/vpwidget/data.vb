@@ -301,7 +301,9 @@ Public Class extch
                 Continue For
             End If
             Select Case kv(0).ToLower
-                Case "type" : type = vali(kv(1))
+                Case "type"
+                    type = vali(kv(1))
+                    isframe = type = datac.DataType.qs
                 Case "unit" : unit = kv(1)
                 Case "base" : base = vali(kv(1))
                 Case "min" : minv = globals.val(kv(1))
@@ -721,16 +723,20 @@ Public Class cfgC
             d.dat.ch.Clear()
             d.dat.ch.AddRange(newch)
             d.dat.numCh = newch.Count
-            ' Decoded channels name channels that may come after them.
+            ' Decoded channels name channels that may come after them; one decoding scope frame data
+            ' is frame data too.
             For Each x As extch In newch
                 Dim dp() As String = x.decodeS.Split(":"c)
                 If dp.Length = 3 Then
                     x.decCh = d.dat.lookup(dp(0), False)
                     x.decV1 = vali(dp(1)) : x.decV2 = vali(dp(2))
                     x.type = datac.DataType.calc
+                    x.isframe = x.decCh IsNot Nothing AndAlso x.decCh.isframe
                 End If
             Next
         End If
+        ' A scope card's cfg (mode 1) carries its EEPROM: the card's name and calibration.
+        If globals.extd IsNot Nothing AndAlso globals.extd.mode = 1 AndAlso hasEntry("eeprom") Then globals.extd.doeeprom(get_cfglist("eeprom")(0))
     End Sub
 
     Public Sub remove(ByVal name As String)

@@ -239,7 +239,11 @@ Public Class graphV
         For c As Integer = 0 To ch.Count - 1
             Dim g As graphCh = ch(c)
             If g.forx Is Nothing OrElse g.forx.Length < leftx + xl + 1 Then ReDim Preserve g.forx(leftx + xl)
-            If g.ext IsNot Nothing AndAlso g.ext.arrayC < 0 Then fillFromRing(g)
+            If g.ext IsNot Nothing AndAlso g.ext.isframe Then
+                fillFromFrame(g)
+            ElseIf g.ext IsNot Nothing AndAlso g.ext.arrayC < 0 Then
+                fillFromRing(g)
+            End If
             Dim mn As Double = Double.MaxValue, mx As Double = Double.MinValue, sum, sq As Double, k As Integer
             For i As Integer = leftx To Math.Min(leftx + xl, g.forx.Length - 1)
                 Dim v As Double = g.forx(i)
@@ -307,6 +311,20 @@ Public Class graphV
                 If q + idx < .vals.Length Then g.forx(i) = .vals(q + idx)
             Next
         End With
+    End Sub
+
+    ''' <summary>
+    ''' Fills forx of a frame channel with the last scope frame (extd.qsdata, a sample a word) as the
+    ''' channel decodes it, in its units: the frame's framesamples samples span extd.timeFrame, the
+    ''' screen's xl pixels timeScreen (with no timeFrame yet, a sample a pixel).
+    ''' </summary>
+    Public Sub fillFromFrame(ByVal g As graphCh)
+        If extd Is Nothing OrElse d Is Nothing OrElse d.cfg Is Nothing Then Return
+        Dim n As Integer = Math.Min(If(d.cfg.framesamples > 0, d.cfg.framesamples, extd.qsdata.Length), extd.qsdata.Length)
+        Dim stp As Double = If(extd.timeFrame > 0, timePixel * n / extd.timeFrame, 1)
+        For i As Integer = 0 To g.forx.Length - 1
+            g.forx(i) = g.ext.div(g.ext.decode(extd.qsdata(CInt(Math.Min(i * stp, n - 1)))))
+        Next
     End Sub
 
     ''' <summary>Copies the latest n samples of channel c into y (device units); returns the sample rate (per second).</summary>
