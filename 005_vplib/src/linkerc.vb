@@ -117,7 +117,14 @@ Public Class linkerc
       If gr IsNot Nothing Then
         Try
           If extd.mode <> 2 Then WidgetBgnd.fromcfg()
-          If extd.mode = 1 Then mpscope.initverts()
+          If extd.mode = 1 Then
+            ' The scope's graphs take the channels their views name from the card's cfg, so the
+            ' probe settings find the traces.
+            For Each g As graphV In extd.allgraphs
+              g.autoinit()
+            Next
+            mpscope.initverts()
+          End If
         Catch ex As vpex
           md.lresult.Exception = ex
           Return False

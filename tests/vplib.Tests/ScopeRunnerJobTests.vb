@@ -27,9 +27,10 @@ Public Class ScopeRunnerJobTests
     Private ReadOnly link As New RecordingLink
 
     Public Sub New()
-        Directory.CreateDirectory(Path.Combine(dir, "lib"))
-        extd = New MExtData With {.appdir = dir, .dir = dir, .mode = 1}
-        d = device(New PropellerC, link, "c0", "c1", "c2", "c3 addr=40", "c4", "c5", "c6", "c7", "c8", "c9", "c10", "c11", "c12", "vin addr=200")
+        Directory.CreateDirectory(dir)
+        ' The program's folder as it is built, with the folders it ships.
+        extd = New MExtData With {.appdir = Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath), .dir = dir, .mode = 1}
+        d = device(New PropellerC, link, "c0", "c1", "c2", "c3 addr=40", "c4", "c5", "c6", "c7", "ch1", "ch2", "c10", "c11", "c12", "vin addr=200")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -58,14 +59,57 @@ Public Class ScopeRunnerJobTests
         Return ps
     End Function
 
-    ''' <summary>The scope view laid out, its graph's two traces on channels 8 and 9.</summary>
+    ''' <summary>The scope view of the shipped scope screen laid out: its graph shows the card's two inputs.</summary>
     Private Shared Sub framegraph()
-        Dim v As New dsoV With {.mygraph = New graphV}
+        Dim x As New xmldocument2
+        x.Loadfile(Path.Combine(Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath), "1Scope.xvp"))
+        Dim v As New dsoV
+        v.fromXML(CType(x.GetElementsByTagName("dso")(0), xmlelement2), New graphV, Nothing, False)
         v._ToScreen(New Rectangle(0, 0, 400, 300))
         Assert.Same(v.mygraph, extd.framegraph)
-        extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(8)})
-        extd.framegraph.ch.Add(New graphCh With {.ext = d.dat.ch(9)})
+        Assert.Equal({d.dat.ch(8), d.dat.ch(9)}, extd.framegraph.ch.Select(Function(c) c.ext).ToArray)
     End Sub
+
+    ''' <summary>
+    ''' The scope card's cfg packet: a scope frame section of len bytes, the card's EEPROM, its register
+    ''' base (qsptr) and channels, its two inputs decoding the frame's samples.
+    ''' </summary>
+    Private Shared Function cardCfg(ByVal len As Short) As Byte()
+        Dim m As New MemoryStream, w As New BinaryWriter(m)
+        w.Write(New Byte() {&H5A, &HA5}) : w.Write(7 Or (2 << 8)) : w.Write(1) : w.Write(80000000)
+        For Each t As String In {"eeprom:" & eeprom(), "title:Scope,qsptr:1000,framesamples:1024," &
+                String.Join(",", Enumerable.Range(0, 8).Select(Function(i) "ch:c" & i & " " & i)) & ",ch:ch1 8 dec=frame:0:9,ch:ch2 9 dec=frame:10:19,ch:frame 10 type=2", "", "", "", ""}
+            w.Write(CShort(t.Length)) : w.Write(Text.Encoding.GetEncoding(1252).GetBytes(t))
+        Next
+        w.Write(len) : w.Write(0S)
+        For i As Integer = 1 To 7
+            w.Write(0)
+        Next
+        Return m.ToArray
+    End Function
+
+    ''' <summary>PropScope linked to the card on board as the scope's Load leaves it, the card's cfg taken.</summary>
+    Private Shared Function linked(ByVal board As PtyBoard, ByVal len As Short) As propscope
+        d = Nothing
+        extd.portlist = New portlC("manual|")
+        extd.portlist.isautomode = False
+        extd.switchdevice(PropellerC.text, "Board")
+        d.portd = New portd("Board", board.port)
+        d.custom = New customC.nodeC("propscope") With {.maxbaud = 2000000}
+        linkG = New linkerc
+        gtabs = New TabControl
+        gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
+        Dim ps = scope()
+        Dim t As Task = Task.Run(Sub()
+                                     board.put(cardCfg(len).Concat(cardCfg(len)).ToArray)
+                                     board.take(5)
+                                 End Sub)
+        d.how = compilerC.doS.connectlv
+        Assert.True(linkG.link())
+        Assert.True(linkG.processCfg(d, False), d.lresult.config)
+        Assert.True(t.Wait(5000))
+        Return ps
+    End Function
 
     ''' <summary>An EEPROM image: calibration words at the scaler offsets, name "PS1" at 0x80.</summary>
     Private Shared Function eeprom() As String
@@ -127,8 +171,8 @@ Public Class ScopeRunnerJobTests
             gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
             linkG = New linkerc
             Dim ps = scope()
-            ps.fn = Path.Combine(dir, "setup")
-            File.WriteAllText(ps.fn, "PUB main" & vbCrLf & "  repeat" & vbCrLf)
+            ' The firmware the program ships, where the scope's window finds it.
+            ps.fn = Path.Combine(extd.appdir, "socket", "setup")
             Dim cmd As UInteger, img() As Byte = Nothing
             Dim t As New Threading.Thread(
                 Sub()
@@ -153,77 +197,73 @@ Public Class ScopeRunnerJobTests
     <Fact>
     Public Sub ScopeFrameFromTheLinkIsReordered()
         Using board As New PtyBoard
-            d = Nothing
-            extd.portlist = New portlC("manual|")
-            extd.portlist.isautomode = False
-            extd.switchdevice(PropellerC.text, "Board")
-            d.portd = New portd("Board", board.port)
-            d.custom = New customC.nodeC("propscope") With {.maxbaud = 2000000}
-            linkG = New linkerc
-            gtabs = New TabControl
-            gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
-            scope()
-            extd.framegraph = New graphV
             ' The cfg names one section, a scope frame (type 2) of 256 bytes.
             Const len As Integer = 256
-            Dim m As New MemoryStream, w As New BinaryWriter(m)
-            w.Write(New Byte() {&H5A, &HA5}) : w.Write(7 Or (2 << 8)) : w.Write(1) : w.Write(80000000)
-            For i As Integer = 0 To 5
-                w.Write(0S)
-            Next
-            w.Write(CShort(len)) : w.Write(0S)
-            For i As Integer = 1 To 7
-                w.Write(0)
-            Next
+            Dim ps = linked(board, len)
+            ' The card's register base and EEPROM came with its cfg.
+            Assert.Equal(1000, extd.qsptr)
+            Assert.Equal(CByte(AscW("P"c)), ps.cfg(&H80))
+            framegraph()
             ' The frame: a header with its counter at 32 and 10 clocks a bit at 20, the four streams'
-            ' longs, their positions last (as in ScopeFrameIsReorderedIntoSlots).
+            ' longs (both inputs reading i), their positions last (as in ScopeFrameIsReorderedIntoSlots).
             Dim f(len - 1) As Byte
             For i As Integer = 0 To (len - &H24 - 16) \ 4 - 1
-                BitConverter.GetBytes(i).CopyTo(f, &H24 + 4 * i)
+                BitConverter.GetBytes(i Or (i << 10)).CopyTo(f, &H24 + 4 * i)
             Next
             BitConverter.GetBytes(10).CopyTo(f, 20)
             BitConverter.GetBytes(1).CopyTo(f, 32)
             For i As Integer = 0 To 3
                 BitConverter.GetBytes(370 + 10 * i).CopyTo(f, len - 16 + 4 * i)
             Next
-            Dim t As Task = Task.Run(Sub()
-                                         board.put(m.ToArray.Concat(m.ToArray).ToArray)
-                                         board.take(5)
-                                         board.put(New Byte() {&H5B, &H1A}.Concat(f).Concat({CByte(&HA5), CByte(0)}).ToArray)
-                                     End Sub)
-            d.how = compilerC.doS.connectlv
-            Assert.True(linkG.link())
-            Assert.True(linkG.processCfg(d, False), d.lresult.config)
-            t.Wait(5000)
+            board.put(New Byte() {&H5B, &H1A}.Concat(f).Concat({CByte(&HA5), CByte(0)}).ToArray)
             Dim sw = Diagnostics.Stopwatch.StartNew
-            While extd.qsdata(0) <> 1 AndAlso sw.ElapsedMilliseconds < 3000
+            While extd.qsdata(0) <> (1 Or (1 << 10)) AndAlso sw.ElapsedMilliseconds < 3000
                 Threading.Thread.Sleep(20)
             End While
             Assert.Equal(len, extd.qslen)
-            Assert.Equal({1, 2, 3, 4}, extd.qsdata.Take(4).ToArray)
+            Assert.Equal({1, 2, 3, 4}, extd.qsdata.Take(4).Select(Function(v) v And &H3FF).ToArray)
+            ' The screen's second trace shows the frame as that input decodes the samples.
+            extd.framegraph.fillFromFrame(extd.framegraph.ch(1))
+            Assert.Equal(d.dat.ch(9).div(2), extd.framegraph.ch(1).forx(1))
             d.com.Close()
         End Using
     End Sub
 
     <Fact>
     Public Sub ScopeSettingWritesTriggerDelayAndFrameRegisters()
-        Dim ps = scope()
-        framegraph()
-        extd.doeeprom(eeprom())
-        extd.qslen = 1464 : extd.qsptr = 1000 : extd.propclk = 80000000
-        d.connected = True
-        d.cfg.framesamples = 1024
-        d.dat.ch(4).editValue = 1
-        extd.data("pvert2") = "0.5"
-        extd.framegraph.timeScreen = 0.002
-        With extd.frametrigger
-            .isactive = True : .v1 = 5 : .v2 = 6 : .mask = 7
-            .ch = extd.framegraph.ch(0)
-        End With
-        ' The x centre 0.5 with width 1 spans 0..1: it is kept and the frame goes to the scope.
-        Assert.True(ps.setv(3, 0.5))
-        Assert.Equal(0.5, d.dat.ch(3).editValue)
-        Assert.Equal({"1004=5", "1008=6", "1016=4", "1000=7", "996=" & (1000 + 160000), "1020=312", "cmd 3"}, link.sent.ToArray)
+        Using board As New PtyBoard
+            Dim ps = linked(board, 1464)
+            framegraph()
+            d.dat.ch(4).editValue = 1
+            extd.data("pvert2") = "0.5"
+            extd.framegraph.timeScreen = 0.002
+            With extd.frametrigger
+                .isactive = True : .v1 = 5 : .v2 = 6 : .mask = 7
+                .ch = extd.framegraph.ch(0)
+            End With
+            ' The x centre 0.5 with width 1 spans 0..1: it is kept and the frame goes to the card, its
+            ' registers around the base the card announced.
+            Dim sent As New List(Of String)
+            Dim t As Task = Task.Run(Sub()
+                                         Do
+                                             Dim h() As Byte = board.take(4)
+                                             If h(3) = 11 Then
+                                                 Dim v() As Byte = board.take(7)
+                                                 sent.Add(BitConverter.ToUInt16(v, 0) & "=" & BitConverter.ToInt32(v, 2))
+                                             Else
+                                                 board.take(1)
+                                                 sent.Add("cmd " & h(3))
+                                             End If
+                                         Loop Until sent.Last = "cmd 3"
+                                     End Sub)
+            Assert.True(ps.setv(3, 0.5))
+            Assert.True(t.Wait(5000))
+            Assert.Equal(0.5, d.dat.ch(3).editValue)
+            Assert.Equal({"1004=5", "1008=6", "1016=4", "1000=7", "996=" & (1000 + 160000), "1020=312", "cmd 3"}, sent.ToArray)
+            ' The trigger is on: its status no longer reads free-run.
+            Assert.True(extd.frametriggered)
+            d.com.Close()
+        End Using
     End Sub
 
     <Fact>
