@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports vplib
 Imports vpwidget
+Imports PropBoard
 
 ''' <summary>A link that keeps what is written to the device: "addr=value", "!" when synced, "cmd n".</summary>
 Public Class RecordingLink
@@ -166,15 +167,6 @@ Public Class ScopeRunnerJobTests
             extd.framegraph = New graphV
             ' The cfg names one section, a scope frame (type 2) of 256 bytes.
             Const len As Integer = 256
-            Dim m As New MemoryStream, w As New BinaryWriter(m)
-            w.Write(New Byte() {&H5A, &HA5}) : w.Write(7 Or (2 << 8)) : w.Write(1) : w.Write(80000000)
-            For i As Integer = 0 To 5
-                w.Write(0S)
-            Next
-            w.Write(CShort(len)) : w.Write(0S)
-            For i As Integer = 1 To 7
-                w.Write(0)
-            Next
             ' The frame: a header with its counter at 32 and 10 clocks a bit at 20, the four streams'
             ' longs, their positions last (as in ScopeFrameIsReorderedIntoSlots).
             Dim f(len - 1) As Byte
@@ -187,9 +179,10 @@ Public Class ScopeRunnerJobTests
                 BitConverter.GetBytes(370 + 10 * i).CopyTo(f, len - 16 + 4 * i)
             Next
             Dim t As Task = Task.Run(Sub()
-                                         board.put(m.ToArray.Concat(m.ToArray).ToArray)
+                                         Dim c() As Byte = board.cfgPacket(7 Or (2 << 8), {CShort(len)}, {})
+                                         board.put(c.Concat(c).ToArray)
                                          board.take(5)
-                                         board.put(New Byte() {&H5B, &H1A}.Concat(f).Concat({CByte(&HA5), CByte(0)}).ToArray)
+                                         board.put(board.wirePacket(f, 0))
                                      End Sub)
             d.how = compilerC.doS.connectlv
             Assert.True(linkG.link())

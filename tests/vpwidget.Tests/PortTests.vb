@@ -2,27 +2,7 @@ Imports System.Diagnostics
 Imports System.IO
 Imports System.Threading
 Imports vpwidget
-
-''' <summary>A pseudo-terminal pair made by socat: what is written to one end can be read at the other.</summary>
-Public Class PtyPair
-    Implements IDisposable
-    Public ReadOnly a As String = Path.Combine(Path.GetTempPath(), "vpw_pty_a_" & Guid.NewGuid.ToString("N"))
-    Public ReadOnly b As String = a.Replace("_a_", "_b_")
-    Private ReadOnly p As Process
-
-    Public Sub New()
-        p = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", a, b)) With {.UseShellExecute = False})
-        Dim sw = Stopwatch.StartNew
-        While Not (File.Exists(a) AndAlso File.Exists(b)) AndAlso sw.ElapsedMilliseconds < 5000
-            Thread.Sleep(20)
-        End While
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not p.HasExited Then p.Kill()
-        p.WaitForExit()
-    End Sub
-End Class
+Imports PropBoard
 
 ''' <summary>A link whose device sends the cfg lines given.</summary>
 Public Class CfgLink
