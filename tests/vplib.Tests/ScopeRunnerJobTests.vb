@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports vplib
 Imports vpwidget
+Imports PropBoard
 
 ''' <summary>A link that keeps what is written to the device: "addr=value", "!" when synced, "cmd n".</summary>
 Public Class RecordingLink
@@ -74,18 +75,9 @@ Public Class ScopeRunnerJobTests
     ''' The scope card's cfg packet: a scope frame section of len bytes, the card's EEPROM, its register
     ''' base (qsptr) and channels, its two inputs decoding the frame's samples.
     ''' </summary>
-    Private Shared Function cardCfg(ByVal len As Short) As Byte()
-        Dim m As New MemoryStream, w As New BinaryWriter(m)
-        w.Write(New Byte() {&H5A, &HA5}) : w.Write(7 Or (2 << 8)) : w.Write(1) : w.Write(80000000)
-        For Each t As String In {"eeprom:" & eeprom(), "title:Scope,qsptr:1000,framesamples:1024," &
-                String.Join(",", Enumerable.Range(0, 8).Select(Function(i) "ch:c" & i & " " & i)) & ",ch:ch1 8 dec=frame:0:9,ch:ch2 9 dec=frame:10:19,ch:frame 10 type=2", "", "", "", ""}
-            w.Write(CShort(t.Length)) : w.Write(Text.Encoding.GetEncoding(1252).GetBytes(t))
-        Next
-        w.Write(len) : w.Write(0S)
-        For i As Integer = 1 To 7
-            w.Write(0)
-        Next
-        Return m.ToArray
+    Private Shared Function cardCfg(ByVal board As PtyBoard, ByVal len As Short) As Byte()
+        Return board.cfgPacket(7 Or (2 << 8), {len}, {"eeprom:" & PtyBoard.eeprom(), "title:Scope,qsptr:1000,framesamples:1024," &
+                String.Join(",", Enumerable.Range(0, 8).Select(Function(i) "ch:c" & i & " " & i)) & ",ch:ch1 8 dec=frame:0:9,ch:ch2 9 dec=frame:10:19,ch:frame 10 type=2"})
     End Function
 
     ''' <summary>PropScope linked to the card on board as the scope's Load leaves it, the card's cfg taken.</summary>
@@ -101,7 +93,7 @@ Public Class ScopeRunnerJobTests
         gtabs.TabPages.Add(New TabPage("Scope") With {.Tag = "Scope"})
         Dim ps = scope()
         Dim t As Task = Task.Run(Sub()
-                                     board.put(cardCfg(len).Concat(cardCfg(len)).ToArray)
+                                     board.put(cardCfg(board, len).Concat(cardCfg(board, len)).ToArray)
                                      board.take(5)
                                  End Sub)
         d.how = compilerC.doS.connectlv
@@ -215,7 +207,7 @@ Public Class ScopeRunnerJobTests
             For i As Integer = 0 To 3
                 BitConverter.GetBytes(370 + 10 * i).CopyTo(f, len - 16 + 4 * i)
             Next
-            board.put(New Byte() {&H5B, &H1A}.Concat(f).Concat({CByte(&HA5), CByte(0)}).ToArray)
+            board.put(board.wirePacket(f, 0))
             Dim sw = Diagnostics.Stopwatch.StartNew
             While extd.qsdata(0) <> (1 Or (1 << 10)) AndAlso sw.ElapsedMilliseconds < 3000
                 Threading.Thread.Sleep(20)
@@ -230,22 +222,19 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
-    Public Sub ScopeSettingWritesTriggerDelayAndFrameRegisters()
+    Public Sub ScopeTriggerLevelGoesToTheCardsRegisters()
         Using board As New PtyBoard
             Dim ps = linked(board, 1464)
             framegraph()
-            d.dat.ch(4).editValue = 1
-            extd.data("pvert2") = "0.5"
+            ' As the card's cfg leaves the screen: the probe settings reach the card (two frame settings).
+            ps.initverts()
             extd.framegraph.timeScreen = 0.002
-            With extd.frametrigger
-                .isactive = True : .v1 = 5 : .v2 = 6 : .mask = 7
-                .ch = extd.framegraph.ch(0)
-            End With
-            ' The x centre 0.5 with width 1 spans 0..1: it is kept and the frame goes to the card, its
-            ' registers around the base the card announced.
+            ' A click on the scope at 1 V: a rising level trigger on the first input, its level, the
+            ' delay and the sample clock go to the registers around the base the card announced.
+            extd.frametrigger.doDSOClick(1.0)
             Dim sent As New List(Of String)
             Dim t As Task = Task.Run(Sub()
-                                         Do
+                                         While sent.Where(Function(x) x = "cmd 3").Count < 3
                                              Dim h() As Byte = board.take(4)
                                              If h(3) = 11 Then
                                                  Dim v() As Byte = board.take(7)
@@ -254,12 +243,11 @@ Public Class ScopeRunnerJobTests
                                                  board.take(1)
                                                  sent.Add("cmd " & h(3))
                                              End If
-                                         Loop Until sent.Last = "cmd 3"
+                                         End While
                                      End Sub)
-            Assert.True(ps.setv(3, 0.5))
-            Assert.True(t.Wait(5000))
-            Assert.Equal(0.5, d.dat.ch(3).editValue)
-            Assert.Equal({"1004=5", "1008=6", "1016=4", "1000=7", "996=" & (1000 + 160000), "1020=312", "cmd 3"}, sent.ToArray)
+            Assert.True(t.Wait(5000), String.Join(" ", sent))
+            Assert.Equal({"1012=" & extch.lookup(d.dat.ch(8).newmap, 1.0), "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
+                         sent.Skip(sent.LastIndexOf("cmd 3", sent.Count - 2) + 1).ToArray)
             ' The trigger is on: its status no longer reads free-run.
             Assert.True(extd.frametriggered)
             d.com.Close()
