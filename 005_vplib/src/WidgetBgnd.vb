@@ -50,6 +50,14 @@ Partial Public Class WidgetBgnd
                        New wc.funcEntry With {.name = "Print", .s = AddressOf doPrint}}
             wc.funcs(f.name) = f
         Next
+        ' The scope's settings as its window takes them (mform.setv codes 3 and 4 the x centre and y
+        ' width, 7, 100 and 101 the inputs' coupling, 102 the second input): "setv3" and so on.
+        For Each code As Integer In {3, 4, 7, 100, 101, 102}
+            Dim c As Integer = code, k As String = "oscset" & Math.Min(code - 100, 1)
+            wc.funcs("setv" & c) = New wc.funcEntry With {.name = "setv" & c,
+                .g = Function(p, m) If(c >= 100, If(extd.data.ContainsKey(k), extd.data(k), String.Empty), If(c < d.dat.ch.Count, CObj(d.dat.ch(c).editValue), String.Empty)),
+                .s = Function(p, v) CType(md, mform).setv(c, val(v))}
+        Next
     End Sub
     Public Shared Sub bestsize(ByVal olds As Size)
         mf.Size = New Size(mf.Width - gr.Width + olds.Width, mf.Height - gr.Height + olds.Height)

@@ -52,11 +52,11 @@ Public Class ScopeRunnerJobTests
         Return c
     End Function
 
-    ''' <summary>The scope form as the program holds it (mpscope), without its window.</summary>
+    ''' <summary>The scope form as the program holds it (mpscope, md), without its window.</summary>
     Private Shared Function scope() As propscope
         Dim ps = CType(FormatterServices.GetUninitializedObject(GetType(propscope)), propscope)
         ps.psadc = New propscopeadc
-        mpscope = ps
+        mpscope = ps : md = ps
         Return ps
     End Function
 
@@ -258,8 +258,16 @@ Public Class ScopeRunnerJobTests
     Public Sub ScopeWindowTooWideMovesItsCentre()
         Dim ps = scope()
         d.dat.ch(3).editValue = 1
+        ' The shipped screen's Y width control, bound to the function the scope's screen offers.
+        Dim x As New xmldocument2
+        x.Loadfile(Path.Combine(extd.appdir, "1Scope.xvp"))
+        Dim w As New textboxV
+        w.fromXML(x.GetElementsByTagName("textbox").Cast(Of xmlelement2).First(Function(e) e.GetAttribute("selector") = "setv4"), Nothing, Nothing, False)
+        Using New WidgetBgnd
+            w.layoutwithcfg()
+        End Using
         ' Width 4 about 1 fits neither -1.5..1.5 nor 0..4.7; about 2 it fits the second.
-        Assert.True(ps.setv(4, 4))
+        Assert.True(w.setFunc(w.varp, "4"))
         Assert.Equal("40=2!", link.sent(0))
         Assert.Equal(4.0, d.dat.ch(4).editValue)
     End Sub
