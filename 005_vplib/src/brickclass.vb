@@ -178,8 +178,10 @@ Public Class propscopeadc
 
 
         ReDim .newmap(1023)
+        ' The scaler's bits 4 and 16 pick the calibration slot, as hwadjust takes them (only slots 0, 4,
+        ' 16 and 20 exist).
         For cq = 0 To 1023
-          .newmap(cq) = Me.cfg(chi, curscalercfg(chi)).map(cq) * .pgain 'add the sub plus conver to digits
+          .newmap(cq) = Me.cfg(chi, curscalercfg(chi) And 20).map(cq) * .pgain 'add the sub plus conver to digits
         Next
       End If
     End With
