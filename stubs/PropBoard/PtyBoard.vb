@@ -7,31 +7,20 @@
 ' follow the registers the program sets. Program.vb starts it on a /dev/ttyUSB link; the tests use it
 ' as their board.
 
-''' <summary>
-''' A pseudo-terminal pair made by socat: what is written to one end can be read at the other. a is
-''' the program's end, b the device's. With waitslave, b appears only once a program has opened a,
-''' and socat ends when that program closes it.
-''' </summary>
+''' <summary>A pseudo-terminal pair made by socat: what is written to one end (a) can be read at the other (b).</summary>
 Public Class PtyPair
     Implements IDisposable
-    Public ReadOnly a As String
-    Public ReadOnly b As String = Path.Combine(Path.GetTempPath(), "vpl_pty_b_" & Guid.NewGuid.ToString("N"))
-    Public ReadOnly p As Process
+    Public ReadOnly a As String = Path.Combine(Path.GetTempPath(), "vpl_pty_a_" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly b As String = a.Replace("_a_", "_b_")
+    Private ReadOnly p As Process
 
-    Public Sub New(Optional ByVal link As String = Nothing, Optional ByVal waitslave As Boolean = False)
-        a = If(link, b.Replace("_b_", "_a_"))
-        p = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0}{2} pty,raw,echo=0,link={1}", a, b, If(waitslave, ",wait-slave,pty-interval=0.01", ""))) With {.UseShellExecute = False})
-        If Not waitslave Then ready(5000)
-    End Sub
-
-    ''' <summary>Waits up to ms for both ends; False when they are not there.</summary>
-    Public Function ready(ByVal ms As Integer) As Boolean
+    Public Sub New()
+        p = Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", a, b)) With {.UseShellExecute = False})
         Dim sw = Stopwatch.StartNew
-        While Not (File.Exists(a) AndAlso File.Exists(b)) AndAlso sw.ElapsedMilliseconds < ms AndAlso Not p.HasExited
-            Thread.Sleep(10)
+        While Not (File.Exists(a) AndAlso File.Exists(b)) AndAlso sw.ElapsedMilliseconds < 5000
+            Thread.Sleep(20)
         End While
-        Return File.Exists(a) AndAlso File.Exists(b)
-    End Function
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not p.HasExited Then p.Kill()
@@ -50,8 +39,8 @@ Public Class PtyBoard
     Public ReadOnly pair As PtyPair
     Public ReadOnly port As String
     Public ReadOnly dev As String
-    Private ReadOnly rd As FileStream
-    Private ReadOnly wr As FileStream
+    Private ReadOnly rd As Stream
+    Private ReadOnly wr As Stream
     ''' <summary>The chip's hub memory: images load into it, Set writes longs into it, the variables are read from it.</summary>
     Public hub(32767) As Byte
     Public scope As Boolean
@@ -62,18 +51,27 @@ Public Class PtyBoard
     Public Const qslen As Integer = 1464
     ''' <summary>Terminal text waiting to go out, one character a data packet.</summary>
     Private ReadOnly term As New Queue(Of Byte)
-    Private heard, running, streaming, dump As Boolean
+    Private heard, running, streaming, dump, done As Boolean
     Private clock As Stopwatch
+    ''' <summary>A byte read and given back, or -1.</summary>
+    Private back As Integer = -1
 
-    Public Sub New(Optional ByVal pair As PtyPair = Nothing)
-        Me.pair = If(pair, New PtyPair)
-        port = Me.pair.a : dev = Me.pair.b
+    ''' <summary>A board on a new pty pair.</summary>
+    Public Sub New()
+        pair = New PtyPair
+        port = pair.a : dev = pair.b
         rd = New FileStream(dev, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
         wr = New FileStream(dev, FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
     End Sub
 
+    ''' <summary>A board reading and writing these streams (the device end of a port).</summary>
+    Public Sub New(ByVal rd As Stream, ByVal wr As Stream)
+        Me.rd = rd : Me.wr = wr
+    End Sub
+
     Public Function take(ByVal n As Integer) As Byte()
         Dim b(n - 1) As Byte, got As Integer
+        If back >= 0 AndAlso n > 0 Then b(0) = CByte(back) : got = 1 : back = -1
         While got < n
             Dim c As Integer = rd.Read(b, got, n - got)
             If c <= 0 Then Throw New EndOfStreamException
@@ -181,7 +179,12 @@ Public Class PtyBoard
                 Dim c As Byte = take(1)(0)
                 If c = &HF9 AndAlso Not heard Then
                     heard = True
-                    answerReset(version, 1)
+                    ' Until the image comes, a new handshake resets the chip again.
+                    Do
+                        answerReset(version, 1)
+                        c = take(1)(0)
+                    Loop While c = &HF9
+                    back = c
                     Dim cmd As UInteger
                     takeImage(cmd).CopyTo(hub, 0)
                     loaded = True : running = True
@@ -193,8 +196,9 @@ Public Class PtyBoard
                 heard = True
                 zeros = If(c = 0, zeros + 1, 0)
             Loop
-        Catch ex As IOException
+        Catch ex As Exception ' the port closed, or words the board does not follow
         End Try
+        done = True
     End Sub
 
     ''' <summary>A command of the link (after its sync 0 0 AA).</summary>
@@ -242,16 +246,17 @@ Public Class PtyBoard
     Private Sub talk()
         Try
             Dim n As Integer
-            Do
+            While Not done
                 Thread.Sleep(If(scope, 50, 40))
+                If done Then Exit While
                 If Not running Then
-                    If heard OrElse clock.ElapsedMilliseconds < 300 Then Continue Do
+                    If heard OrElse clock.ElapsedMilliseconds < 300 Then Continue While
                     running = True
                 End If
                 n += 1
                 If Not streaming Then
                     If n Mod 5 = 1 Then put(cfg())
-                    Continue Do
+                    Continue While
                 End If
                 Dim data() As Byte
                 If scope Then
@@ -269,14 +274,14 @@ Public Class PtyBoard
                     For i As Integer = 0 To 31
                         put(hub.Skip(i * 1024).Take(1024).Concat({CByte(&H1A)}).ToArray)
                     Next
-                    Continue Do
+                    Continue While
                 End If
                 Dim ch As Integer = -1
                 SyncLock term
                     If term.Count > 0 Then ch = term.Dequeue
                 End SyncLock
                 put(wirePacket(data, ch))
-            Loop
+            End While
         Catch ex As IOException
         End Try
     End Sub
@@ -338,6 +343,6 @@ Public Class PtyBoard
 
     Public Sub Dispose() Implements IDisposable.Dispose
         rd.Dispose() : wr.Dispose()
-        pair.Dispose()
+        If pair IsNot Nothing Then pair.Dispose()
     End Sub
 End Class
