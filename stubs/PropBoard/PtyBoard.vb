@@ -215,11 +215,11 @@ Public Class PtyBoard
                 End SyncLock
             Case 11 ' Set: a long at a hub address
                 Dim k() As Byte = take(7)
-                Array.Copy(k, 2, hub, (k(0) Or (k(1) << 8)) And &H7FFC, 4)
+                Array.Copy(k, 2, hub, (k(0) Or (CInt(k(1)) << 8)) And &H7FFC, 4)
             Case 1 ' length request, then an image over the running link
                 take(1) : put({42})
                 Dim h() As Byte = take(5)
-                take(h(3) Or (h(4) << 8)).CopyTo(hub, 0)
+                take(h(3) Or (CInt(h(4)) << 8)).CopyTo(hub, 0)
                 put({42})
                 take(2)
                 streaming = False
@@ -239,9 +239,8 @@ Public Class PtyBoard
     End Function
 
     ''' <summary>
-    ''' The running program: its cfg every 200 ms until the stream starts, then a data packet every
-    ''' 40 ms (the scope: a frame every 50 ms) with a terminal character when there is one; a memory
-    ''' dump when asked.
+    ''' The running program: its cfg; once the stream starts, a data packet every 40 ms (the scope: a
+    ''' frame every 50 ms) with a terminal character when there is one; a memory dump when asked.
     ''' </summary>
     Private Sub talk()
         Try
@@ -254,10 +253,9 @@ Public Class PtyBoard
                     running = True
                 End If
                 n += 1
-                If Not streaming Then
-                    If n Mod 5 = 1 Then put(cfg())
-                    Continue While
-                End If
+                ' The cfg every 200 ms until the stream starts, then every 600 ms, for a program that connects again.
+                If n Mod If(streaming, 15, 5) = 1 Then put(cfg())
+                If Not streaming Then Continue While
                 Dim data() As Byte
                 If scope Then
                     data = frame(n)
