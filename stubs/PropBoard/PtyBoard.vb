@@ -1,11 +1,10 @@
 ' Stand-in for a Propeller board (the chip behind a USB serial port) and for the PropScope card, played
-' on the far end of a socat pseudo-terminal pair. As the chip it answers the reset handshake with its
-' version and takes boot images (RAM, or EEPROM with erase, program and verify answered); as the
-' program then running it speaks the data link vplib's Conduit2C reads: its cfg, data packets with
+' on the device end of a pseudo-terminal (Program.vb's own; the tests' a socat pair). As the chip it
+' answers the reset handshake with its version and takes boot images (RAM, or EEPROM with erase,
+' program and verify answered); as the program then running it speaks the data link vplib's Conduit2C reads: its cfg, data packets with
 ' terminal text, and the link's commands (Set, terminal keys, memory dump, length request). With scope
 ' it is the PropScope card: its cfg has the scope frame section and the card's EEPROM, and its frames
-' follow the registers the program sets. Program.vb starts it on a /dev/ttyUSB link; the tests use it
-' as their board.
+' follow the registers the program sets.
 
 ''' <summary>A pseudo-terminal pair made by socat: what is written to one end (a) can be read at the other (b).</summary>
 Public Class PtyPair
@@ -165,9 +164,9 @@ Public Class PtyBoard
     End Function
 
     ''' <summary>
-    ''' Plays the board until the program closes the port. A reset handshake first loads an image
-    ''' (later status requests are answered as done); otherwise, after 300 ms without a word, or after
-    ''' the load, the program runs (talk) and takes the link's commands.
+    ''' Plays the board until the program closes the port. A reset handshake loads an image (status
+    ''' requests after it are answered as done); after the load, or 300 ms without a word, the program
+    ''' runs (talk) and takes the link's commands.
     ''' </summary>
     Public Sub serve()
         clock = Stopwatch.StartNew
@@ -177,19 +176,28 @@ Public Class PtyBoard
             Dim zeros As Integer, loaded As Boolean
             Do
                 Dim c As Byte = take(1)(0)
-                If c = &HF9 AndAlso Not heard Then
+                If c = &HF9 AndAlso zeros = 0 Then
+                    ' A reset handshake goes on with the bits of its sequence (FE, FF); a status request
+                    ' stands alone, and is answered once what follows (the next request) shows it.
                     heard = True
+                    Dim nx As Byte = take(1)(0)
+                    If nx < &HFE Then
+                        If loaded Then put({254})
+                        back = nx
+                        Continue Do
+                    End If
+                    running = False : streaming = False
+                    answerReset(version, 2)
                     ' Until the image comes, a new handshake resets the chip again.
-                    Do
+                    c = take(1)(0)
+                    While c = &HF9
                         answerReset(version, 1)
                         c = take(1)(0)
-                    Loop While c = &HF9
+                    End While
                     back = c
                     Dim cmd As UInteger
                     takeImage(cmd).CopyTo(hub, 0)
                     loaded = True : running = True
-                ElseIf c = &HF9 AndAlso loaded AndAlso zeros = 0 Then
-                    put({254})
                 ElseIf c = &HAA AndAlso zeros >= 2 Then
                     command(take(1)(0))
                 End If
