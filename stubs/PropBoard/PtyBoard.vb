@@ -297,7 +297,9 @@ Public Class PtyBoard
         If Not scope Then
             Return cfgPacket(12, "title:PropBoard", String.Format("varlen:12,varptr:{0},ch:count 0,ch:wave 1,ch:speed 2 addr={1},reset:speed;;;;250", varptr, varptr + 8))
         End If
-        Dim chs As String = String.Join(",", Enumerable.Range(0, 10).Select(Function(i) String.Format("ch:{0} {1} addr={2}", If(i = 0, "cfg", If(i < 8, "c" & i, "ch" & (i - 7))), i, varptr + 4 * i)))
+        ' The inputs (ch1, ch2) decode the frame's samples (bits 0-9 and 10-19 of a frame long).
+        Dim chs As String = String.Join(",", Enumerable.Range(0, 8).Select(Function(i) String.Format("ch:{0} {1} addr={2}", If(i = 0, "cfg", "c" & i), i, varptr + 4 * i))) &
+            ",ch:ch1 8 dec=frame:0:9,ch:ch2 9 dec=frame:10:19,ch:frame 10 type=2"
         Return cfgPacket(7 Or (2 << 8) Or (1 << 11), {qslen, 40S}, {"eeprom:" & eeprom(), String.Format("title:PropScope,varlen:40,varptr:{0},qsptr:{1},framesamples:352,{2}", varptr, qsptr, chs)})
     End Function
 
@@ -322,7 +324,7 @@ Public Class PtyBoard
     ''' four stream positions, in order. Input 1 is a 1 kHz sine of 200 readings, input 2 a 500 Hz
     ''' square of 150. Samples are TS clocks apart (qsptr+20, at least 4, 80 MHz); with hs (qsptr+16)
     ''' set the frame starts where input 1 crosses the level tlv (qsptr+12, bits 0-9, 512 when 0)
-    ''' rising (falling when hs is 6), otherwise each frame at a new phase.
+    ''' rising (falling when the low byte of hs is 6), otherwise each frame at a new phase.
     ''' </summary>
     Private Function frame(ByVal n As Integer) As Byte()
         Dim f(qslen + 39) As Byte
@@ -335,7 +337,7 @@ Public Class PtyBoard
         Dim lv As Double = If((reg(12) And &H3FF) = 0, 512, reg(12) And &H3FF)
         If reg(16) <> 0 AndAlso Math.Abs(lv - 512) <= 200 Then
             Dim a As Double = Math.Asin((lv - 512) / 200)
-            t0 = If(reg(16) = 6, Math.PI - a, a) / (2 * Math.PI * 1000)
+            t0 = If((reg(16) And &HFF) = 6, Math.PI - a, a) / (2 * Math.PI * 1000)
         End If
         For k As Integer = 0 To (qslen - &H24 - 16) \ 4 - 1
             Dim t As Double = t0 + k * dt
