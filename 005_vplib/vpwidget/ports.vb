@@ -147,10 +147,17 @@ End Class
 ''' and gotdata gets the count of bytes in the buffer and leaves in it how many it did not use (the
 ''' caller keeps those at the start of the buffer). goterr gets a SerialError code, or -1 when the
 ''' port failed. A port without modem lines that SerialPort refuses to open (a pseudo-terminal, as
-''' made by socat for a device on the network, on Mono) is opened as a plain device file.
+''' made by socat for a device on the network, on Mono) is opened as a plain device file, read
+''' once poll shows input, so that its reader ends when it is closed.
 ''' </summary>
 Public Class portc
     Public Delegate Sub iod(ByRef n As Integer)
+    Private Structure pollfd
+        Public fd As Integer
+        Public events As Short
+        Public revents As Short
+    End Structure
+    Private Declare Function poll Lib "libc" (ByRef p As pollfd, ByVal n As UInteger, ByVal ms As Integer) As Integer
 
     Private ReadOnly sp As SerialPort
     Private rd As Stream
@@ -257,6 +264,11 @@ Public Class portc
         While running
             Dim n As Integer
             Try
+                Dim f As FileStream = TryCast(rd, FileStream)
+                If f IsNot Nothing Then
+                    Dim p As New pollfd With {.fd = f.SafeFileHandle.DangerousGetHandle.ToInt32, .events = 1}
+                    If poll(p, 1, 50) <= 0 Then Continue While
+                End If
                 n = rd.Read(t, 0, t.Length)
             Catch ex As TimeoutException
                 Continue While

@@ -44,6 +44,15 @@ Public Class LinkJobTests
     End Sub
 
     <Fact>
+    Public Sub IdentifyAgainFindsThePropellerAtTheFirstReset()
+        For i As Integer = 1 To 2
+            Dim t As Task = Task.Run(Sub() board.answerReset(1))
+            Assert.True(linkG.getversion())
+            t.Wait()
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LoadRamSendsTheBinaryImage()
         Dim img() As Byte = {1, 2, 3, 4, &HF0, &HE1, &HD2, &HC3}
         d.fn = Path.Combine(dir, "p.binary")
