@@ -658,6 +658,8 @@ Public Module Globals
                 ' background at a time lives on the page.
                 par.Controls.Clear()
                 gr.Parent = par
+                ' The page's size is the screen's until the page is resized (TabPage_Resize).
+                extd.scrr = New Rectangle(Point.Empty, par.Size)
                 WidgetBgnd.init(fname)
             Catch ex As Exception
                 extd.errmsg(ex, "Error while moving to view", String.Empty)

@@ -29,9 +29,13 @@ Public Class MyPrintPreviewDialogWithPrinterSelect
         If Me.Document Is Nothing Then
             Me.Document = New Printing.PrintDocument()
         End If
-        ' The built-in toolbar is found by its control name. If no control has that name, tb is
-        ' Nothing and the item lookups below fail.
-        Me.tb = CType(Me.Controls.Item("toolstrip1"), ToolStrip)
+        ' The built-in tool strip is found by its type; Mono's preview has a ToolBar instead, so
+        ' there the Printer button gets a strip of its own.
+        Me.tb = Me.Controls.OfType(Of ToolStrip)().FirstOrDefault()
+        If tb Is Nothing Then
+            tb = New ToolStrip
+            Me.Controls.Add(tb)
+        End If
 
         Me.btPrint = CType(Me.tb.Items("printtoolbarbutton"), ToolStripButton)
 

@@ -135,9 +135,9 @@ Partial Public Class Properties
         End Get
         Set(ByVal value As List(Of String))
             Dim dummy As String = Nothing
-            ' types is a comma-separated list of "name" or "name=type"; only these names become
-            ' rows, in this order.
-            For Each t As String In types.Split(","c)
+            ' types is a comma-separated list of "name" or "name=type" (a widget's list ends in a
+            ' comma that its type adds to); only these names become rows, in this order.
+            For Each t As String In types.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 Dim n() As String = t.Split("="c)
                 Dim v As String = String.Empty
                 For Each val As String In value

@@ -419,10 +419,12 @@ Partial Public Class WidgetBgnd
         Dim curc As wc = extd.curctrl
         Dim h As String = String.Empty
         If curc.mygraph Is Nothing Then Exit Sub
-        d = curc._tocfg(curc.mygraph.name)
+        ' A graph the layout doesn't name (a graph widget without a "pg") is set under the widget's name.
+        Dim gname As String = If(curc.mygraph.name > String.Empty, curc.mygraph.name, curc.name)
+        d = curc._tocfg(gname)
         If d Is Nothing Then Exit Sub
-        curc.mygraph._tocfg(curc.mygraph.name)
-        Dim p As New PropDial(curc.mygraph.name, d)
+        curc.mygraph._tocfg(gname)
+        Dim p As New PropDial(gname, d)
         AddHandler p.p.save, AddressOf Me.prop_save
         p.p.done()
         p.ShowDialog(mf)

@@ -28,7 +28,7 @@ Public Class Widget_Library
     Public Sub read()
         ' Read only of widget, button etc to properties
         If Not extd.editing Then Return
-        Dim noread As String() = "int,high,lines,low,Color,height,left,location,Location,selector,top,width".Split
+        Dim noread As String() = "int,high,lines,low,Color,height,left,location,Location,selector,top,width".Split(","c)
 
         Dim doc As New xmldocument2
         editctrl = extd.curctrl
@@ -82,6 +82,10 @@ Public Class Widget_Library
             Dim c As wc = newvisc(.parent, t)
             Dim dc As New xmldocument2
             Dim el As xmlelement2 = CType(dc.CreateElement(t), xmlelement2)
+            ' What read() leaves out of the grid (noread: place, size, range, binding) is kept.
+            For Each a As XmlAttribute In .toXML(dc).Attributes
+                el.SetAttribute(a.Name, a.Value)
+            Next
             Dim an As String
             Dim av As String
             Dim i As Integer

@@ -32,8 +32,15 @@ End Class
 Public Class textboxV
     Inherits winctrlV
 
+    ' The text of a box bound to nothing (no selector): what was last typed into it.
+    Dim owntext As String = String.Empty
     Public Sub New()
         MyBase.New("textbox", "textbox", "textboxV")
+        getFunc = Function(v, md) owntext
+        setFunc = Function(v, s)
+                      owntext = s
+                      Return True
+                  End Function
     End Sub
 
     Public Overrides Function _doMove(ByVal p As System.Drawing.Point) As moveres

@@ -472,8 +472,13 @@ Public MustInherit Class wc
     ''' the settings dialog shows (widgets add theirs); the root call (name "") does every named widget.
     ''' </summary>
     Public Overridable Function _tocfg(ByVal name As String) As String
+        If name > String.Empty AndAlso d IsNot Nothing AndAlso d.cfg IsNot Nothing Then
+            d.cfg.setEntryItem(name, "labels", labelstr)
+            d.cfg.setEntryItem(name, "min", minV.ToString(Globalization.CultureInfo.InvariantCulture))
+            d.cfg.setEntryItem(name, "max", maxV.ToString(Globalization.CultureInfo.InvariantCulture))
+        End If
         tocfgChildren()
-        Return String.Empty
+        Return "labels,min,max,"
     End Function
 
     ''' <summary>Every named widget below this one writes its settings under its name.</summary>
@@ -681,9 +686,15 @@ Public MustInherit Class wc
 #End Region
 
 #Region "paint"
-    ''' <summary>Static layer: the background image, then the widget (_Paint, which paints the children).</summary>
+    ''' <summary>Static layer: the background image (the root without one fills with bgndcol), then the widget (_Paint, which paints the children).</summary>
     Public Overridable Sub _Paintimg(ByVal tgfx As Graphics)
-        If bgnd IsNot Nothing Then tgfx.DrawImage(bgnd, scrR)
+        If bgnd IsNot Nothing Then
+            tgfx.DrawImage(bgnd, scrR)
+        ElseIf parent Is Nothing Then
+            Using b As New SolidBrush(bgndcol)
+                tgfx.FillRectangle(b, scrR)
+            End Using
+        End If
         _Paint(tgfx)
     End Sub
 
