@@ -50,6 +50,7 @@ Public Class ScreenJobTests
     Private Function show(ByVal tag As String) As TabPage
         findViews()
         Dim t As TabPage = gtabs.TabPages.Cast(Of TabPage).First(Function(p) CStr(p.Tag) = tag)
+        t.Size = New Size(800, 600)
         Assert.True(newview(t, t.Tag, t.Name))
         Return t
     End Function
@@ -61,6 +62,76 @@ Public Class ScreenJobTests
         Assert.Same(t, gr.Parent)
         Assert.Equal({"t1", "t2"}, widgets.gChild.Select(Function(w) w.name).ToArray)
         Assert.IsType(Of textboxV)(widgets.gChild(0))
+    End Sub
+
+    <Fact>
+    Public Sub ScreenShownFirstIsLaidOutToItsPageOnItsColour()
+        ' As at a program start: no page has been resized yet.
+        extd.scrr = Rectangle.Empty
+        findViews()
+        Dim t As TabPage = gtabs.TabPages.Cast(Of TabPage).First(Function(p) CStr(p.Tag) = "Scope")
+        t.Size = New Size(400, 300)
+        Assert.True(newview(t, t.Tag, t.Name))
+        Assert.Equal(New Rectangle(5, 10, 50, 25), widgets.gChild(0).scrR)
+        Dim h = gr.Handle
+        dobigr()
+        Using b As New Bitmap(400, 300)
+            gr.DrawToBitmap(b, New Rectangle(0, 0, 400, 300))
+            Assert.Equal(Color.White.ToArgb, b.GetPixel(300, 250).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaletteTextIsDrawnAndKeepsWhatIsTyped()
+        show("Scope")
+        vlib.initlib()
+        WidgetBgnd.NewXML(CType(CType(ctl(vlib, "xml"), ListView).Items(0).Tag, xmlelement2))
+        Dim w = CType(widgets.gChild.Last, textboxV)
+        w._doclick(New Point(120, 120))
+        Dim tb = CType(GetType(textboxV).GetField("tb", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(w), TextBox)
+        tb.Text = "hello"
+        Assert.True(w.doEdit2(tb, EventArgs.Empty))
+        Using b As New Bitmap(800, 600), g = Graphics.FromImage(b)
+            widgets._Paintimg(g)
+        End Using
+        Assert.Equal("hello", w.getvs())
+    End Sub
+
+    <Fact>
+    Public Sub GraphConfigDialogListsTheWidgetsSettings()
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><dso name=""Scope"" labels=""a:1"" high=""50"" width=""400"" height=""300""/></vp>")
+        show("Scope")
+        extd.curctrl = widgets.gChild(0)
+        Dim rows As String() = Nothing
+        whenShown(Of PropDial)(Sub(f)
+                                   rows = f.p.l.Rows.Cast(Of Data.DataRow).Select(Function(r) String.Format("{0}={1}", r(0), r(1))).ToArray
+                                   click(f, "Button1")
+                               End Sub)
+        ' Outside designer mode a right click on the graph opens its settings.
+        gr.GetType().GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gr, {New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0)})
+        Assert.Equal({"labels=a:1", "min=0", "max=50"}, rows)
+        Assert.Equal("50", d.cfg.getEntry("Scope")("max"))
+    End Sub
+
+    <Fact>
+    Public Sub PrintShowsThePreviewWithItsPrinterButton()
+        show("Scope")
+        Dim items As String() = Nothing
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible).ToArray
+                                    ' With no printer installed Mono's preview says so in a message box.
+                                    If f.GetType.Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
+                                    If TypeOf f Is MyPrintPreviewDialogWithPrinterSelect Then
+                                        items = f.Controls.OfType(Of ToolStrip).SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)).Select(Function(i) i.Text).ToArray
+                                        f.Close()
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        WidgetBgnd.doPrint(0, String.Empty)
+        tm.Stop()
+        Assert.Contains("Printer", items)
     End Sub
 
     <Fact>
@@ -83,6 +154,9 @@ Public Class ScreenJobTests
         extd.curctrl = widgets.gChild(0)
         vlib.read()
         Dim p = CType(ctl(vlib, "p"), Properties)
+        ' Place, size, range and binding stay out of the grid; the colour row is typed.
+        Assert.DoesNotContain("left", p.l.Rows.Cast(Of Data.DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal("Color", p.l.Rows.Cast(Of Data.DataRow).First(Function(r) CStr(r(0)) = "Color")(2))
         p.addnv("name", "renamed")
         vlib.saveVC(p)
         Dim w = widgets.gChild.Last
