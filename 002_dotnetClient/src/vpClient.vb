@@ -14,6 +14,8 @@ Namespace Global.vpClient
         Public service As String = "vp"
         Public topic As String = "vp"
         Public timeout As Integer = 5000
+        ' A command waits as long as the server's longest link job (a build and load, 30 s).
+        Public exectimeout As Integer = 30000
         Private client As DdeClient
         Private lastStatus As String = String.Empty
 
@@ -47,7 +49,7 @@ Namespace Global.vpClient
         End Function
 
         Public Function execute(ByVal command As String) As String
-            Return run(Sub() need().Execute(command, timeout), "executed " & command)
+            Return run(Sub() need().Execute(command, exectimeout), "executed " & command)
         End Function
 
         Public Function poke(ByVal item As String, ByVal data As String) As String

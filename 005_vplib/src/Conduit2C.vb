@@ -90,6 +90,8 @@ Partial Public Class Conduit2C
                     o = BitConverter.ToInt16(b, n)
                     da = BitConverter.ToInt16(b, n + 2)
                     m += myd.dat.array(k).init(da, o, q, initres)
+                    ' The variables section gives the variables' length, zeroed above.
+                    If q = 1 Then myd.cfg.varlen = o
                     pp &= vbCr & String.Format("\n type {0} boff {1} len {2}", k, da, o, q)
                     If q = 0 Then
                         extd.tv.extra = g

@@ -106,6 +106,8 @@ Public Class MExtData
             Case Else : pd = New PropellerC() : f = PropellerC.text
         End Select
         pd.name = f
+        ' Each device but the Propeller (whose links make their own) gets its board node here.
+        If Not TypeOf pd Is PropellerC Then pd.custom = New customC.nodeC(f)
         If noname Then pd.portd = d.portd
         d = pd
         d.nick = nick
@@ -120,6 +122,15 @@ Public Class MExtData
         getcom(d)
         devices(d.nick) = d
     End Sub
+    ''' <summary>The kind of device switchdevice makes for files of type ext, or Nothing.</summary>
+    Public Overrides Function devicekind(ByVal ext As String) As String
+        Dim kinds() As String = {bsC.text, asebaC.text, arduinoC.text, rpiC.text, robotcC.text, propBasic.text, picaxeC.text, nxtC.text, PropellerC.text}
+        Dim made() As compilerC = {New bsC, New asebaC, New arduinoC, New rpiC, New robotcC, New propBasic, New picaxeC, New nxtC, New PropellerC}
+        For i As Integer = 0 To kinds.Length - 1
+            If String.Equals(made(i).ext, ext, StringComparison.OrdinalIgnoreCase) Then Return kinds(i)
+        Next
+        Return Nothing
+    End Function
     Public Overrides Function ReadHub(ByVal addr As Integer, ByRef res As Integer) As Boolean
         Return d.com.Read(addr, res)
     End Function

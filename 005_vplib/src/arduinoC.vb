@@ -600,7 +600,7 @@ Public Class arrayupload
     Public Shared Function doup(ByVal fn As String) As String
         f = fn
         ProgressD.run(md, ag.co(1280444325), 500000, AddressOf doUp2, Nothing, Nothing)
-        Return String.Empty
+        Return msg
     End Function
     ''' <summary>
     ''' Always returns True; the outcome is left in msg for the caller.

@@ -227,18 +227,18 @@ Partial Public Class m1
         Using form As New Plugins : form.ShowDialog(Me) : End Using
     End Sub
     Private Sub identifyclicked(ByVal b As Object, ByVal c As EventArgs) Handles IdentifyT.Click
-        linkG.getversion()
+        vpwidget.ProgressD.run(md, "Identifying ...", 30000, AddressOf linkG.getversion, String.Empty, AddressOf linkG.gotversion)
     End Sub
-    ' The Run items are the codes of allW.dothis: 21 build, 16 build with debug support, 22 load,
-    ' 24 load EEPROM, 20 run, 19 EEPROM image.
+    ' The Run items are the codes of allW.dothis: 19 compile to the image file, 16 build with debug
+    ' support, 21 load RAM, 24 load EEPROM, 20 run RAM, 22 run EEPROM.
     Private Sub compileclicked(ByVal b As Object, ByVal c As EventArgs) Handles CompileToolStripMenuItem.Click
-        mdbg.dothis(21)
+        mdbg.dothis(19)
     End Sub
     Private Sub compilevpclicked(ByVal b As Object, ByVal c As EventArgs) Handles CompileWithViewPortSupportToolStripMenuItem.Click
         mdbg.dothis(16)
     End Sub
     Private Sub loadramclicked(ByVal b As Object, ByVal c As EventArgs) Handles LoadRam.Click
-        mdbg.dothis(22)
+        mdbg.dothis(21)
     End Sub
     Private Sub loadeepclicked(ByVal b As Object, ByVal c As EventArgs) Handles LoadEEPROM.Click
         mdbg.dothis(24)
@@ -247,7 +247,7 @@ Partial Public Class m1
         mdbg.dothis(20)
     End Sub
     Private Sub runeepclicked(ByVal b As Object, ByVal c As EventArgs) Handles runEEPROM.Click
-        mdbg.dothis(19)
+        mdbg.dothis(22)
     End Sub
     Private Sub connectclicked(ByVal b As Object, ByVal c As EventArgs) Handles ConnectToolStripMenuItem.Click
         extd.connectProp(False)

@@ -333,7 +333,10 @@ Public MustInherit Class ExtData
         Clipboard.SetText(s)
     End Sub
 
-    ''' <summary>Makes the device handling files with extension ext current, if one is known.</summary>
+    ''' <summary>
+    ''' Makes the device handling files with extension ext current: one already made, else a new
+    ''' one of the kind switchdevice makes for ext (named by its kind), if one is known.
+    ''' </summary>
     Public Sub setdevice(ByVal ext As String)
         If ext Is Nothing Then Return
         If d IsNot Nothing AndAlso String.Equals(d.ext, ext, StringComparison.OrdinalIgnoreCase) Then Return
@@ -343,7 +346,14 @@ Public MustInherit Class ExtData
                 Return
             End If
         Next
+        Dim k As String = If(ext = String.Empty, Nothing, devicekind(ext))
+        If k IsNot Nothing Then switchdevice(k, k)
     End Sub
+
+    ''' <summary>The kind of device switchdevice makes for files of type ext, or Nothing.</summary>
+    Public Overridable Function devicekind(ByVal ext As String) As String
+        Return Nothing
+    End Function
 
     Public Function stripExtension(ByVal fn As String) As String
         Return Path.ChangeExtension(fn, Nothing)
