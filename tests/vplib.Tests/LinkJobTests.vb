@@ -61,15 +61,25 @@ Public Class LinkJobTests
     End Sub
 
     ''' <summary>Links to the board for live values, as connect does, and waits for the first two packets.</summary>
-    Private Sub connectBoard()
+    Private Sub connectBoard(Optional ByVal last As Integer = 7)
         gtabs = New TabControl
         gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
         Dim t As Task = Task.Run(Sub()
                                      Dim c() As Byte = board.cfgPacket(8, "title:Bot", "varlen:8,ch:speed 0 addr=16,ch:dist 1,ch:name 2 addr=20 base=-1,reset:speed;;;;250")
-                                     board.put(c.Concat(c).ToArray)
-                                     ' Streaming starts with command 2.
-                                     Assert.Equal(New Byte() {0, 0, &HAA, 2, &H14}, board.take(5))
-                                     board.put(board.dataPacket("h"c, 5, 6).Concat(board.dataPacket("i"c, 7, -8)).ToArray)
+                                     ' The board's program sends its cfg until streaming starts, with command 2
+                                     ' (after the Set of the reply word a link's closing sends).
+                                     Dim cmd As Task(Of Byte()) = Task.Run(Function()
+                                                                               Dim h() As Byte = board.take(4)
+                                                                               While h(3) = 11
+                                                                                   board.take(7) : h = board.take(4)
+                                                                               End While
+                                                                               Return h.Concat(board.take(1)).ToArray
+                                                                           End Function)
+                                     Do
+                                         board.put(c.Concat(c).ToArray)
+                                     Loop Until cmd.Wait(300)
+                                     Assert.Equal(New Byte() {0, 0, &HAA, 2, &H14}, cmd.Result)
+                                     board.put(board.dataPacket("h"c, 5, 6).Concat(board.dataPacket("i"c, last, -8)).ToArray)
                                  End Sub)
         d.how = compilerC.doS.connectlv
         Assert.True(linkG.link())
@@ -92,6 +102,17 @@ Public Class LinkJobTests
         Assert.Same(d.com.cfg, extd.cfgcurrent)
         Assert.Equal(7.0, d.dat.lookup("speed", False).getdbl())
         Assert.Equal(-8.0, d.dat.lookup("dist", False).getdbl())
+        Assert.Equal("hi", Text.Encoding.ASCII.GetString(extd.terminalIn, 0, extd.termIdx))
+    End Sub
+
+    <Fact>
+    Public Sub SecondConnectToTheSameProgramDecodesItsValues()
+        connectBoard()
+        extd.disconnectProp()
+        extd.termIdx = 0
+        connectBoard(9)
+        Assert.Equal(0, d.lresult.connectid)
+        Assert.Equal(9.0, d.dat.lookup("speed", False).getdbl())
         Assert.Equal("hi", Text.Encoding.ASCII.GetString(extd.terminalIn, 0, extd.termIdx))
     End Sub
 
