@@ -124,7 +124,7 @@ Public Class ProgressD
         If finished Then Return
         finished = True
         result = r
-        Close()
+        DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     ''' <summary>

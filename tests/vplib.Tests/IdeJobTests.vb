@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports vplib
 Imports vpwidget
+Imports PropBoard
 
 ''' <summary>
 ''' The IDE tab's jobs through allW and Editor with the program's layout file: new tab, open (a gcc
@@ -25,7 +26,9 @@ Public Class IdeJobTests
         Directory.CreateDirectory(dir)
         vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .userdir = dir, .running = False,
             .plugindir = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plugins")}
-        vpwidget.globals.d = New compilerC
+        ' The device the program starts with.
+        vpwidget.globals.d = Nothing
+        extd.switchdevice(PropellerC.text, "Prop")
         linkG = New linkerc
         mf = f
     End Sub
@@ -89,6 +92,27 @@ Public Class IdeJobTests
         Return whenShown("MessageBoxForm", Sub(m) m.DialogResult = r)
     End Function
 
+    ''' <summary>Runs act and gives the text of the message the program shows for it, answered as a user would.</summary>
+    Private Shared Function shownText(ByVal act As Action) As String
+        Dim text As String = Nothing
+        Dim tms() As Timer = {whenShown("LMsg", Sub(m)
+                                                     text = CType(ctl(m, "TextBox1"), TextBox).Text
+                                                     m.Close()
+                                                 End Sub),
+                              whenShown("MessageBoxForm", Sub(m)
+                                                              text = CStr(m.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m))
+                                                              m.Close()
+                                                          End Sub)}
+        act()
+        Dim sw = Diagnostics.Stopwatch.StartNew
+        While text Is Nothing AndAlso sw.ElapsedMilliseconds < 5000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Array.ForEach(tms, Sub(t) t.Stop())
+        Return text
+    End Function
+
     Private Sub type(ByVal text As String)
         mEditor.np.ActiveTextAreaControl.Caret.Offset = 0
         mEditor.np.ActiveTextAreaControl.TextArea.SelectedText = text
@@ -104,7 +128,6 @@ Public Class IdeJobTests
     Public Sub NewTabIsUntitledAndAFileTabPicksTheDeviceByExtension()
         ide()
         d = Nothing
-        extd.switchdevice(robotcC.text, "Bot")
         extd.switchdevice(PropellerC.text, "Prop")
         w.doMenu(req._filenew)
         Assert.Matches("^Noname\d+$", w.tabs.SelectedTab.Text)
@@ -115,6 +138,54 @@ Public Class IdeJobTests
         w.selectFile(file("main.spin", "PUB main"), String.Empty)
         Assert.IsType(Of PropellerC)(d)
         Assert.Equal(3, w.tabs.TabCount)
+        ' A PICAXE program is compiled by its own compiler, which says where it is missing.
+        w.selectFile(file("blink.bas", "high 1"), String.Empty)
+        Assert.IsType(Of picaxeC)(d)
+        Assert.StartsWith("There is no version of best basic for", shownText(Sub() w.dothis(19)))
+    End Sub
+
+    <Fact>
+    Public Sub RunMenuIdentifiesTheBoardAndLoadsRamAndEeprom()
+        ide()
+        extd.appdir = AppDomain.CurrentDomain.BaseDirectory
+        extd.portlist = New portlC("manual|")
+        Using board As New PtyBoard, m As New m1
+            w.selectFile(file("main.spin", "PUB main" & vbCrLf), String.Empty)
+            d.portd = New portd("Board", board.port)
+            Dim item = Function(n As String) CType(ctl(m, n), ToolStripMenuItem)
+            Dim t As Task = Task.Run(Sub() board.answerReset(1))
+            Assert.Equal("Propeller Chip version 1 found on Board", shownText(Sub() item("IdentifyT").PerformClick()))
+            Dim cmd As UInteger
+            t = Task.Run(Sub()
+                             board.answerReset(1)
+                             board.takeImage(cmd)
+                         End Sub)
+            item("LoadRam").PerformClick()
+            t.Wait()
+            Assert.Equal(1UI, cmd)
+            t = Task.Run(Sub()
+                             board.answerReset(1)
+                             board.takeImage(cmd)
+                             board.answerStatus()
+                             board.answerStatus()
+                         End Sub)
+            item("LoadEEPROM").PerformClick()
+            t.Wait()
+            Assert.Equal(3UI, cmd)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CompileShowsABuildErrorAtItsLine()
+        ide()
+        extd.appdir = AppDomain.CurrentDomain.BaseDirectory
+        w.selectFile(file("bad.spin", "CON" & vbCrLf & "  x = nope + 1" & vbCrLf & "PUB main" & vbCrLf), String.Empty)
+        Assert.Equal("Undefined symbol nope", shownText(Sub() w.dothis(19)))
+        Assert.Equal(1, mEditor.np.ActiveTextAreaControl.Caret.Line)
+        ' Mended, it compiles to its image next to the source.
+        mEditor.np.Text = "PUB main" & vbCrLf
+        w.dothis(19)
+        Assert.True(IO.File.Exists(Path.Combine(dir, "bad.binary")))
     End Sub
 
     <Fact>
