@@ -31,7 +31,7 @@ Public Class DebuggerJobTests
     Public Sub New()
         Directory.CreateDirectory(dir)
         vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .userdir = dir, .running = False, .dbptr = 100}
-        vpwidget.globals.d = New compilerC With {.com = link}
+        vpwidget.globals.d = New compilerC With {.com = link, .ext = ".spin"}
         d.dat = New datac(d)
         changed = New Dictionary(Of String, Object)
         open()
