@@ -172,11 +172,6 @@ Public Class portc
     Private fill As Integer
     ''' <summary>Why the port could not be opened.</summary>
     Public lasterror As String = String.Empty
-    ''' <summary>
-    ''' The port open now on each device: a read still pending on the file of a closed one (closing
-    ''' it does not end the read) hands what it gets to it.
-    ''' </summary>
-    Private Shared ReadOnly openports As New Dictionary(Of String, portc)
 
     Public Sub New(ByVal name As String, ByVal baud As Integer)
         sp = New SerialPort(name, If(baud > 0, baud, 115200))
@@ -207,9 +202,6 @@ Public Class portc
             End If
         End Try
         running = True
-        SyncLock openports
-            openports(sp.PortName) = Me
-        End SyncLock
         pump = New Thread(AddressOf readloop)
         pump.IsBackground = True
         pump.Start()
@@ -292,15 +284,8 @@ Public Class portc
                 End If
                 Exit While
             End If
-            Dim p As portc = Me
-            If Not running Then
-                SyncLock openports
-                    openports.TryGetValue(sp.PortName, p)
-                End SyncLock
-                If p Is Nothing OrElse p Is Me Then Exit While
-            End If
-            SyncLock p.q
-                p.deliver(t, n)
+            SyncLock q
+                deliver(t, n)
             End SyncLock
         End While
     End Sub
