@@ -324,7 +324,10 @@ Public Class PropellerC : Inherits compilerC
 
         End Try
         Dim argl As New List(Of String)
-        argl.Add(fn)
+        ' A debug build compiles the copy with the debugger's code, as View Code with Debug Support shows it.
+        Dim src As String = fn
+        If wDBg AndAlso DirectCast(adb, debuglogic).instrument(True, src, fn) Then Return False
+        argl.Add(src)
         argl.AddRange(split("-l |lbase", "|"))
         argl.Add(cbinary)
         For Each p As String In extd.ldir

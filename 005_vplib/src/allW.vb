@@ -325,6 +325,23 @@ Partial Public Class allW
 
     End Sub
 
+    ''' <summary>
+    ''' A debug build was linked: the device's debug section (type 4 in its cfg: call stack and halt
+    ''' line) places its debug block, the debug panes open and the program counts as running.
+    ''' </summary>
+    Public Sub startdebug()
+        For Each a As ExtData.extArray In d.dat.array
+            If a.type = 4 AndAlso a.len > 0 Then
+                extd.hasDebug = True
+                extd.dbptr = d.cfg.varptr + a.boffset * 4
+            End If
+        Next
+        dbg = extd.hasDebug
+        If Not dbg Then Return
+        setdbgmode(1)
+        setrun(True)
+    End Sub
+
     Public Sub doload(ByVal sender As Object, ByVal e As System.EventArgs) Handles loadb.Click
         dothis(22)
     End Sub

@@ -683,7 +683,7 @@ Public Class debuglogic
             ' Without a debug call, dbg_PC goes first in the reported variables. This also
             ' guarantees that addVarPush gets a non-empty list.
             If debugCall = String.Empty Then
-                insertLine(varRow, "ddg            byte ""debmsg=%d")
+                insertLine(varRow, "ddg            byte ""debmsg=%d""")
                 varNames.Insert(0, "dbg_PC")
                 varLens.Insert(0, 4)
                 shiftRows(1, varRow)

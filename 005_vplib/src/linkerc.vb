@@ -94,6 +94,9 @@ Public Class linkerc
         PortManager.updateport()
       End If
       updatestatbar(if(st(d.how) = co(1280461583),d.connectstr, st(d.how) & co(1280468884) & d.name))
+      ' Only a debug build's link leaves the debugger on.
+      extd.hasDebug = False
+      If d.wDBg Then mdbg.startdebug()
     Else
       d.portd = portid
       updatestatbar(co(1280507023) & cfgbackup)

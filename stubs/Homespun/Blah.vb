@@ -195,6 +195,9 @@ Public Class Blah
         ReDim s.code(s.lines.Length - 1)
         Dim depth As Integer
         For ln As Integer = 0 To s.lines.Length - 1
+            ' The debugger's debug-support copy opens a method's debug code with a second header
+            ' "PUB name(){" under the method's own; as every method body here, it is passed over.
+            If depth = 0 AndAlso Regex.IsMatch(s.lines(ln), "^PUB \w+\(\)\{$") Then s.code(ln) = String.Empty : Continue For
             Dim c() As Char = s.lines(ln).Replace(vbTab, " ").ToCharArray
             Dim instr As Boolean
             Dim strcol As Integer
@@ -245,14 +248,20 @@ Public Class Blah
         done(Path.GetFullPath(fn)) = o
         ' Each line goes to the block its keyword opened; lines before any keyword are CON.
         Dim blocks As New List(Of KeyValuePair(Of String, Integer))
-        Dim kind As String = "CON"
+        Dim kind As String = "CON", before As String = Nothing
         Dim startcol(o.src.code.Length - 1) As Integer
         For ln As Integer = 0 To o.src.code.Length - 1
             Dim m As Match = Regex.Match(o.src.code(ln), "^(CON|VAR|OBJ|PUB|PRI|DAT)\b", RegexOptions.IgnoreCase)
             If m.Success Then
+                ' The debugger's copy puts a one-line OBJ header inside another block; what follows it
+                ' and is no object declaration stays in that block.
+                before = If(m.Value.ToUpper = "OBJ" AndAlso o.src.code(ln).Trim.Length > 3, kind, Nothing)
                 kind = m.Value.ToUpper
                 startcol(ln) = 3
                 blocks.Add(New KeyValuePair(Of String, Integer)(kind & "!", ln))
+            ElseIf before IsNot Nothing AndAlso Not Regex.IsMatch(o.src.code(ln), "^\s*(\w+\s*(\[.+\])?\s*:.*)?$") Then
+                kind = before
+                before = Nothing
             End If
             blocks.Add(New KeyValuePair(Of String, Integer)(kind, ln))
         Next
@@ -264,6 +273,8 @@ Public Class Blah
                 If b.Key = pass & "!" AndAlso (pass = "PUB" OrElse pass = "PRI") Then
                     methodline(o, ln, t, pass = "PUB")
                 ElseIf b.Key = pass AndAlso t.Trim <> String.Empty Then
+                    ' The debugger's copy also puts its bare symbols (float, _entry_main_) in these blocks.
+                    If (pass = "VAR" OrElse pass = "OBJ") AndAlso Regex.IsMatch(t, "^\s*\w+\s*$") Then Continue For
                     Select Case pass
                         Case "OBJ" : objline(o, ln, t, dirs, done)
                         Case "CON" : conline(o, ln, t, pc)
@@ -342,6 +353,9 @@ Public Class Blah
 
     Private Shared Sub varline(ByVal o As SpinObj, ByVal ln As Integer, ByVal t As String)
         Dim m As Match = Regex.Match(t, "^\s*(byte|word|long)\s+(.+)$", RegexOptions.IgnoreCase)
+        ' The debugger's own variables come name first ("ver byte", "ddg byte ""text"""): one byte a character.
+        Dim dm As Match = Regex.Match(t, "^\s*\w+\s+byte\s*(""(.*)"")?\s*$", RegexOptions.IgnoreCase)
+        If dm.Success Then o.varBytes += Math.Max(1, dm.Groups(2).Length) : Return
         If Not m.Success Then Throw New SpinError(o.src, ln, 0, t.Length, "Expected BYTE, WORD or LONG")
         Dim sz As Integer = If(m.Groups(1).Value.ToLower = "byte", 1, If(m.Groups(1).Value.ToLower = "word", 2, 4))
         For Each v As String In m.Groups(2).Value.Split(","c)
@@ -389,6 +403,8 @@ Public Class Blah
                 End While
                 For Each v As String In splitvalues(m.Groups(2).Value)
                     Dim x As String = v.Trim
+                    ' A label with no data ("ver byte") only names its place.
+                    If x = String.Empty Then Continue For
                     If x.StartsWith("""") Then
                         For Each ch As Char In x.Trim(""""c)
                             putval(o.dat, AscW(ch), sz)

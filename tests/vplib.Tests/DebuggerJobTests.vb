@@ -30,7 +30,7 @@ Public Class DebuggerJobTests
 
     Public Sub New()
         Directory.CreateDirectory(dir)
-        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .userdir = dir, .running = False, .dbptr = 100}
+        vpwidget.globals.extd = New MExtData With {.appdir = dir, .dir = dir, .userdir = dir, .running = False}
         vpwidget.globals.d = New compilerC With {.com = link}
         d.dat = New datac(d)
         changed = New Dictionary(Of String, Object)
@@ -48,16 +48,16 @@ Public Class DebuggerJobTests
         leftAsFound.Dispose()
     End Sub
 
-    ''' <summary>The command word (at dbptr + 8) of the last command written.</summary>
+    ''' <summary>The command word (at the debug block's dbptr + 8) of the last command written.</summary>
     Private Function lastCommand() As Integer
-        Return link.sent.Last(Function(t) t.Item1 = 108).Item2
+        Return link.sent.Last(Function(t) t.Item1 = extd.dbptr + 8).Item2
     End Function
 
     <Fact>
     Public Sub RunPauseAndStepsWriteTheirCommandWords()
         mEditor.mdata.bkpt.Add(7)
         dl.DoRun()
-        Assert.Equal({Tuple.Create(108, 0), Tuple.Create(104, 7), Tuple.Create(100, 0)}, link.sent)
+        Assert.Equal({Tuple.Create(extd.dbptr + 8, 0), Tuple.Create(extd.dbptr + 4, 7), Tuple.Create(extd.dbptr, 0)}, link.sent)
         dl.DoPause()
         Assert.Equal(3, lastCommand())
         dl.DoStepInto()
@@ -76,7 +76,7 @@ Public Class DebuggerJobTests
         Assert.True(dl.AtBreakpoint(0, New List(Of String), wl))
         link.sent.Clear()
         dl.DoRun()
-        Assert.Equal({Tuple.Create(108, 0)}, link.sent)
+        Assert.Equal({Tuple.Create(extd.dbptr + 8, 0)}, link.sent)
         Assert.Equal({CByte(4)}, link.cmds)
     End Sub
 
@@ -106,31 +106,69 @@ Public Class DebuggerJobTests
         dl.DoUpdateVar("speed", "12", wl)
         Assert.Contains(Tuple.Create(c.addr, 12), link.sent)
     End Sub
+    ''' <summary>Runs the UI thread's queue until c holds (at most 3 s).</summary>
+    Private Shared Sub waitFor(ByVal c As Func(Of Boolean))
+        Dim sw = Diagnostics.Stopwatch.StartNew
+        While Not c() AndAlso sw.ElapsedMilliseconds < 3000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Start Debugging on a board: the debug build is loaded and linked, the debug panes open and the
+    ''' defaults are sent; a halt shows its line, call stack and values; a step goes to the debug block.
+    ''' </summary>
     <Fact>
-    Public Sub IdeButtonsDriveTheDebuggerOfTheOpenSpinFile()
-        Dim layout = Path.Combine(dir, "plugins", req._extdui)
-        Directory.CreateDirectory(layout)
-        File.WriteAllText(Path.Combine(layout, req._embeddxml), "<allwindow><split split=""50""><tabs/><call title=""Call""/></split></allwindow>")
-        extd.plugindir = Path.Combine(dir, "plugins")
-        extd.hasDebug = True
-        linkG = New linkerc
-        Using f As New Form
+    Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
+        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
+        Using board As New PtyBoard, f As New Form With {.Size = New Drawing.Size(800, 600)}
+            extd = New MExtData With {.appdir = bin, .dir = dir, .userdir = dir, .running = False,
+                .plugindir = Path.Combine(bin, "plugins"), .portlist = New portlC("manual|")}
+            extd.portlist.isautomode = False
+            d = Nothing
+            extd.switchdevice(PropellerC.text, "Board")
+            d.portd = New portd("Board", board.port)
+            linkG = New linkerc
+            gtabs = New TabControl
+            gtabs.TabPages.Add(New TabPage("main") With {.Tag = "main"})
             mf = f
-            Dim w As New allW
+            Dim w As New allW With {.Dock = DockStyle.Fill}
             f.Controls.Add(w)
-            Dim h = w.Handle
+            f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, "PUB main" & vbCrLf & "  a := 1" & vbCrLf)
+            File.WriteAllText(fn, "VAR" & vbCrLf & "  long speed" & vbCrLf & "PUB main" & vbCrLf & "  helper" & vbCrLf & "PRI helper" & vbCrLf & "  speed++" & vbCrLf)
             w.selectFile(fn, String.Empty)
-            Assert.IsType(Of debuglogic)(adb)
-            d.connected = True
-            w.playb.PerformClick()
-            Assert.True(extd.spinrun)
-            Assert.Equal(0, lastCommand())
-            w.pauseb.PerformClick()
-            Assert.Equal(3, lastCommand())
-            w.stopb.PerformClick()
-            Assert.False(extd.spinrun)
+            Assert.False(mcall.Visible)
+            board.debugAt = 8
+            Dim cmd As UInteger
+            Dim t As Task = Task.Run(Sub()
+                                         board.answerReset(1)
+                                         board.takeImage(cmd)
+                                         Dim c() As Byte = board.cfgPacket(4, "varptr:64,varlen:4,ch:speed 0 addr=16,reset:speed;;;;250")
+                                         board.put(c.Concat(c).ToArray)
+                                         board.take(5)
+                                     End Sub)
+            Try
+                w.debugb.PerformClick()
+                t.Wait()
+                Assert.True(mcall.Visible AndAlso mwatch.Visible)
+                ' Halted in helper (function 2, called from main, function 1) on line 5, speed 7.
+                board.put(board.dataPacket("x"c, 7, &H201, 0, 0, 0, 0, 5))
+                Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
+                waitFor(Function() w.playb.Enabled AndAlso w.hascurind)
+                Assert.Equal(5, w.curPC)
+                Assert.Equal({"helper", "main"}, stackt)
+                Dim v As Double
+                Assert.True(wl.getval("speed", v))
+                Assert.Equal(7.0, v)
+                w.stepintob.PerformClick()
+                Assert.Equal(New Byte() {0, 0, &HAA, 11, 104, 0, 255, 255, 255, 255, 20}, board.take(11))
+                w.stopb.PerformClick()
+                Assert.False(mcall.Visible)
+            Finally
+                d.com.Close()
+            End Try
         End Using
         mf = Nothing
         mdbg = Nothing

@@ -81,17 +81,21 @@ Public Class PtyBoard
         Return img.ToArray
     End Function
 
-    ''' <summary>The device's cfg packet: start code, one variables section of varlen bytes, the cfg strings.</summary>
+    ''' <summary>Where a debug program's section (call stack and halt line, 24 bytes) is, in words of the variable block; 0 none.</summary>
+    Public debugAt As Short
+
+    ''' <summary>The device's cfg packet: start code, one variables section of varlen bytes (and the debug section), the cfg strings.</summary>
     Public Function cfgPacket(ByVal varlen As Short, ByVal ParamArray strs() As String) As Byte()
         Dim m As New MemoryStream, w As New BinaryWriter(m)
         w.Write(New Byte() {&H5A, &HA5})
-        w.Write(7 Or (1 << 8)) : w.Write(1) : w.Write(80000000)
+        w.Write(7 Or (1 << 8) Or If(debugAt > 0, 4 << 11, 0)) : w.Write(1) : w.Write(80000000)
         For i As Integer = 0 To 5
             Dim t As String = If(i < strs.Length, strs(i), "")
             w.Write(CShort(t.Length)) : w.Write(Text.Encoding.ASCII.GetBytes(t))
         Next
         w.Write(varlen) : w.Write(0S)
-        For i As Integer = 1 To 7
+        w.Write(If(debugAt > 0, 24S, 0S)) : w.Write(debugAt)
+        For i As Integer = 2 To 7
             w.Write(0)
         Next
         Return m.ToArray
