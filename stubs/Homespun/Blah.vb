@@ -4,7 +4,8 @@
 ' image from them (the 16-byte header with clock settings and checksum, each object's method and
 ' object tables, its DAT data and its VAR space), in which every method body is a bare RETURN. A
 ' source it can't take (a syntax it does not know, PASM instructions in DAT, a missing object or
-' PUB method, an undefined constant) gives the error text instead.
+' PUB method, an undefined constant) gives the error text instead. It also takes the debugger's
+' debug-support copy of a source (vplib debuglogic.instrument), whose added lines are its own.
 ' Arguments: source [-l kind] binary [-L libdir]... The image goes to binary and, with -l, the
 ' listing to binary & ".dat". The result is String.Empty on success, else
 ' "file(line:column:length) : error : message" followed by the source line.
