@@ -339,6 +339,8 @@ Partial Public Class allW
         dbg = extd.hasDebug
         If Not dbg Then Return
         setdbgmode(1)
+        ' The pins pane takes the new program's pin channel.
+        mpins.newfw()
         setrun(True)
     End Sub
 

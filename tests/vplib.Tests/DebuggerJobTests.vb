@@ -145,7 +145,7 @@ Public Class DebuggerJobTests
             Dim t As Task = Task.Run(Sub()
                                          board.answerReset(1)
                                          board.takeImage(cmd)
-                                         Dim c() As Byte = board.cfgPacket(4, "varptr:64,varlen:4,ch:speed 0 addr=16,reset:speed;;;;250")
+                                         Dim c() As Byte = board.cfgPacket(8, "varptr:64,varlen:8,ch:speed 0 addr=16,ch:PropLin 1,reset:speed;;;;250")
                                          board.put(c.Concat(c).ToArray)
                                          board.take(5)
                                      End Sub)
@@ -153,15 +153,16 @@ Public Class DebuggerJobTests
                 w.debugb.PerformClick()
                 t.Wait()
                 Assert.True(mcall.Visible AndAlso mwatch.Visible)
-                ' Halted in helper (function 2, called from main, function 1) on line 5, speed 7.
-                board.put(board.dataPacket("x"c, 7, &H201, 0, 0, 0, 0, 5))
+                ' Halted in helper (function 2, called from main, function 1) on line 5, speed 7, pins 4 and 5 high.
+                board.put(board.dataPacket("x"c, 7, &H30, &H201, 0, 0, 0, 0, 5))
                 Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
-                waitFor(Function() w.playb.Enabled AndAlso w.hascurind)
+                waitFor(Function() w.playb.Enabled AndAlso w.hascurind AndAlso CType(mpins, pinsP).state <> 0)
                 Assert.Equal(5, w.curPC)
                 Assert.Equal({"helper", "main"}, stackt)
                 Dim v As Double
                 Assert.True(wl.getval("speed", v))
                 Assert.Equal(7.0, v)
+                Assert.Equal(&H30, CType(mpins, pinsP).state)
                 w.stepintob.PerformClick()
                 Assert.Equal(New Byte() {0, 0, &HAA, 11, 104, 0, 255, 255, 255, 255, 20}, board.take(11))
                 w.stopb.PerformClick()
