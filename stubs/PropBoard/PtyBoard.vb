@@ -4,8 +4,9 @@
 ' program then running it speaks the data link vplib's Conduit2C reads: its cfg, data packets with
 ' terminal text, and the link's commands (Set, terminal keys, memory dump, length request). With scope
 ' it is the PropScope card: its cfg has the scope frame section and the card's EEPROM, and its frames
-' follow the registers the program sets. Program.vb starts it on a /dev/ttyUSB link; the tests use it
-' as their board.
+' follow the registers the program sets. The board's program is also a debug build: its cfg has the
+' debug section (call stack and halt line) and it halts, steps and runs as the debugger's block
+' commands it. Program.vb starts it on a /dev/ttyUSB link; the tests use it as their board.
 
 ''' <summary>
 ''' A pseudo-terminal pair made by socat: what is written to one end can be read at the other. a is
@@ -60,6 +61,13 @@ Public Class PtyBoard
     Public Const varptr As Integer = &H7000
     Public Const qsptr As Integer = varptr + 68
     Public Const qslen As Integer = 1464
+    ''' <summary>
+    ''' The debug block (word 8 of the variables, as the debug section says): the debugger writes the
+    ''' command at +8 and the breakpoint line at +4, then +0. The program's statements are on lines 1
+    ''' to 8 of main (function 1); halted is the line it stopped on, 0 while it runs.
+    ''' </summary>
+    Public Const dbptr As Integer = varptr + 32
+    Private line As Integer = 1, halted As Integer
     ''' <summary>Terminal text waiting to go out, one character a data packet.</summary>
     Private ReadOnly term As New Queue(Of Byte)
     Private heard, running, streaming, dump As Boolean
@@ -136,7 +144,7 @@ Public Class PtyBoard
     End Function
 
     ''' <summary>A cfg packet: start code and the sections' types in hw (3 bits each from bit 8), the clock, six strings, the sections' lengths (offset 0).</summary>
-    Public Function cfgPacket(ByVal hw As Integer, ByVal lens() As Short, ByVal strs() As String) As Byte()
+    Public Function cfgPacket(ByVal hw As Integer, ByVal lens() As Short, ByVal strs() As String, Optional ByVal offs() As Short = Nothing) As Byte()
         Dim m As New MemoryStream, w As New BinaryWriter(m)
         w.Write(New Byte() {&H5A, &HA5})
         w.Write(hw) : w.Write(1) : w.Write(80000000)
@@ -145,7 +153,7 @@ Public Class PtyBoard
             w.Write(CShort(t.Length)) : w.Write(Text.Encoding.GetEncoding(1252).GetBytes(t))
         Next
         For i As Integer = 0 To 7
-            w.Write(If(i < lens.Length, lens(i), 0S)) : w.Write(0S)
+            w.Write(If(i < lens.Length, lens(i), 0S)) : w.Write(If(offs IsNot Nothing AndAlso i < offs.Length, offs(i), 0S))
         Next
         Return m.ToArray
     End Function
@@ -184,6 +192,7 @@ Public Class PtyBoard
                     answerReset(version, 1)
                     Dim cmd As UInteger
                     takeImage(cmd).CopyTo(hub, 0)
+                    Array.Clear(hub, dbptr, 12)
                     loaded = True : running = True
                 ElseIf c = &HF9 AndAlso loaded AndAlso zeros = 0 Then
                     put({254})
@@ -210,15 +219,29 @@ Public Class PtyBoard
                     term.Enqueue(k(2))
                 End SyncLock
             Case 11 ' Set: a long at a hub address
-                Dim k() As Byte = take(7)
-                Array.Copy(k, 2, hub, (k(0) Or (k(1) << 8)) And &H7FFC, 4)
+                Dim k() As Byte = take(7), at As Integer = (k(0) Or (CInt(k(1)) << 8)) And &H7FFC
+                Array.Copy(k, 2, hub, at, 4)
+                If Not scope AndAlso at = dbptr Then debugcmd()
+            Case 4 ' continue from the breakpoint line with the command word
+                take(1) : debugcmd()
             Case 1 ' length request, then an image over the running link
                 take(1) : put({42})
                 Dim h() As Byte = take(5)
-                take(h(3) Or (h(4) << 8)).CopyTo(hub, 0)
+                take(h(3) Or (CInt(h(4)) << 8)).CopyTo(hub, 0)
                 put({42})
                 take(2)
                 streaming = False
+        End Select
+    End Sub
+
+    ''' <summary>The debugger's command word: 0 runs, 3 pauses on the current line, a step mask runs one line and halts.</summary>
+    Private Sub debugcmd()
+        Select Case BitConverter.ToInt32(hub, dbptr + 8)
+            Case 0 : halted = 0
+            Case 3 : halted = line
+            Case Else
+                line = line Mod 8 + 1
+                halted = line
         End Select
     End Sub
 
@@ -257,10 +280,17 @@ Public Class PtyBoard
                 If scope Then
                     data = frame(n)
                 Else
-                    BitConverter.GetBytes(n).CopyTo(hub, varptr)
-                    BitConverter.GetBytes(CInt(1000 * Math.Sin(n / 20))).CopyTo(hub, varptr + 4)
-                    If n Mod 25 = 0 Then say("t=" & n \ 25 & vbCrLf)
-                    data = hub.Skip(varptr).Take(12).ToArray
+                    ' Running, the program goes on a line a packet and stops at the breakpoint line.
+                    If halted = 0 Then line = line Mod 8 + 1
+                    If halted = 0 AndAlso line = BitConverter.ToInt32(hub, dbptr + 4) Then halted = line
+                    If halted = 0 Then
+                        BitConverter.GetBytes(n).CopyTo(hub, varptr)
+                        BitConverter.GetBytes(CInt(1000 * Math.Sin(n / 20))).CopyTo(hub, varptr + 4)
+                        If n Mod 25 = 0 Then say("t=" & n \ 25 & vbCrLf)
+                    End If
+                    ' Pins 16 to 23 show the line; the debug section: call stack (main), halt line.
+                    BitConverter.GetBytes(1 << (15 + line)).CopyTo(hub, varptr + 12)
+                    data = hub.Skip(varptr).Take(16).Concat({CByte(1)}).Concat(New Byte(18) {}).Concat(BitConverter.GetBytes(halted)).ToArray
                 End If
                 If dump Then
                     dump = False
@@ -284,7 +314,7 @@ Public Class PtyBoard
     ''' <summary>The program's cfg: the Propeller's variables, or the PropScope card's frame section, variables and EEPROM.</summary>
     Private Function cfg() As Byte()
         If Not scope Then
-            Return cfgPacket(12, "title:PropBoard", String.Format("varlen:12,varptr:{0},ch:count 0,ch:wave 1,ch:speed 2 addr={1},reset:speed;;;;250", varptr, varptr + 8))
+            Return cfgPacket(7 Or (1 << 8) Or (4 << 11), {16S, 24S}, {"title:PropBoard", String.Format("varlen:16,varptr:{0},ch:count 0,ch:wave 1,ch:speed 2 addr={1},ch:PropLin 3,reset:speed;;;;250", varptr, varptr + 8)}, {0S, CShort((dbptr - varptr) \ 4)})
         End If
         Dim chs As String = String.Join(",", Enumerable.Range(0, 10).Select(Function(i) String.Format("ch:{0} {1} addr={2}", If(i = 0, "cfg", If(i < 8, "c" & i, "ch" & (i - 7))), i, varptr + 4 * i)))
         Return cfgPacket(7 Or (2 << 8) Or (1 << 11), {qslen, 40S}, {"eeprom:" & eeprom(), String.Format("title:PropScope,varlen:40,varptr:{0},qsptr:{1},framesamples:352,{2}", varptr, qsptr, chs)})

@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports vplib
 Imports vpwidget
+Imports PropBoard
 
 ''' <summary>The source debugger's jobs through debuglogic on a link that records what is written
 ''' to the device: run, pause and the steps, the call stack at a halt, watch values and their edit.</summary>
@@ -116,8 +117,9 @@ Public Class DebuggerJobTests
     End Sub
 
     ''' <summary>
-    ''' Start Debugging on a board: the debug build is loaded and linked, the debug panes open and the
-    ''' defaults are sent; a halt shows its line, call stack and values; a step goes to the debug block.
+    ''' Start Debugging on the board: the debug build is loaded and linked, the debug panes open and the
+    ''' defaults are sent; Pause shows the halted line, call stack, values and pins; Step moves the line;
+    ''' a watched value set goes to the board; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -137,34 +139,29 @@ Public Class DebuggerJobTests
             f.Controls.Add(w)
             f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, "VAR" & vbCrLf & "  long speed" & vbCrLf & "PUB main" & vbCrLf & "  helper" & vbCrLf & "PRI helper" & vbCrLf & "  speed++" & vbCrLf)
+            File.WriteAllText(fn, "VAR" & vbCrLf & "  long count" & vbCrLf & "PUB main" & vbCrLf & "  repeat" & vbCrLf & "    count++" & vbCrLf)
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
-            board.debugAt = 8
-            Dim cmd As UInteger
-            Dim t As Task = Task.Run(Sub()
-                                         board.answerReset(1)
-                                         board.takeImage(cmd)
-                                         Dim c() As Byte = board.cfgPacket(8, "varptr:64,varlen:8,ch:speed 0 addr=16,ch:PropLin 1,reset:speed;;;;250")
-                                         board.put(c.Concat(c).ToArray)
-                                         board.take(5)
-                                     End Sub)
+            Task.Run(AddressOf board.serve)
             Try
                 w.debugb.PerformClick()
-                t.Wait()
-                Assert.True(mcall.Visible AndAlso mwatch.Visible)
-                ' Halted in helper (function 2, called from main, function 1) on line 5, speed 7, pins 4 and 5 high.
-                board.put(board.dataPacket("x"c, 7, &H30, &H201, 0, 0, 0, 0, 5))
-                Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
-                waitFor(Function() w.playb.Enabled AndAlso w.hascurind AndAlso CType(mpins, pinsP).state <> 0)
-                Assert.Equal(5, w.curPC)
-                Assert.Equal({"helper", "main"}, stackt)
+                Assert.True(mcall.Visible AndAlso mwatch.Visible AndAlso mpins.Visible)
+                waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 250)
+                Assert.Equal(250, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
+                w.pauseb.PerformClick()
+                waitFor(Function() w.hascurind AndAlso CType(mpins, pinsP).state = 1 << (15 + w.curPC))
+                Dim at As Integer = w.curPC
+                Assert.InRange(at, 1, 8)
+                Assert.Equal({"main"}, stackt)
+                Assert.Equal(1 << (15 + at), CType(mpins, pinsP).state)
                 Dim v As Double
-                Assert.True(wl.getval("speed", v))
-                Assert.Equal(7.0, v)
-                Assert.Equal(&H30, CType(mpins, pinsP).state)
+                Assert.True(wl.getval("count", v))
                 w.stepintob.PerformClick()
-                Assert.Equal(New Byte() {0, 0, &HAA, 11, 104, 0, 255, 255, 255, 255, 20}, board.take(11))
+                waitFor(Function() w.hascurind AndAlso w.curPC <> at)
+                Assert.Equal(at Mod 8 + 1, w.curPC)
+                adb.DoUpdateVar("speed", "12", wl)
+                waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 12)
+                Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
                 w.stopb.PerformClick()
                 Assert.False(mcall.Visible)
             Finally
