@@ -308,6 +308,8 @@ Public Class PtyBoard
                 put(wirePacket(data, ch))
             Loop
         Catch ex As IOException
+        Catch ex As ObjectDisposedException
+            ' The program closed the port: serve has ended and closed the board's ends.
         End Try
     End Sub
 
