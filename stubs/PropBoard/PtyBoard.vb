@@ -4,7 +4,9 @@
 ' program and verify answered); as the program then running it speaks the data link vplib's Conduit2C reads: its cfg, data packets with
 ' terminal text, and the link's commands (Set, terminal keys, memory dump, length request). With scope
 ' it is the PropScope card: its cfg has the scope frame section and the card's EEPROM, and its frames
-' follow the registers the program sets.
+' follow the registers the program sets. The board's program is also a debug build: its cfg has the
+' debug section (call stack and halt line) and it halts, steps and runs as the debugger's block
+' commands it.
 
 ''' <summary>A pseudo-terminal pair made by socat: what is written to one end (a) can be read at the other (b).</summary>
 Public Class PtyPair
@@ -48,6 +50,13 @@ Public Class PtyBoard
     Public Const varptr As Integer = &H7000
     Public Const qsptr As Integer = varptr + 68
     Public Const qslen As Integer = 1464
+    ''' <summary>
+    ''' The debug block (word 8 of the variables, as the debug section says): the debugger writes the
+    ''' command at +8 and the breakpoint line at +4, then +0. The program's statements are on lines 1
+    ''' to 8 of main (function 1); halted is the line it stopped on, 0 while it runs.
+    ''' </summary>
+    Public Const dbptr As Integer = varptr + 32
+    Private line As Integer = 1, halted As Integer
     ''' <summary>Terminal text waiting to go out, one character a data packet.</summary>
     Private ReadOnly term As New Queue(Of Byte)
     Private heard, running, streaming, dump, done As Boolean
@@ -133,7 +142,7 @@ Public Class PtyBoard
     End Function
 
     ''' <summary>A cfg packet: start code and the sections' types in hw (3 bits each from bit 8), the clock, six strings, the sections' lengths (offset 0).</summary>
-    Public Function cfgPacket(ByVal hw As Integer, ByVal lens() As Short, ByVal strs() As String) As Byte()
+    Public Function cfgPacket(ByVal hw As Integer, ByVal lens() As Short, ByVal strs() As String, Optional ByVal offs() As Short = Nothing) As Byte()
         Dim m As New MemoryStream, w As New BinaryWriter(m)
         w.Write(New Byte() {&H5A, &HA5})
         w.Write(hw) : w.Write(1) : w.Write(80000000)
@@ -142,7 +151,7 @@ Public Class PtyBoard
             w.Write(CShort(t.Length)) : w.Write(Text.Encoding.GetEncoding(1252).GetBytes(t))
         Next
         For i As Integer = 0 To 7
-            w.Write(If(i < lens.Length, lens(i), 0S)) : w.Write(0S)
+            w.Write(If(i < lens.Length, lens(i), 0S)) : w.Write(If(offs IsNot Nothing AndAlso i < offs.Length, offs(i), 0S))
         Next
         Return m.ToArray
     End Function
@@ -197,6 +206,7 @@ Public Class PtyBoard
                     back = c
                     Dim cmd As UInteger
                     takeImage(cmd).CopyTo(hub, 0)
+                    Array.Clear(hub, dbptr, 12)
                     loaded = True : running = True
                 ElseIf c = &HAA AndAlso zeros >= 2 Then
                     command(take(1)(0))
@@ -222,8 +232,11 @@ Public Class PtyBoard
                     term.Enqueue(k(2))
                 End SyncLock
             Case 11 ' Set: a long at a hub address
-                Dim k() As Byte = take(7)
-                Array.Copy(k, 2, hub, (k(0) Or (CInt(k(1)) << 8)) And &H7FFC, 4)
+                Dim k() As Byte = take(7), at As Integer = (k(0) Or (CInt(k(1)) << 8)) And &H7FFC
+                Array.Copy(k, 2, hub, at, 4)
+                If Not scope AndAlso at = dbptr Then debugcmd()
+            Case 4 ' continue from the breakpoint line with the command word
+                take(1) : debugcmd()
             Case 1 ' length request, then an image over the running link
                 take(1) : put({42})
                 Dim h() As Byte = take(5)
@@ -231,6 +244,17 @@ Public Class PtyBoard
                 put({42})
                 take(2)
                 streaming = False
+        End Select
+    End Sub
+
+    ''' <summary>The debugger's command word: 0 runs, 3 pauses on the current line, a step mask runs one line and halts.</summary>
+    Private Sub debugcmd()
+        Select Case BitConverter.ToInt32(hub, dbptr + 8)
+            Case 0 : halted = 0
+            Case 3 : halted = line
+            Case Else
+                line = line Mod 8 + 1
+                halted = line
         End Select
     End Sub
 
@@ -268,10 +292,17 @@ Public Class PtyBoard
                 If scope Then
                     data = frame(n)
                 Else
-                    BitConverter.GetBytes(n).CopyTo(hub, varptr)
-                    BitConverter.GetBytes(CInt(1000 * Math.Sin(n / 20))).CopyTo(hub, varptr + 4)
-                    If n Mod 25 = 0 Then say("t=" & n \ 25 & vbCrLf)
-                    data = hub.Skip(varptr).Take(12).ToArray
+                    ' Running, the program goes on a line a packet and stops at the breakpoint line.
+                    If halted = 0 Then line = line Mod 8 + 1
+                    If halted = 0 AndAlso line = BitConverter.ToInt32(hub, dbptr + 4) Then halted = line
+                    If halted = 0 Then
+                        BitConverter.GetBytes(n).CopyTo(hub, varptr)
+                        BitConverter.GetBytes(CInt(1000 * Math.Sin(n / 20))).CopyTo(hub, varptr + 4)
+                        If n Mod 25 = 0 Then say("t=" & n \ 25 & vbCrLf)
+                    End If
+                    ' Pins 16 to 23 show the line; the debug section: call stack (main), halt line.
+                    BitConverter.GetBytes(1 << (15 + line)).CopyTo(hub, varptr + 12)
+                    data = hub.Skip(varptr).Take(16).Concat({CByte(1)}).Concat(New Byte(18) {}).Concat(BitConverter.GetBytes(halted)).ToArray
                 End If
                 If dump Then
                     dump = False
@@ -289,13 +320,15 @@ Public Class PtyBoard
                 put(wirePacket(data, ch))
             End While
         Catch ex As IOException
+        Catch ex As ObjectDisposedException
+            ' The program closed the port: serve has ended and closed the board's ends.
         End Try
     End Sub
 
     ''' <summary>The program's cfg: the Propeller's variables, or the PropScope card's frame section, variables and EEPROM.</summary>
     Private Function cfg() As Byte()
         If Not scope Then
-            Return cfgPacket(12, "title:PropBoard", String.Format("varlen:12,varptr:{0},ch:count 0,ch:wave 1,ch:speed 2 addr={1},reset:speed;;;;250", varptr, varptr + 8))
+            Return cfgPacket(7 Or (1 << 8) Or (4 << 11), {16S, 24S}, {"title:PropBoard", String.Format("varlen:16,varptr:{0},ch:count 0,ch:wave 1,ch:speed 2 addr={1},ch:PropLin 3,reset:speed;;;;250", varptr, varptr + 8)}, {0S, CShort((dbptr - varptr) \ 4)})
         End If
         ' The inputs (ch1, ch2) decode the frame's samples (bits 0-9 and 10-19 of a frame long).
         Dim chs As String = String.Join(",", Enumerable.Range(0, 8).Select(Function(i) String.Format("ch:{0} {1} addr={2}", If(i = 0, "cfg", "c" & i), i, varptr + 4 * i))) &
