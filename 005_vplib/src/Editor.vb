@@ -560,8 +560,8 @@ Public Class Editor
     End Function
     ''' <summary>
     ''' An empty or missing path opens a file dialog instead. An existing path is accepted only if
-    ''' its lower-cased extension is in the whitespace-separated list; otherwise nothing is opened
-    ''' and False is returned.
+    ''' its lower-cased extension is in the whitespace-separated list (when that list is not empty);
+    ''' otherwise nothing is opened and False is returned.
     ''' </summary>
     Function open(ByVal fn As String) As Boolean
         If fn = String.Empty OrElse (Not IO.File.Exists(fn)) Then
@@ -575,8 +575,9 @@ Public Class Editor
             End Using
         Else
             ' The extension is lower-cased before the lookup, so the entries in the list must be
-            ' lower case to match.
-            If Array.IndexOf(co(1280474120).Split(), Path.GetExtension(fn).ToLower) = -1 Then Return False
+            ' lower case to match. A list that reads empty restricts nothing.
+            Dim exts As String = co(1280474120)
+            If exts > "" AndAlso Array.IndexOf(exts.Split(), Path.GetExtension(fn).ToLower) = -1 Then Return False
 
         End If
         ' The order matters: the recent list and current folder are updated, and the file panel is

@@ -66,6 +66,9 @@ Public Module Program
         ' The window's Load reads the settings into startupopt (doSettings); this handler runs after
         ' it and puts the command line's file back for runonce to open.
         If fn > String.Empty Then AddHandler f.Load, Sub() startupopt.fn = fn
+        ' -lo: once the window is up, the stream loop saves the shown data to that file every second
+        ' (m1 starts it in runonce, after showing its first screen).
+        If startupopt.logf > String.Empty AndAlso mode <> 0 Then AddHandler f.Shown, Sub() stream.start(0, True)
         Return f
     End Function
 End Module

@@ -101,9 +101,16 @@ Partial Public Class m1
         Tracer("mainform load repl", 0)
 
         mdbg.selectFile(startupopt.fn, String.Empty)
+        ' -fi: the file is run as Run > Run (RAM) does.
+        If startupopt.run Then mdbg.dothis(20)
 
         ' Hooked last, so tab changes made during startup do not run the tab-switch logic.
         AddHandler mainTabs.Selected, AddressOf selected
+        ' -lo: the first screen is shown, and its data saved to the file every second.
+        If startupopt.logf > String.Empty Then
+            If gtabs.TabCount > 1 Then switchTo(1)
+            stream.start(0, True)
+        End If
     End Sub
 
     ''' <summary>

@@ -285,7 +285,11 @@ Partial Public Class m1
         mdbg.stepoutB_Click(b, c)
     End Sub
     Private Sub helpclicked(ByVal b As Object, ByVal c As EventArgs) Handles HelpToolStripMenuItem1.Click
-        Help.ShowHelp(Me, ag.co(1280453489))
+        Try
+            Help.ShowHelp(Me, ag.co(1280453489))
+        Catch ex As Exception
+            extd.errmsg(ex, "Help", String.Empty)
+        End Try
     End Sub
     Private Sub updatesclicked(ByVal b As Object, ByVal c As EventArgs) Handles CheckForUpdatesToolStripMenuItem.Click
         Dim qr As String = String.Format(ag.co(1280453780), String.Empty, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)

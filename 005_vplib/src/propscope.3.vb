@@ -286,7 +286,8 @@ Partial Public Class propscope
     End Sub
 
     Private Sub helphelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Help.ShowHelp(Me, ag.co(1280453489))
+        Try : Help.ShowHelp(Me, ag.co(1280453489))
+        Catch ex As Exception : extd.errmsg(ex, "Help", String.Empty) : End Try
     End Sub
 
     Private Sub exitprop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

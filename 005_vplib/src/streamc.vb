@@ -91,6 +91,8 @@ Public Class StreamC
                 stDt = System.DateTime.Now
 
                 If strtsave Then
+                    ' -ti: the command line's log ends at its end time.
+                    If vplib.Globals.startupopt.endsec > Date.MinValue AndAlso Date.Now >= vplib.Globals.startupopt.endsec Then Exit While
                     fileio.doSave(vplib.Globals.startupopt.logf, 2, False)
                 End If
                 ' The checkbox states are read on every pass, so changing them affects the next
