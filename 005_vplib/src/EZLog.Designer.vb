@@ -115,6 +115,7 @@ Partial Class EZLog
         '
         'displayT
         '
+        Me.displayT.Enabled = True
         '
         'fnameT
         '

@@ -131,6 +131,8 @@ Public Class EZLog
         Using l As New ezlog2
             l.ShowDialog(Me)
         End Using
+        ' Lets the threads that loop while the program runs end, as m1 and propscope do on close.
+        extd.running = False
     End Sub
 
     Private Sub wln(s As String)
@@ -142,6 +144,7 @@ Public Class EZLog
             wln("Load: Started")
             ' displaytext resizes through mf, so mf must point to this form.
             Globals.mf = Me
+            extd.mainform = Me
             extd.mtitle = String.Format("{0} Version {1}.{2}.{3}", My.Application.Info.ProductName, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)
             extd.switchdevice("com1", "TCP Receive")
             d.portd = portd.findcfg(My.Settings.port)

@@ -739,8 +739,9 @@ Public Module Globals
     Public Sub doDlls()
         Tracer("doDlls", 0)
         Try
-            ' The all-views tab, which shows one widget at a time, is added only in mode 0.
-            If extd.mode = 0 Then
+            ' The all-views tab, which shows one widget at a time, is added only in mode 0, and once:
+            ' after a restart findViews has kept it as the first tab.
+            If extd.mode = 0 AndAlso Not mfvp.tabcontrol1.TabPages.ContainsKey(allviews) Then
                 Dim tp As New ExtData.TPage
                 aev = New allW
                 With aev

@@ -21,6 +21,9 @@ Partial Class LMsg
         Me.Label1 = New System.Windows.Forms.Label
         Me.LinkLabel1 = New System.Windows.Forms.LinkLabel
         Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.OK_Button = New System.Windows.Forms.Button
+        Me.Ignore_Button = New System.Windows.Forms.Button
+        Me.Abort_Button = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'panelDevider
@@ -66,11 +69,45 @@ Partial Class LMsg
         Me.TextBox1.Size = New System.Drawing.Size(440, 80)
         Me.TextBox1.TabIndex = 23
         '
+        'OK_Button
+        '
+        Me.OK_Button.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.OK_Button.Location = New System.Drawing.Point(370, 125)
+        Me.OK_Button.Name = "OK_Button"
+        Me.OK_Button.Size = New System.Drawing.Size(75, 23)
+        Me.OK_Button.TabIndex = 24
+        Me.OK_Button.Text = "OK"
+        Me.OK_Button.UseVisualStyleBackColor = True
+        '
+        'Ignore_Button
+        '
+        Me.Ignore_Button.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Ignore_Button.Location = New System.Drawing.Point(289, 125)
+        Me.Ignore_Button.Name = "Ignore_Button"
+        Me.Ignore_Button.Size = New System.Drawing.Size(75, 23)
+        Me.Ignore_Button.TabIndex = 25
+        Me.Ignore_Button.Text = "Ignore"
+        Me.Ignore_Button.UseVisualStyleBackColor = True
+        '
+        'Abort_Button
+        '
+        Me.Abort_Button.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Abort_Button.Location = New System.Drawing.Point(208, 125)
+        Me.Abort_Button.Name = "Abort_Button"
+        Me.Abort_Button.Size = New System.Drawing.Size(75, 23)
+        Me.Abort_Button.TabIndex = 26
+        Me.Abort_Button.Text = "Abort"
+        Me.Abort_Button.UseVisualStyleBackColor = True
+        '
         'LMsg
         '
+        Me.AcceptButton = Me.OK_Button
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(457, 127)
+        Me.ClientSize = New System.Drawing.Size(457, 154)
+        Me.Controls.Add(Me.OK_Button)
+        Me.Controls.Add(Me.Ignore_Button)
+        Me.Controls.Add(Me.Abort_Button)
         Me.Controls.Add(Me.TextBox1)
         Me.Controls.Add(Me.LinkLabel1)
         Me.Controls.Add(Me.Label1)
@@ -91,4 +128,7 @@ Partial Class LMsg
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents OK_Button As System.Windows.Forms.Button
+    Friend WithEvents Ignore_Button As System.Windows.Forms.Button
+    Friend WithEvents Abort_Button As System.Windows.Forms.Button
 End Class

@@ -2,16 +2,16 @@ Imports vp = vpwidget.globals
 
 Public Class LMsg
 
-    Private Sub lMsg_Ignore(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lMsg_Ignore(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ignore_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.Ignore
         Me.Close()
     End Sub
 
-    Private Sub lMsg_OK(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lMsg_OK(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
-    Private Sub lMsg_Abort(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lMsg_Abort(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Abort_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.Abort
         Me.Close()
     End Sub

@@ -68,7 +68,7 @@ Public Class PortManager : Implements hform
         ' The auto tag is added only in auto mode and only when the port is not extd.autobot.
         portdrop.Text = "Using " & d.portd.name & If(extd.portlist.isautomode And d.portd IsNot extd.autobot, " (Auto detected)", String.Empty)
         portdrop.Invalidate()
-        Globals.setMy("defdev", d.portd.cfg)
+        Globals.setMy("port", d.portd.cfg)
     End Function
 #Region "Port configuration"
     Private Sub savesettings()

@@ -161,6 +161,9 @@ Partial Public Class m1
     Private Sub savedataclicked(ByVal b As Object, ByVal c As EventArgs) Handles SaveCurrentDataToolStripMenuItem.Click
         fileio.doSavedial(0)
     End Sub
+    Private Sub opendataclicked(ByVal b As Object, ByVal c As EventArgs) Handles OpenDataToolStripMenuItem.Click
+        fileio.doOpen()
+    End Sub
     Private Sub streamclicked(ByVal b As Object, ByVal c As EventArgs) Handles StreamToolStripMenuItem.Click
         inmsg = True
         stream.ShowDialog(Me)

@@ -91,6 +91,7 @@ Partial Class m1
     Me.ToolStripSeparator12 = New System.Windows.Forms.ToolStripSeparator()
     Me.PrintToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.SaveCurrentDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+    Me.OpenDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.ToolStripSeparator6 = New System.Windows.Forms.ToolStripSeparator()
     Me.CloseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
     Me.StreamToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -914,7 +915,7 @@ Partial Class m1
     '
     'FileMenu
     '
-    Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewToolStripMenuItem1, Me.OpenToolStripMenuItem1, Me.OpenTemplateToolStripMenuItem, Me.SaveToolStripMenuItem1, Me.SaveAsToolStripMenuItem, Me.ToolStripSeparator9, Me.WizardToolStripMenuItem, Me.ToolStripSeparator12, Me.PrintToolStripMenuItem, Me.SaveCurrentDataToolStripMenuItem, Me.ToolStripSeparator6, Me.CloseToolStripMenuItem, Me.StreamToolStripMenuItem, Me.ToolStripSeparator5, Me.RecentFiles, Me.ToolStripSeparator15, Me.AaToolStripMenuItem, Me.ExitToolStripMenuItem})
+    Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.NewToolStripMenuItem1, Me.OpenToolStripMenuItem1, Me.OpenTemplateToolStripMenuItem, Me.SaveToolStripMenuItem1, Me.SaveAsToolStripMenuItem, Me.ToolStripSeparator9, Me.WizardToolStripMenuItem, Me.ToolStripSeparator12, Me.PrintToolStripMenuItem, Me.SaveCurrentDataToolStripMenuItem, Me.OpenDataToolStripMenuItem, Me.ToolStripSeparator6, Me.CloseToolStripMenuItem, Me.StreamToolStripMenuItem, Me.ToolStripSeparator5, Me.RecentFiles, Me.ToolStripSeparator15, Me.AaToolStripMenuItem, Me.ExitToolStripMenuItem})
     Me.FileMenu.Name = "FileMenu"
     Me.FileMenu.Size = New System.Drawing.Size(37, 20)
     Me.FileMenu.Text = "&File"
@@ -981,6 +982,13 @@ Partial Class m1
     Me.SaveCurrentDataToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
     Me.SaveCurrentDataToolStripMenuItem.Text = "Save Current &Data..."
     Me.SaveCurrentDataToolStripMenuItem.ToolTipText = "Save the current data to a file"
+    '
+    'OpenDataToolStripMenuItem
+    '
+    Me.OpenDataToolStripMenuItem.Name = "OpenDataToolStripMenuItem"
+    Me.OpenDataToolStripMenuItem.Size = New System.Drawing.Size(176, 22)
+    Me.OpenDataToolStripMenuItem.Text = "Open Dat&a..."
+    Me.OpenDataToolStripMenuItem.ToolTipText = "Open data saved to a file"
     '
     'ToolStripSeparator6
     '

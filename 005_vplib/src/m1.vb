@@ -101,6 +101,7 @@ Partial Public Class m1
     Friend WithEvents WizardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents SaveCurrentDataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenDataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StreamToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

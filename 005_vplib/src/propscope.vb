@@ -110,6 +110,7 @@ Partial Public Class propscope
     Friend WithEvents StopM As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents SaveItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents PrintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents IdentifyT As System.Windows.Forms.ToolStripMenuItem
@@ -310,6 +311,7 @@ Partial Public Class propscope
         Me.StopM = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()
         Me.SaveItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.OpenItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator9 = New System.Windows.Forms.ToolStripSeparator()
         Me.PrintToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.IdentifyT = New System.Windows.Forms.ToolStripMenuItem()
@@ -359,13 +361,14 @@ Partial Public Class propscope
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(807, 24)
         Me.MenuStrip1.TabIndex = 0
-        Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RestartToolStripMenuItem, Me.LoadFirmwareToolStripMenuItem, Me.ConnectM, Me.StopM, Me.ToolStripSeparator5, Me.SaveItem, Me.StreamToolStripMenuItem, Me.PrintToolStripMenuItem, Me.ToolStripSeparator9, Me.ExitToolStripMenuItem})
+        Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RestartToolStripMenuItem, Me.LoadFirmwareToolStripMenuItem, Me.ConnectM, Me.StopM, Me.ToolStripSeparator5, Me.SaveItem, Me.OpenItem, Me.StreamToolStripMenuItem, Me.PrintToolStripMenuItem, Me.ToolStripSeparator9, Me.ExitToolStripMenuItem})
         Me.FileMenu.Text = "&File"
         Me.RestartToolStripMenuItem.Text = "&Restart"
         Me.LoadFirmwareToolStripMenuItem.Text = "&Load Firmware"
         Me.ConnectM.Text = "&Connect"
         Me.StopM.Text = "&Disconnect"
         Me.SaveItem.Text = "&Save Data..."
+        Me.OpenItem.Text = "&Open Data..."
         Me.StreamToolStripMenuItem.Text = "S&tream..."
         Me.PrintToolStripMenuItem.Text = "&Print..."
         Me.ExitToolStripMenuItem.Text = "E&xit"
@@ -496,6 +499,7 @@ Partial Public Class propscope
         AddHandler ConnectM.Click, AddressOf Menuconnect_Click
         AddHandler StopM.Click, AddressOf Menudisconnect_Click
         AddHandler SaveItem.Click, AddressOf Savebmp_Click
+        AddHandler OpenItem.Click, Sub() fileio.doOpen()
         AddHandler StreamToolStripMenuItem.Click, AddressOf stream_Click
         AddHandler PrintToolStripMenuItem.Click, AddressOf Menuprint_Click
         AddHandler ExitToolStripMenuItem.Click, AddressOf exitprop_Click
