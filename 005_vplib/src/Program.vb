@@ -67,8 +67,8 @@ Public Module Program
         ' it and puts the command line's file back for runonce to open.
         If fn > String.Empty Then AddHandler f.Load, Sub() startupopt.fn = fn
         ' -lo: once the window is up, the stream loop saves the shown data to that file every second
-        ' (m1 starts it in runonce, after showing its first screen).
-        If startupopt.logf > String.Empty AndAlso mode <> 0 Then AddHandler f.Shown, Sub() stream.start(0, True)
+        ' (m1 starts it in runonce, after showing its first screen; EZLog shows no graph to save).
+        If startupopt.logf > String.Empty AndAlso mode = 1 Then AddHandler f.Shown, Sub() stream.start(0, True)
         Return f
     End Function
 End Module

@@ -213,6 +213,34 @@ Public Class ShellJobTests
     End Sub
 
     <Fact>
+    Public Sub HelpWithoutItsFileReportsItAndTheWindowStaysUp()
+        Dim body As String = Nothing, up As Boolean
+        Assert.True(runMain(Sub(f)
+                                whenShown(Of ErrMsg)(Sub(e)
+                                                         body = CType(GetType(ErrMsg).GetField("body", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(e), RichTextBox).Text
+                                                         CType(e.AcceptButton, Button).PerformClick()
+                                                     End Sub)
+                                click(f, "HelpToolStripMenuItem1")
+                                up = Not f.IsDisposed
+                            End Sub))
+        Assert.True(up)
+        Assert.Contains("Help", body)
+    End Sub
+
+    <Fact>
+    Public Sub RestartKeepsOneIdeTabThatTheMenusDrive()
+        Dim ides As TabPage() = Nothing, driven As Boolean
+        Assert.True(runMain(Sub(f)
+                                ' As after a plug-in is installed.
+                                restartclean()
+                                ides = gtabs.TabPages.Cast(Of TabPage).Where(Function(t) CStr(t.Tag) = allviews).ToArray
+                                driven = ides.Length = 1 AndAlso ides(0).Controls.Contains(mdbg)
+                            End Sub))
+        Assert.Single(ides)
+        Assert.True(driven)
+    End Sub
+
+    <Fact>
     Public Sub ConnectionLabelShowsDeviceAndPort()
         d = New compilerC With {.name = "Propeller", .portd = New portd("Board", "/dev/ttyUSB0")}
         Dim info As String = Nothing
@@ -335,7 +363,8 @@ Public Class ShellJobTests
             whenShown(Of LMsg)(Sub(l)
                                    shown = l.Text & ":" & l.TextBox1.Text
                                    link = l.LinkLabel1.Text
-                                   l.Close()
+                                   ' Enter answers it.
+                                   CType(l.AcceptButton, Button).PerformClick()
                                End Sub)
             extd.msgl("port busy", "ports", "Note")
             whenShown(Of viewText)(Sub(v)

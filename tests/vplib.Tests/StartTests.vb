@@ -58,25 +58,78 @@ Public Class StartTests
         Assert.False(startupopt.edit)
     End Sub
 
-    <Fact>
-    Public Sub StartOpensTheCommandLineFileInTheEditor()
-        ' The program as a user starts it, with its own (new) user folder: once the file is open in
-        ' the editor it is the first of the recent files in the saved settings.
-        Dim fn As String = Path.Combine(dir, "Hello.spin"), home As String = Path.Combine(dir, "home")
-        File.WriteAllText(fn, "PUB main" & vbCrLf)
+    ''' <summary>Starts the program as a user does, with its own user folder home; its output goes
+    ''' to said when given.</summary>
+    Private Shared Function program(ByVal home As String, ByVal args As String, Optional ByVal said As Text.StringBuilder = Nothing) As Process
         Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "vplib.exe")
         Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
-        Dim psi As New ProcessStartInfo(If(mono, "mono", exe), String.Format(If(mono, """{0}"" ", "") & """{1}""", exe, fn))
+        Dim psi As New ProcessStartInfo(If(mono, "mono", exe), If(mono, """" & exe & """ ", "") & args)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         psi.EnvironmentVariables("HOME") = home
         psi.EnvironmentVariables.Remove("XDG_DATA_HOME")
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p As Process = Process.Start(psi)
+        AddHandler p.OutputDataReceived, Sub(o, e)
+                                             If said IsNot Nothing Then SyncLock said : said.AppendLine(e.Data) : End SyncLock
+                                         End Sub
+        p.BeginOutputReadLine()
+        p.BeginErrorReadLine()
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub LogOptionSavesTheShownDataUntilTheTimeOption()
+        Dim log As String = Path.Combine(dir, "x.csv")
+        Dim rows As Func(Of Integer) = Function() If(File.Exists(log), File.ReadAllLines(log).Count(Function(l) Date.TryParse(l.Split(","c)(0), Nothing)), 0)
+        Dim ends As Date = Date.Now.AddSeconds(10), first, last As Integer
+        Using p As Process = program(Path.Combine(dir, "home"), "-lo """ & log & """ -ti10")
+            Try
+                While rows() = 0 AndAlso Not p.HasExited AndAlso Date.Now < ends
+                    Thread.Sleep(200)
+                End While
+                first = rows()
+                Thread.Sleep(Math.Max(0, CInt((ends - Date.Now).TotalMilliseconds)) + 3000)
+                last = rows()
+                Thread.Sleep(2000)
+                Assert.False(p.HasExited)
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+        ' A row a second while the time runs, then none.
+        Assert.InRange(first, 1, 2)
+        Assert.InRange(last, first + 1, 11)
+        Assert.Equal(last, rows())
+    End Sub
+
+    <Fact>
+    Public Sub FileOptionOpensTheFileAndRunsIt()
+        Dim fn As String = Path.Combine(dir, "a.spin"), said As New Text.StringBuilder
+        File.WriteAllText(fn, "PUB main" & vbCrLf)
+        Using p As Process = program(Path.Combine(dir, "home"), "-fi """ & fn & """", said)
+            Try
+                Dim until As Date = Date.Now.AddSeconds(60)
+                ' With no board at hand the run gets as far as loading the compiled program.
+                While Not said.ToString.Contains("Loading binary") AndAlso Not p.HasExited AndAlso Date.Now < until
+                    Thread.Sleep(200)
+                End While
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
+        End Using
+        Assert.Contains("Loading binary", said.ToString)
+    End Sub
+
+    <Fact>
+    Public Sub StartOpensTheCommandLineFileInTheEditor()
+        ' The program as a user starts it, with its own (new) user folder: once the file is open in
+        ' the editor it is the first of the recent files in the saved settings.
+        Dim fn As String = Path.Combine(dir, "Hello.spin"), home As String = Path.Combine(dir, "home")
+        File.WriteAllText(fn, "PUB main" & vbCrLf)
         Dim recent As String = String.Empty
-        Using p As Process = Process.Start(psi)
-            p.BeginOutputReadLine()
-            p.BeginErrorReadLine()
+        Using p As Process = program(home, """" & fn & """")
             Try
                 Dim until As Date = Date.Now.AddSeconds(60)
                 While Not recent.Contains(fn) AndAlso Not p.HasExited AndAlso Date.Now < until
