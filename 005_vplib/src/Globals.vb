@@ -521,6 +521,7 @@ Public Module Globals
             setdirfile(d.mdir, d.filename, extd.makeFileLong(bd, inp))
             d.filter = f
             d.Text = "Save file"
+            d.load()
             extd.mainform.showdialog2(d)
             d.loaded = True
             While Not d.done

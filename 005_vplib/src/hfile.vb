@@ -392,6 +392,7 @@ Partial Public Class hfile
         ' GetDirectoryName returns Nothing for a drive root, which VB compares equal to
         ' String.Empty, so the recursion stops at the first tree node.
         If d = String.Empty Then Return TreeView1.Nodes(0)
+        ' Lower-cased only to match the tags; a folder is listed by its tag, as the disk names it.
         d = d.ToLower()
         Dim tn As TreeNode
 
@@ -399,7 +400,7 @@ Partial Public Class hfile
         ' folder's node rather than under its drive.
         For Each ltn As TreeNode In TreeView1.Nodes()
             If CStr(ltn.Tag).ToLower() = d Then
-                expand = expFolders(ltn, d, nn)
+                expand = expFolders(ltn, CStr(ltn.Tag), nn)
                 Exit Function
             End If
         Next
@@ -407,7 +408,7 @@ Partial Public Class hfile
         tn = expand(IO.Path.GetDirectoryName(d), nn)
         For Each ltn As TreeNode In tn.Nodes()
             If CStr(ltn.Tag).ToLower() = d Then
-                expand = expFolders(ltn, d, nn)
+                expand = expFolders(ltn, CStr(ltn.Tag), nn)
                 Exit Function
             End If
         Next

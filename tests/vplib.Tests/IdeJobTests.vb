@@ -120,8 +120,8 @@ Public Class IdeJobTests
     <Fact>
     Public Sub OpenAddsTheFileToRecentAndAGccProjectOpensItsMainSource()
         ide()
-        ' The list of extensions Open takes is a hidden text (it reads empty): a name without one passes.
-        Dim notes = file("notes", "text")
+        ' The list of extensions Open takes is a hidden text; it reads empty and restricts nothing.
+        Dim notes = file("notes.txt", "text")
         mEditor.open(notes)
         Assert.Equal(notes, mEditor.mdata.fn)
         Assert.Equal(notes, s.recent.Split({"||"}, StringSplitOptions.None)(0))

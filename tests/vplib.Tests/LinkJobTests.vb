@@ -284,7 +284,7 @@ Public Class LinkJobTests
     <Fact>
     Public Sub PortChosenInThePortManagerIsUsedAndKept()
         Dim sets As Object = GetType(MExtData).Assembly.GetType("vplib.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        Dim oldcfg As String = sets.portcfg
+        Dim oldcfg As String = sets.portcfg, oldport As String = sets.port
         Try
             extd.portlist = New portlC("manual|" & New portd("Bench", board.port).cfg())
             d.portd = New portd("None", "/dev/vpl_none")
@@ -302,8 +302,11 @@ Public Class LinkJobTests
             Assert.Equal(board.port, d.portd.port)
             Assert.Equal("Using Bench", PortManager.portdrop.Text)
             Assert.Equal(extd.portlist.text, sets.portcfg)
+            ' The port setting, which the windows read back on their next start.
+            Assert.Equal(d.portd.cfg(), sets.port)
         Finally
             sets.portcfg = oldcfg
+            sets.port = oldport
             sets.Save()
         End Try
     End Sub

@@ -6,7 +6,7 @@ Imports vplib
 Imports vpwidget
 
 ''' <summary>The main windows' jobs: m1's tab switch and full screen from its menu, the scope's
-''' timebase and frame reordering, and EZLog's log file.</summary>
+''' timebase and frame reordering, and EZLog's log file, live table and end.</summary>
 <Collection("vplib globals")>
 Public Class MainWindowTests
     Implements IDisposable
@@ -136,5 +136,70 @@ Public Class MainWindowTests
         Dim row = l(1).Split(","c)
         Assert.True(DateTime.TryParse(row(0), Nothing))
         Assert.Equal({d.dat.ch(0).inbase(True), d.dat.ch(1).inbase(True)}, row.Skip(1).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EZLogShowsItsLiveTableChoosesALogFileAndEndsOnClose()
+        Dim s As vplib.My.MySettings = vplib.My.MySettings.Default
+        Dim kept() As String = {s.saveFile, s.ftpUpdate, s.port}
+        Dim status As String = Nothing, chosen As String = Nothing, tag As String = Nothing, running As Boolean = True, failed As Exception = Nothing
+        Dim t As New Threading.Thread(
+            Sub()
+                Try
+                    Dim f As Form = Program.start({"vplib.exe", "ezlog"}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Timer With {.Interval = 300}
+                    AddHandler poll.Tick, Sub()
+                                              If Not f.Visible Then Return
+                                              If status Is Nothing Then
+                                                  ' The device's channel and a packet from it; the table's next tick shows it.
+                                                  d.cfg.process(d, {"ch:volts 0"})
+                                                  d.com.packetn += 1
+                                                  status = String.Empty
+                                                  Return
+                                              End If
+                                              poll.Stop()
+                                              status = CType(ctl(f, "textB"), TextBox).Text
+                                              whenShown(Of hfile)(Sub(h)
+                                                                      CType(ctl(h, "ftb"), TextBox).Text = "chosen.csv"
+                                                                      CType(ctl(h, "OK_Button"), Button).PerformClick()
+                                                                  End Sub)
+                                              Call GetType(Label).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl(f, "fnameT"), {EventArgs.Empty})
+                                              chosen = CType(ctl(f, "fnameT"), Label).Text
+                                              tag = CStr(CType(ctl(f, "linkT"), ToolStripStatusLabel).Tag)
+                                              whenShown(Of ezlog2)(Sub(e)
+                                                                       e.Close()
+                                                                   End Sub)
+                                              f.Close()
+                                              running = extd.running
+                                          End Sub
+                    poll.Start()
+                    Application.Run(f)
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Dim ended As Boolean = t.Join(60000)
+        s.saveFile = kept(0) : s.ftpUpdate = kept(1) : s.port = kept(2) : s.Save()
+        Assert.True(ended)
+        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+        Assert.StartsWith("volts:", status)
+        Assert.Equal("chosen.csv", chosen)
+        Assert.Equal("chosen.csv", Path.GetFileName(tag))
+        Assert.False(running)
+    End Sub
+
+    ''' <summary>Runs act on the first open form of type T once a modal loop shows it.</summary>
+    Private Shared Sub whenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Stop()
+                                act(f)
+                            End Sub
+        tm.Start()
     End Sub
 End Class
