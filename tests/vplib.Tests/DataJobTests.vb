@@ -4,7 +4,7 @@ Imports System.Threading
 Imports vpwidget
 Imports vplib
 
-''' <summary>Saving the shown data (CSV, MATLAB), streaming it to a file, and the config file.</summary>
+''' <summary>Saving the shown data (CSV, MATLAB) and opening it again, streaming it to a file, and the config file.</summary>
 <Collection("vplib globals")>
 Public Class DataJobTests
     Implements IDisposable
@@ -145,7 +145,24 @@ Public Class DataJobTests
         fileio.doSave(f, 0, True)
         d.cfg.clear(Nothing)
         d.dat.ch.Clear()
-        fileio.opencsv(f, ","c)
+        ' File > Open Data, the file named in its dialog as a user types it and presses Open.
+        Dim tm As New Windows.Forms.Timer With {.Interval = 100}, tries As Integer
+        AddHandler tm.Tick, Sub()
+                                Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" AndAlso x.Visible)
+                                If dlg Is Nothing Then Return
+                                tries += 1
+                                ' A dialog the name did not answer is cancelled, so the test fails rather than waits.
+                                If tries > 1 Then tm.Stop() : dlg.Close() : Return
+                                Dim fd = dlg.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg)
+                                Dim fld = Function(n As String) GetType(FileDialog).GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fd)
+                                CType(fld("fileNameComboBox"), ComboBox).Text = f
+                                CType(fld("openSaveButton"), Button).PerformClick()
+                            End Sub
+        tm.Start()
+        Using m As New m1
+            CType(ctl(m, "OpenDataToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        End Using
+        tm.Stop()
         Assert.Equal("V", Assert.Single(d.dat.ch).unit)
         Assert.Equal(3, d.dat.nowintidx)
         Assert.Equal({2, 2, 3}, d.dat.vals.Take(3))
