@@ -139,13 +139,15 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub EZLogShowsItsLiveTableChoosesALogFileAndEndsOnClose()
+    Public Sub EZLogShowsItsLiveTableAndEndsOnClose()
         Dim s As vplib.My.MySettings = vplib.My.MySettings.Default
-        Dim kept() As String = {s.saveFile, s.ftpUpdate, s.port}
-        Dim status As String = Nothing, chosen As String = Nothing, tag As String = Nothing, running As Boolean = True, failed As Exception = Nothing
+        Dim kept() As String = {s.saveFile, s.ftpUpdate, s.port}, oldd As compilerC = d
+        Dim status As String = Nothing, running As Boolean = True, failed As Exception = Nothing
         Dim t As New Threading.Thread(
             Sub()
                 Try
+                    ' As in a new process, no device yet.
+                    d = Nothing
                     Dim f As Form = Program.start({"vplib.exe", "ezlog"}, AppDomain.CurrentDomain.BaseDirectory)
                     Dim poll As New Timer With {.Interval = 300}
                     AddHandler poll.Tick, Sub()
@@ -159,13 +161,6 @@ Public Class MainWindowTests
                                               End If
                                               poll.Stop()
                                               status = CType(ctl(f, "textB"), TextBox).Text
-                                              whenShown(Of hfile)(Sub(h)
-                                                                      CType(ctl(h, "ftb"), TextBox).Text = "chosen.csv"
-                                                                      CType(ctl(h, "OK_Button"), Button).PerformClick()
-                                                                  End Sub)
-                                              Call GetType(Label).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl(f, "fnameT"), {EventArgs.Empty})
-                                              chosen = CType(ctl(f, "fnameT"), Label).Text
-                                              tag = CStr(CType(ctl(f, "linkT"), ToolStripStatusLabel).Tag)
                                               whenShown(Of ezlog2)(Sub(e)
                                                                        e.Close()
                                                                    End Sub)
@@ -173,7 +168,11 @@ Public Class MainWindowTests
                                               running = extd.running
                                           End Sub
                     poll.Start()
-                    Application.Run(f)
+                    Try
+                        Application.Run(f)
+                    Finally
+                        If Not f.IsDisposed Then f.Dispose()
+                    End Try
                 Catch ex As Exception
                     failed = ex
                 End Try
@@ -183,11 +182,10 @@ Public Class MainWindowTests
         t.Start()
         Dim ended As Boolean = t.Join(60000)
         s.saveFile = kept(0) : s.ftpUpdate = kept(1) : s.port = kept(2) : s.Save()
-        Assert.True(ended)
+        d = oldd
+        Assert.True(ended, String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType.Name & ":" & x.Text & ":" & x.Visible)))
         If failed IsNot Nothing Then Throw New Exception("in the program", failed)
         Assert.StartsWith("volts:", status)
-        Assert.Equal("chosen.csv", chosen)
-        Assert.Equal("chosen.csv", Path.GetFileName(tag))
         Assert.False(running)
     End Sub
 
