@@ -161,6 +161,9 @@ Partial Public Class m1
     Private Sub savedataclicked(ByVal b As Object, ByVal c As EventArgs) Handles SaveCurrentDataToolStripMenuItem.Click
         fileio.doSavedial(0)
     End Sub
+    Private Sub opendataclicked(ByVal b As Object, ByVal c As EventArgs) Handles OpenDataToolStripMenuItem.Click
+        fileio.doOpen()
+    End Sub
     Private Sub streamclicked(ByVal b As Object, ByVal c As EventArgs) Handles StreamToolStripMenuItem.Click
         inmsg = True
         stream.ShowDialog(Me)
@@ -285,7 +288,11 @@ Partial Public Class m1
         mdbg.stepoutB_Click(b, c)
     End Sub
     Private Sub helpclicked(ByVal b As Object, ByVal c As EventArgs) Handles HelpToolStripMenuItem1.Click
-        Help.ShowHelp(Me, ag.co(1280453489))
+        Try
+            Help.ShowHelp(Me, ag.co(1280453489))
+        Catch ex As Exception
+            extd.errmsg(ex, "Help", String.Empty)
+        End Try
     End Sub
     Private Sub updatesclicked(ByVal b As Object, ByVal c As EventArgs) Handles CheckForUpdatesToolStripMenuItem.Click
         Dim qr As String = String.Format(ag.co(1280453780), String.Empty, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build)

@@ -6,7 +6,7 @@ Imports vplib
 Imports vpwidget
 
 ''' <summary>The main windows' jobs: m1's tab switch and full screen from its menu, the scope's
-''' timebase and frame reordering, and EZLog's log file.</summary>
+''' timebase and frame reordering, and EZLog's log file, live table and end.</summary>
 <Collection("vplib globals")>
 Public Class MainWindowTests
     Implements IDisposable
@@ -136,5 +136,68 @@ Public Class MainWindowTests
         Dim row = l(1).Split(","c)
         Assert.True(DateTime.TryParse(row(0), Nothing))
         Assert.Equal({d.dat.ch(0).inbase(True), d.dat.ch(1).inbase(True)}, row.Skip(1).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EZLogShowsItsLiveTableAndEndsOnClose()
+        Dim s As vplib.My.MySettings = vplib.My.MySettings.Default
+        Dim kept() As String = {s.saveFile, s.ftpUpdate, s.port}, oldd As compilerC = d
+        Dim status As String = Nothing, running As Boolean = True, failed As Exception = Nothing
+        Dim t As New Threading.Thread(
+            Sub()
+                Try
+                    ' As in a new process, no device yet.
+                    d = Nothing
+                    Dim f As Form = Program.start({"vplib.exe", "ezlog"}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Timer With {.Interval = 300}
+                    AddHandler poll.Tick, Sub()
+                                              If Not f.Visible Then Return
+                                              If status Is Nothing Then
+                                                  ' The device's channel and a packet from it; the table's next tick shows it.
+                                                  d.cfg.process(d, {"ch:volts 0"})
+                                                  d.com.packetn += 1
+                                                  status = String.Empty
+                                                  Return
+                                              End If
+                                              poll.Stop()
+                                              status = CType(ctl(f, "textB"), TextBox).Text
+                                              whenShown(Of ezlog2)(Sub(e)
+                                                                       e.Close()
+                                                                   End Sub)
+                                              f.Close()
+                                              running = extd.running
+                                          End Sub
+                    poll.Start()
+                    Try
+                        Application.Run(f)
+                    Finally
+                        If Not f.IsDisposed Then f.Dispose()
+                    End Try
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Dim ended As Boolean = t.Join(60000)
+        s.saveFile = kept(0) : s.ftpUpdate = kept(1) : s.port = kept(2) : s.Save()
+        d = oldd
+        Assert.True(ended, String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType.Name & ":" & x.Text & ":" & x.Visible)))
+        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+        Assert.StartsWith("volts:", status)
+        Assert.False(running)
+    End Sub
+
+    ''' <summary>Runs act on the first open form of type T once a modal loop shows it.</summary>
+    Private Shared Sub whenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                If f Is Nothing OrElse Not f.Visible Then Return
+                                tm.Stop()
+                                act(f)
+                            End Sub
+        tm.Start()
     End Sub
 End Class
