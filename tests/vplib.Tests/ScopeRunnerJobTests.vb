@@ -119,11 +119,11 @@ Public Class ScopeRunnerJobTests
 
     <Fact>
     Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
-        Dim failed As Exception = Nothing, started As Boolean
+        Dim failed As Exception = Nothing, started As Boolean, f As Form = Nothing
         Dim t As New Threading.Thread(
             Sub()
                 Try
-                    Dim f As Form = Program.start({"vplib.exe", "propscope"}, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
+                    f = Program.start({"vplib.exe", "propscope"}, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
                     Dim poll As New Windows.Forms.Timer With {.Interval = 100}
                     ' Once the firmware load has run its course (its progress dialog closed).
                     AddHandler poll.Tick,
@@ -143,7 +143,8 @@ Public Class ScopeRunnerJobTests
         t.SetApartmentState(Threading.ApartmentState.STA)
         t.IsBackground = True
         t.Start()
-        t.Join(60000)
+        ' A start that never gets there has its thread's windows closed, so no dialog waits for a user.
+        If Not t.Join(60000) AndAlso f IsNot Nothing Then f.BeginInvoke(Sub() Application.ExitThread()) : t.Join(10000)
         extd.running = False
         Assert.Null(failed)
         Assert.True(started)

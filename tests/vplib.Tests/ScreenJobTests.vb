@@ -131,6 +131,10 @@ Public Class ScreenJobTests
         tm.Start()
         WidgetBgnd.doPrint(0, String.Empty)
         tm.Stop()
+        ' Mono's preview keeps its hidden "Printing" status form open; it is closed as the test found none.
+        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "PrintingDialog").ToArray
+            f.Dispose()
+        Next
         Assert.Contains("Printer", items)
     End Sub
 
