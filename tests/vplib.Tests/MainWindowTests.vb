@@ -161,7 +161,7 @@ Public Class MainWindowTests
                                               End If
                                               poll.Stop()
                                               status = CType(ctl(f, "textB"), TextBox).Text
-                                              whenShown(Of ezlog2)(Sub(e)
+                                              ShellJobTests.whenShown(Of ezlog2)(Sub(e)
                                                                        e.Close()
                                                                    End Sub)
                                               f.Close()
@@ -187,17 +187,5 @@ Public Class MainWindowTests
         If failed IsNot Nothing Then Throw New Exception("in the program", failed)
         Assert.StartsWith("volts:", status)
         Assert.False(running)
-    End Sub
-
-    ''' <summary>Runs act on the first open form of type T once a modal loop shows it.</summary>
-    Private Shared Sub whenShown(Of T As Form)(ByVal act As Action(Of T))
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                If f Is Nothing OrElse Not f.Visible Then Return
-                                tm.Stop()
-                                act(f)
-                            End Sub
-        tm.Start()
     End Sub
 End Class

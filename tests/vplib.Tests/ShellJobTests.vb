@@ -46,7 +46,7 @@ Public Class ShellJobTests
     End Sub
 
     ''' <summary>Runs act on the first open form of type T while a modal loop shows it.</summary>
-    Private Shared Function whenShown(Of T As Form)(ByVal act As Action(Of T)) As Windows.Forms.Timer
+    Friend Shared Function whenShown(Of T As Form)(ByVal act As Action(Of T)) As Windows.Forms.Timer
         Dim tm As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault
