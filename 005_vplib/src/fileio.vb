@@ -25,11 +25,11 @@ Public Class fileio
                 ' Takes the next argument as the file name, keeping its original case.
                 i += 1
                 startupopt.run = True
-                startupopt.fn = sall(i)
+                startupopt.fn = Path.GetFullPath(sall(i))
 
             ElseIf tmp.StartsWith("-lo") Then
                 i += 1
-                startupopt.logf = sall(i)
+                startupopt.logf = Path.GetFullPath(sall(i))
             ElseIf tmp.StartsWith("-ra") Then
                 ' The value is read from the same argument, after the option: "-ra100" gives 100.
                 startupopt.rate = vali(tmp.Substring(3))
@@ -44,7 +44,7 @@ Public Class fileio
             Else
                 ' Any other argument is taken as a file to edit, and a later one replaces an
                 ' earlier one.
-                startupopt.fn = sall(i)
+                startupopt.fn = Path.GetFullPath(sall(i))
                 startupopt.edit = True
             End If
         Next

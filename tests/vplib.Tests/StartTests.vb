@@ -30,16 +30,17 @@ Public Class StartTests
     Public Sub CommandLineOptions()
         Dim t0 As Date = Date.Now
         fileio.parseCommandLine({"vplib.exe", "-lo", "Log.csv", "-ra100", "-ti60", "My Prog.spin"})
-        Assert.Equal("Log.csv", startupopt.logf)
+        ' Names are taken as full paths: compiling changes the current folder.
+        Assert.Equal(Path.GetFullPath("Log.csv"), startupopt.logf)
         Assert.Equal(100, startupopt.rate)
         Assert.InRange(startupopt.endsec, t0.AddSeconds(59), Date.Now.AddSeconds(61))
-        Assert.Equal("My Prog.spin", startupopt.fn)
+        Assert.Equal(Path.GetFullPath("My Prog.spin"), startupopt.fn)
         Assert.True(startupopt.edit)
         Assert.False(startupopt.run)
         ' -fi takes the next word, in its own case, as the file to run.
         fileio.parseCommandLine({"vplib.exe", "-FI", "Run.spin"})
         Assert.True(startupopt.run)
-        Assert.Equal("Run.spin", startupopt.fn)
+        Assert.Equal(Path.GetFullPath("Run.spin"), startupopt.fn)
     End Sub
 
     <Fact>
