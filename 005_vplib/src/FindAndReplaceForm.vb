@@ -158,8 +158,10 @@ Public Class FindAndReplaceForm
                 Dim s As ISelection = .SelectionCollection(0)
                 Dim m As Match = pattern().Match(editor.Text, s.Offset)
                 If m.Success AndAlso m.Index = s.Offset AndAlso m.Length = s.Length Then
+                    editor.BeginUpdate()
                     editor.Document.Remove(s.Offset, s.Length)
                     editor.Document.Insert(s.Offset, txtReplaceWith.Text)
+                    editor.EndUpdate()
                     editor.ActiveTextAreaControl.Caret.Offset = s.Offset + txtReplaceWith.Text.Length
                 End If
             End If

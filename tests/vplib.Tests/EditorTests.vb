@@ -168,4 +168,20 @@ Public Class EditorTests
         mEditor.doop(772)
         Assert.Equal("x := a" & vbCrLf & "y := a + b" & vbCrLf, mEditor.np.Text)
     End Sub
+
+    <Fact>
+    Public Sub ReplaceIsUndoneInOneStep()
+        open("x := a" & vbCrLf & "y := a" & vbCrLf)
+        mEditor.searchFindMenuItem_Click()
+        Dim fr As FindAndReplaceForm = Application.OpenForms.OfType(Of FindAndReplaceForm).First
+        fr.LookFor = "a"
+        fr.Controls.OfType(Of TextBox)()(1).Text = "bc"
+        Dim replace As Button = fr.Controls.OfType(Of Button).First(Function(b) b.Text = "Replace")
+        replace.PerformClick()
+        replace.PerformClick()
+        fr.Hide()
+        Assert.Equal("x := bc" & vbCrLf & "y := a" & vbCrLf, mEditor.np.Text)
+        mEditor.doop(772)
+        Assert.Equal("x := a" & vbCrLf & "y := a" & vbCrLf, mEditor.np.Text)
+    End Sub
 End Class
