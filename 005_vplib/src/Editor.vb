@@ -590,6 +590,7 @@ Public Class Editor
             .enterTab()
             .selectFile(fn, String.Empty)
         End With
+        Return True
     End Function
     ''' <summary>
     ''' Builds the save dialog filter with the entry for the current extension first. The ext list

@@ -247,7 +247,7 @@ Partial Public Class allW
     End Sub
 
     Public Function open(ByVal fn As String) As Boolean
-        mEditor.open(fn)
+        Return mEditor.open(fn)
 
     End Function
 

@@ -375,9 +375,9 @@ Partial Public Class m1
 
         For Each filePath As String In filePaths
             Try
-                ' PlaybackActions gets the first try at each file. Only files it does not
+                ' PlaybackActions gets the first try at each file but an archive. Only files it does not
                 ' open, and that end in the Config extension, become components.
-                If CType(extd.obj(PlaybackActions.typeObj), allW).open(filePath) Then Continue For
+                If Not filePath.EndsWith("." + Config.extension) AndAlso CType(extd.obj(PlaybackActions.typeObj), allW).open(filePath) Then Continue For
                 If filePath.EndsWith("." + Config.extension) Then
                     Plugins.addNewComp(filePath)
                 End If

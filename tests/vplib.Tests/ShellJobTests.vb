@@ -228,6 +228,26 @@ Public Class ShellJobTests
     End Sub
 
     <Fact>
+    Public Sub DroppedArchiveIsInstalledOnlyAndADroppedSourceOpens()
+        Dim pack As String = Path.Combine(dir, "Drop.vpnxt"), src As String = Path.Combine(dir, "Other.spin")
+        Dim cdf As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "vpshelldrop."), fns As String() = Nothing
+        Using z As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(pack))
+            z.PutNextEntry(New ICSharpCode.SharpZipLib.Zip.ZipEntry("vpshelldrop.cdf"))
+        End Using
+        File.WriteAllText(src, "PUB main" & vbCrLf)
+        Try
+            Assert.True(runMain(Sub(f)
+                                    f.GetType.GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New DragEventArgs(New DataObject(DataFormats.FileDrop, {pack, src}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)})
+                                    fns = mdbg.tabs.TabPages.Cast(Of TabPage).Select(Function(t) CType(t.Tag, tabdata).fn).ToArray
+                                End Sub))
+            Assert.True(File.Exists(cdf & "vplug"))
+        Finally
+            File.Delete(cdf & "cdf") : File.Delete(cdf & "vplug")
+        End Try
+        Assert.Equal({main, src}, fns)
+    End Sub
+
+    <Fact>
     Public Sub RestartKeepsOneIdeTabThatTheMenusDrive()
         Dim ides As TabPage() = Nothing, driven As Boolean
         Assert.True(runMain(Sub(f)
