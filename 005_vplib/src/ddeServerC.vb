@@ -169,7 +169,7 @@ sk:
     ''' </summary>
     Private Sub loadprop(ByVal x)
         d.fn = CStr(x)
-        linkG.loadprop()
+        ProgressD.run(md, "Loading ...", 30000, AddressOf linkG.loadprop, String.Empty, Nothing)
     End Sub
 
     Protected Overrides Function OnExecute(ByVal conversation As DdeConversation, ByVal command As String) As ExecuteResult

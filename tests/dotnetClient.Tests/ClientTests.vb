@@ -52,6 +52,7 @@ Public Class ClientTests
     Private Shared Sub waitFor(ByVal done As Func(Of Boolean))
         For i As Integer = 1 To 100
             If done() Then Return
+            Windows.Forms.Application.DoEvents()
             Thread.Sleep(50)
         Next
     End Sub
@@ -133,6 +134,29 @@ Public Class ClientTests
         waitFor(Function() got.Count > 0)
         Thread.Sleep(300)
         Assert.Equal({"7"}, got)
+    End Sub
+
+    <Fact>
+    Public Sub LoadBuildsAndLoadsTheFileAndItsValuesFollow()
+        Dim dir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "vpdde" & Guid.NewGuid.ToString("N"))).FullName
+        Dim fn As String = IO.Path.Combine(dir, "main.spin")
+        IO.File.WriteAllText(fn, "PUB main" & vbCrLf)
+        ' The program started on the file as a user does, the board on its port.
+        Using board As New PropBoard.PtyBoard, f As Windows.Forms.Form = vplib.Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
+            f.Show()
+            waitFor(Function() mdbg IsNot Nothing AndAlso mEditor.mdata.fn = fn)
+            d.portd = New portd("Board", board.port)
+            Task.Run(AddressOf board.serve)
+            Dim m As Main = connected()
+            Dim load As Task(Of String) = Task.Run(Function() m.execute("load(" & fn & ")"))
+            Dim count As Func(Of Double) = Function() Val(m.decode(m.request("count", 1), 1))
+            waitFor(Function() load.IsCompleted AndAlso count() > 0)
+            d.com.Close()
+            extd.running = False
+            Assert.Equal("executed load(" & fn & ")", load.Result)
+            Assert.True(count() > 0)
+        End Using
+        IO.Directory.Delete(dir, True)
     End Sub
 
     <Fact>
