@@ -5,7 +5,7 @@ Public Class viewvalV
     Private exd As extra
 
     Public Sub New()
-        MyBase.New("viewvalV", "Values", "Values", False, False)
+        MyBase.New("viewvalV", "Values", "Values", False, True)
         ' exd stays Nothing unless the shared dictionary holds the extra entry.
         If CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object)).ContainsKey(extra.typeObj) Then exd = CType(CType(vpwidget.globals.extd.obj, Dictionary(Of String, Object))(extra.typeObj), extra)
     End Sub

@@ -1,10 +1,12 @@
 Imports System.Diagnostics
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports ICSharpCode.SharpZipLib.Zip
 Imports vplib
 Imports vpwidget
+Imports PropBoard
 
 ''' <summary>The program's start: its command line, and a start of m1 with a file named on it.</summary>
 <Collection("vplib globals")>
@@ -102,6 +104,62 @@ Public Class StartTests
         Assert.InRange(first, 1, 2)
         Assert.InRange(last, first + 1, 11)
         Assert.Equal(last, rows())
+    End Sub
+
+    ''' <summary>
+    ''' `-lo log -fi prog.spin` with the board on the chosen port: the shipped screen's Values widget lists
+    ''' the running program's channels; a click in a channel's graph column shows it in the scope and
+    ''' the log saves its values; a value typed in its value column reaches the board.
+    ''' </summary>
+    <Fact>
+    Public Sub ValuesOfTheRunningProgramAreShownLoggedAndSet()
+        Dim log As String = Path.Combine(dir, "x.csv"), fn As String = Path.Combine(dir, "a.spin")
+        File.WriteAllText(fn, "PUB main" & vbCrLf)
+        Dim s = vplib.My.MySettings.Default, old = {s.portcfg, s.port}, stage As Integer, failed As Exception = Nothing
+        Using board As New PtyBoard
+            s.portcfg = "manual|" & New portd("Board", board.port).cfg() : s.port = New portd("Board", board.port).cfg()
+            Task.Run(AddressOf board.serve)
+            Dim t As New Thread(
+                Sub()
+                    d = Nothing
+                    Dim f As Form = vplib.Program.start({"vplib.exe", "-lo", log, "-fi", fn}, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler poll.Tick, Sub()
+                        Try
+                            Dim w = widgets?.gChild.OfType(Of viewvalV).FirstOrDefault
+                            If w Is Nothing OrElse d?.dat Is Nothing OrElse d.dat.lookupInt("wave") < 0 Then Return
+                            ' A click on the screen in row r of the table, between points c and c + 1.
+                            Dim click = Sub(r As Integer, c As Integer)
+                                            For Each m In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                                                gr.GetType().GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gr, {New MouseEventArgs(MouseButtons.Left, 1, (w.scrP(c).X + w.scrP(c + 1).X) \ 2, w.scrR.Y + (r + 1) * w.fontP.Height + 2, 0)})
+                                            Next
+                                        End Sub
+                            If stage = 0 Then click(d.dat.lookupInt("wave"), 1) : stage = 1
+                            If stage = 1 AndAlso File.ReadAllLines(log).Last.Split(","c).Length = 2 Then
+                                click(d.dat.lookupInt("speed"), 2)
+                                Dim tb = CType(GetType(viewvalV).GetField("inptb", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(w), TextBox)
+                                tb.Text = "300"
+                                tb.GetType().GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tb, {EventArgs.Empty})
+                                stage = 2
+                            End If
+                            If stage = 2 AndAlso BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 300 Then stage = 3
+                        Catch ex As Exception
+                            failed = ex
+                        End Try
+                        If stage = 3 OrElse failed IsNot Nothing Then poll.Stop() : f.Dispose() : Application.ExitThread()
+                    End Sub
+                    poll.Start()
+                    Application.Run(f)
+                End Sub)
+            t.SetApartmentState(ApartmentState.STA)
+            t.Start()
+            Dim ended As Boolean = t.Join(60000)
+            extd.running = False
+            s.portcfg = old(0) : s.port = old(1) : s.Save()
+            If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+            Assert.True(ended, "stage " & stage)
+        End Using
+        Assert.Equal(3, stage)
     End Sub
 
     <Fact>
