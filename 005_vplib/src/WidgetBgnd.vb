@@ -534,6 +534,7 @@ Partial Public Class WidgetBgnd
                 Dim nw = newvisc(extd.curctrl.parent, x.Name)
                 nw.fromXML(x, Nothing, Nothing, True)
                 extd.curctrl.parent.gChild.Remove(extd.curctrl)
+                extd.ctrll.Remove(extd.curctrl)
                 extd.curctrl._del()
                 extd.curctrl = nw
                 extd.curctrl.recalc()

@@ -229,6 +229,7 @@ Public Class ScreenJobTests
         extd.editing = True
         Dim w = widgets.gChild(0)
         extd.curctrl = w
+        extd.ctrll.Add(w)
         click(gr, "SetAsDefaultToolStripMenuItem")
         w.relR = New Rectangle(1, 2, 3, 4)
         click(gr, "RevertToDefaultToolStripMenuItem")
@@ -236,6 +237,12 @@ Public Class ScreenJobTests
         Assert.Equal("t1", extd.curctrl.name)
         Assert.Equal(New Rectangle(10, 20, 100, 50), extd.curctrl.relR)
         Assert.DoesNotContain(w, widgets.gChild)
+        ' The page, which draws the selection in designer mode, goes on drawing.
+        Dim n = extd.numpaint
+        Using b As New Bitmap(800, 600)
+            gr.DrawToBitmap(b, New Rectangle(0, 0, 800, 600))
+        End Using
+        Assert.Equal(n + 1, extd.numpaint)
     End Sub
 
     <Fact>
