@@ -16,7 +16,7 @@ Public Class winctrlV : Inherits vpwidget.wc
                     If t.Text > String.Empty Then
                         setFunc.Invoke(varp, t.Text)
                     End If
-                Case "Check Box"
+                Case "checkbox"
                     ' CDbl of a Boolean gives -1 for True and 0 for False, so the function
                     ' receives "-1" or "0".
                     setFunc.Invoke(varp, CDbl(CType(sender, CheckBox).Checked).ToString())

@@ -33,9 +33,11 @@ Public Class checkboxV
 
 
         Dim cb As CheckBox = CType(Me.ctrl, CheckBox)
-        ' The box is set from the bound value on every paint. A state change here raises
-        ' CheckStateChanged, which runs doEdit.
+        ' The box is set from the bound value on every paint; noreact keeps the CheckStateChanged
+        ' this raises from sending it back.
+        noreact = True
         cb.Checked = CBool(getFunc.Invoke(vvarp, 0))
+        noreact = False
     End Sub
 
     Public Overrides Sub _fromXML(ByVal elem As xmlelement2)

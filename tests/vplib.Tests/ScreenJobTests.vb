@@ -288,6 +288,26 @@ Public Class ScreenJobTests
         Assert.False(extd.altchop)
     End Sub
     <Fact>
+    Public Sub CheckBoxBoundToPausePausesAndResumes()
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><checkbox name=""c"" selector=""pause"" width=""100"" height=""50""/></vp>")
+        show("Scope")
+        linkG = New linkerc
+        Dim cb = CType(CType(widgets.gChild(0), checkboxV).ctrl, CheckBox)
+        Dim paint = Sub()
+                        Using b As New Bitmap(800, 600), g = Graphics.FromImage(b)
+                            widgets._Paintimg(g)
+                        End Using
+                    End Sub
+        ' Ticked while the data comes; a click pauses it, the next resumes it.
+        paint()
+        Assert.Equal({0, 1}, {extd.paused, If(cb.Checked, 1, 0)})
+        For Each paused In {1, 0}
+            cb.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cb, {EventArgs.Empty})
+            paint()
+            Assert.Equal({paused, 1 - paused}, {extd.paused, If(cb.Checked, 1, 0)})
+        Next
+    End Sub
+    <Fact>
     Public Sub UndoWhileEditingTakesBackTheLastWidgetEdit()
         show("Scope")
         Using m As New m1
