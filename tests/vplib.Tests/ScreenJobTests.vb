@@ -229,6 +229,7 @@ Public Class ScreenJobTests
         extd.editing = True
         Dim w = widgets.gChild(0)
         extd.curctrl = w
+        extd.ctrll.Add(w)
         click(gr, "SetAsDefaultToolStripMenuItem")
         w.relR = New Rectangle(1, 2, 3, 4)
         click(gr, "RevertToDefaultToolStripMenuItem")
@@ -236,6 +237,12 @@ Public Class ScreenJobTests
         Assert.Equal("t1", extd.curctrl.name)
         Assert.Equal(New Rectangle(10, 20, 100, 50), extd.curctrl.relR)
         Assert.DoesNotContain(w, widgets.gChild)
+        ' The page, which draws the selection in designer mode, goes on drawing.
+        Dim n = extd.numpaint
+        Using b As New Bitmap(800, 600)
+            gr.DrawToBitmap(b, New Rectangle(0, 0, 800, 600))
+        End Using
+        Assert.Equal(n + 1, extd.numpaint)
     End Sub
 
     <Fact>
@@ -279,6 +286,26 @@ Public Class ScreenJobTests
         Assert.Equal("On", w.getFunc(w.varp, 3))
         w.setFunc(w.varp, "Off")
         Assert.False(extd.altchop)
+    End Sub
+    <Fact>
+    Public Sub CheckBoxBoundToPausePausesAndResumes()
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><checkbox name=""c"" selector=""pause"" width=""100"" height=""50""/></vp>")
+        show("Scope")
+        linkG = New linkerc
+        Dim cb = CType(CType(widgets.gChild(0), checkboxV).ctrl, CheckBox)
+        Dim paint = Sub()
+                        Using b As New Bitmap(800, 600), g = Graphics.FromImage(b)
+                            widgets._Paintimg(g)
+                        End Using
+                    End Sub
+        ' Ticked while the data comes; a click pauses it, the next resumes it.
+        paint()
+        Assert.Equal({0, 1}, {extd.paused, If(cb.Checked, 1, 0)})
+        For Each paused In {1, 0}
+            cb.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cb, {EventArgs.Empty})
+            paint()
+            Assert.Equal({paused, 1 - paused}, {extd.paused, If(cb.Checked, 1, 0)})
+        Next
     End Sub
     <Fact>
     Public Sub UndoWhileEditingTakesBackTheLastWidgetEdit()
