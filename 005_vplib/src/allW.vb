@@ -327,7 +327,8 @@ Partial Public Class allW
 
     ''' <summary>
     ''' A debug build was linked: the device's debug section (type 4 in its cfg: call stack and halt
-    ''' line) places its debug block, the debug panes open and the program counts as running.
+    ''' line) places its debug block, the debug panes open, the program counts as running and the
+    ''' breakpoint is sent.
     ''' </summary>
     Public Sub startdebug()
         For Each a As ExtData.extArray In d.dat.array
@@ -342,6 +343,7 @@ Partial Public Class allW
         ' The pins pane takes the new program's pin channel.
         mpins.newfw()
         setrun(True)
+        DirectCast(adb, debuglogic).DoInit(String.Empty, String.Empty, mEditor.mdata.bkpt)
     End Sub
 
     Public Sub doload(ByVal sender As Object, ByVal e As System.EventArgs) Handles loadb.Click

@@ -305,13 +305,13 @@ Public Class debuglogic
 
     ''' <summary>
     ''' Rebuilds pauses without debug code and returns the first pause row at or after r. Past the
-    ''' last pause it returns the last one. With no pauses it returns -1, and if instrumenting fails
+    ''' last pause it returns the last one. With no pauses it returns r, and if instrumenting fails
     ''' it returns 0.
     ''' </summary>
     Function getclosest(ByVal r As Integer) As Integer
         Dim fn As String = String.Empty
         If instrument(False, fn, String.Empty) Then Return 0
-        Dim r2 As Integer = -1
+        Dim r2 As Integer = r
         For Each p In pauses
             r2 = p.row2
             If r2 >= r Then

@@ -524,7 +524,7 @@ End Class
 Public Class cfgC
     Public cfgstr() As String = {}
     Public framesamples As Integer
-    Public functprofile(31) As Integer
+    Public functprofile(255) As Integer
     Public title As String = ""
     Public varlen As Integer
     Public varptr As Integer

@@ -118,7 +118,7 @@ Public Class DebuggerJobTests
 
     ''' <summary>
     ''' Start Debugging on the board: the debug build is loaded and linked, the debug panes open and the
-    ''' defaults are sent; Pause shows the halted line, call stack, values and pins; Step moves the line;
+    ''' defaults are sent; it halts on the breakpoint set before, the profiler draws the counts; Pause shows the halted line, call stack, values and pins; Step moves the line;
     ''' a watched value set goes to the board; Stop closes the panes.
     ''' </summary>
     <Fact>
@@ -143,11 +143,17 @@ Public Class DebuggerJobTests
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
             Task.Run(AddressOf board.serve)
+            mEditor.addIndicator(Editor.indicator.bkpt, 6)
             Try
                 w.debugb.PerformClick()
                 Assert.True(mcall.Visible AndAlso mwatch.Visible AndAlso mpins.Visible)
                 waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 250)
                 Assert.Equal(250, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
+                waitFor(Function() w.hascurind)
+                Assert.Equal(6, w.curPC)
+                Dim bm As New Drawing.Bitmap(mprof.Width, mprof.Height)
+                mprof.DrawToBitmap(bm, mprof.ClientRectangle)
+                Assert.Equal(Drawing.Color.Green.ToArgb, bm.GetPixel(mprof.Width * 3 \ 4 + 1, 1).ToArgb)
                 w.pauseb.PerformClick()
                 waitFor(Function() w.hascurind AndAlso CType(mpins, pinsP).state = 1 << (15 + w.curPC))
                 Dim at As Integer = w.curPC
@@ -162,6 +168,12 @@ Public Class DebuggerJobTests
                 adb.DoUpdateVar("speed", "12", wl)
                 waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 12)
                 Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
+                ' A breakpoint set while it runs halts it there.
+                mEditor.addIndicator(Editor.indicator.bkpt, 6)
+                w.playb.PerformClick()
+                mEditor.addIndicator(Editor.indicator.bkpt, 3)
+                waitFor(Function() w.hascurind AndAlso w.curPC = 3)
+                Assert.Equal(3, w.curPC)
                 w.stopb.PerformClick()
                 Assert.False(mcall.Visible)
             Finally
