@@ -118,8 +118,9 @@ Public Class DebuggerJobTests
 
     ''' <summary>
     ''' Start Debugging on the board: the debug build is loaded and linked, the debug panes open and the
-    ''' defaults are sent; it halts on the breakpoint set before, the profiler draws the counts; Pause shows the halted line, call stack, values and pins; Step moves the line;
-    ''' a watched value set goes to the board; Stop closes the panes.
+    ''' defaults are sent; it halts on the breakpoint set before and the profiler draws the counts; Pause
+    ''' shows the halted line, call stack, values and pins; Step moves the line; a watched value set goes
+    ''' to the board; a breakpoint set while it runs halts it; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -168,7 +169,6 @@ Public Class DebuggerJobTests
                 adb.DoUpdateVar("speed", "12", wl)
                 waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 12)
                 Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
-                ' A breakpoint set while it runs halts it there.
                 mEditor.addIndicator(Editor.indicator.bkpt, 6)
                 w.playb.PerformClick()
                 mEditor.addIndicator(Editor.indicator.bkpt, 3)
