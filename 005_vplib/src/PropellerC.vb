@@ -361,8 +361,9 @@ Public Class PropellerC : Inherits compilerC
                         nc = If(nc = 0, 5, nc)
                         Lines = IO.File.ReadAllLines(fp)
                         .Compile.Filename = fp
+                        Dim txt As String = IO.File.ReadAllText(fp)
                         For i As Integer = 0 To line - 2
-                            pos += Lines(i).Length + 2 'cr lf
+                            pos = txt.IndexOf(vblf, pos) + 1 ' past this line's end, lf or cr lf
                         Next
                         pos += charn
                         .Compile.ByteStart = pos
@@ -387,7 +388,7 @@ Public Class PropellerC : Inherits compilerC
                 End With
             End If
         Else
-            extd.spinObject = New TreeNode
+            extd.spinObject = New TreeNode(fno) With {.Name = fn, .Tag = fn}
             Dim lines() As String = File.ReadAllLines(bin2)
             Dim m As Match
             Tracer("After compiling bin2 there are " & lines.Length, 0)

@@ -335,7 +335,7 @@ Public Class debuglogic
             If ofn = String.Empty Then
                 lines.AddRange(vpwidget.globals.split(mEditor.code, vpwidget.globals.vbCrLF))
             Else
-                lines.AddRange(vpwidget.globals.split(IO.File.ReadAllText(ofn), vpwidget.globals.vbCrLF))
+                lines.AddRange(IO.File.ReadAllLines(ofn))
             End If
 
             pubcomments(adddebug, False)

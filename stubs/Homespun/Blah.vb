@@ -127,6 +127,7 @@ Public Class Blah
                     For k As Integer = 0 To o.children.Count - 1
                         l.Add(String.Format("<{0} '{1}'>", Path.GetFileName(o.src.path), o.childNames(k)))
                         l.Add("  " & Path.GetFileName(o.children(k).src.path))
+                        l.Add(String.Empty)
                     Next
                 Next
                 l.Add("End of listing")

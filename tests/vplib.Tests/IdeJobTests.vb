@@ -305,18 +305,32 @@ Public Class IdeJobTests
         Assert.Contains("    first_attribute = ""a:int""" & vbCrLf & "    last_attribute = ""x:mstring""", made)
     End Sub
 
+    ''' <summary>Compile lists main's objects and clicking one opens it; a build error in the second object
+    ''' (LF line ends) shows its message and marks its line in that object's source.</summary>
     <Fact>
     Public Sub CompileShowsTheNewBuildsObjects()
-        file("child.spin", "PUB go")
-        Dim objects() As String = Nothing
-        runProgram(file("main.spin", "OBJ" & vbLf & "  c : ""child""" & vbLf & "PUB main" & vbLf & "  c.go" & vbLf),
+        Dim child = file("child.spin", "PUB go")
+        Dim main = file("main.spin", "OBJ" & vbLf & "  c : ""child""" & vbLf & "PUB main" & vbLf & "  c.go" & vbLf)
+        Dim objects() As String = Nothing, opened As New List(Of String), shown As String = Nothing, at As Integer
+        runProgram(main,
                    Sub(m)
                        Dim tm = answerMessages(DialogResult.OK)
                        CType(ctl(m, "CompileToolStripMenuItem"), ToolStripItem).PerformClick()
                        tm.Stop()
                        Dim tree = CType(ctl(mobjects, "TreeView2"), TreeView)
                        objects = tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text).ToArray
+                       IO.File.WriteAllText(child, "CON" & vbLf & vbLf & "  x = nope + 1" & vbLf & "PUB go" & vbLf)
+                       For Each n In {tree.Nodes(0).Nodes(0), tree.Nodes(0)}
+                           raise(tree, "NodeMouseClick", New TreeNodeMouseClickEventArgs(n, MouseButtons.Left, 1, 0, 0))
+                           opened.Add(mEditor.mdata.fn)
+                       Next
+                       shown = shownText(Sub() CType(ctl(m, "CompileToolStripMenuItem"), ToolStripItem).PerformClick())
+                       opened.Add(mEditor.mdata.fn)
+                       at = mEditor.np.ActiveTextAreaControl.Caret.Offset
                    End Sub)
         Assert.Equal({"child.spin"}, objects)
+        Assert.Equal({child, main, child}, opened)
+        Assert.Equal("Undefined symbol nope", shown)
+        Assert.Equal(IO.File.ReadAllText(child).IndexOf("nope"), at)
     End Sub
 End Class
