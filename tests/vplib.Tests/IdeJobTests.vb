@@ -333,4 +333,27 @@ Public Class IdeJobTests
         Assert.Equal("Undefined symbol nope", shown)
         Assert.Equal(IO.File.ReadAllText(child).IndexOf("nope"), at)
     End Sub
+
+    ''' <summary>Debug > Start Debugging (no board here) builds the debug copy of main (LF line ends), which lists
+    ''' main's own object too; a build error in that object (CR LF) shows its message at its line in its source.</summary>
+    <Fact>
+    Public Sub DebugBuildListsTheObjectsAndShowsAnErrorInOne()
+        Dim child = file("child.spin", "PUB go")
+        Dim objects() As String = Nothing, shown As String = Nothing, opened As String = Nothing, at As Integer
+        runProgram(file("main.spin", "OBJ" & vbLf & "  c : ""child""" & vbLf & "PUB main" & vbLf & "  c.go" & vbLf),
+                   Sub(m)
+                       Dim debug = CType(ctl(m, "StartDebugM"), ToolStripItem)
+                       shownText(AddressOf debug.PerformClick)
+                       Dim tree = CType(ctl(mobjects, "TreeView2"), TreeView)
+                       objects = tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
+                       IO.File.WriteAllText(child, "CON" & vbCrLf & vbCrLf & "  x = nope + 1" & vbCrLf & "PUB go" & vbCrLf)
+                       shown = shownText(AddressOf debug.PerformClick)
+                       opened = mEditor.mdata.fn
+                       at = mEditor.np.ActiveTextAreaControl.Caret.Offset
+                   End Sub)
+        Assert.Equal({"FullDuplexSerial.spin", "child.spin"}, objects)
+        Assert.Equal("Undefined symbol nope", shown)
+        Assert.Equal(child, opened)
+        Assert.Equal(IO.File.ReadAllText(child).IndexOf("nope"), at)
+    End Sub
 End Class
