@@ -68,6 +68,7 @@ Public Class StartTests
         psi.RedirectStandardOutput = True
         psi.RedirectStandardError = True
         psi.EnvironmentVariables("HOME") = home
+        psi.WorkingDirectory = Path.GetDirectoryName(home)
         psi.EnvironmentVariables.Remove("XDG_DATA_HOME")
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Dim p As Process = Process.Start(psi)
@@ -125,11 +126,12 @@ Public Class StartTests
     <Fact>
     Public Sub StartOpensTheCommandLineFileInTheEditor()
         ' The program as a user starts it, with its own (new) user folder: once the file is open in
-        ' the editor it is the first of the recent files in the saved settings.
+        ' the editor it is the first of the recent files in the saved settings, by its full name when named
+        ' from its folder.
         Dim fn As String = Path.Combine(dir, "Hello.spin"), home As String = Path.Combine(dir, "home")
         File.WriteAllText(fn, "PUB main" & vbCrLf)
         Dim recent As String = String.Empty
-        Using p As Process = program(home, """" & fn & """")
+        Using p As Process = program(home, "Hello.spin")
             Try
                 Dim until As Date = Date.Now.AddSeconds(60)
                 While Not recent.Contains(fn) AndAlso Not p.HasExited AndAlso Date.Now < until
