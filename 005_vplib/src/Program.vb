@@ -52,7 +52,7 @@ Public Module Program
 
         startupopt = New startupc
         fileio.parseCommandLine(l.ToArray)
-        Dim fn As String = If(startupopt.fn > String.Empty, IO.Path.GetFullPath(startupopt.fn), startupopt.fn)
+        Dim fn As String = startupopt.fn
 
         Dim f As Form
         Select Case mode
