@@ -67,7 +67,7 @@ Public Class propscopeadc
       If .ch.Count < 2 Then Return
       .ch(0).cntPdiv = cntpdiv(0)
       .ch(1).cntPdiv = cntpdiv(1)
-      Me.setvert(0, extd.data("mousevot").ToString)
+      Me.setvert(0, My.Settings.pvert1)
     End With
   End Sub
 
@@ -80,7 +80,7 @@ Public Class propscopeadc
     If mulval <> _mulval Or _mullabel <> mullabel Then
       mullabel = _mullabel
       'recompute slider value
-      extd.data("mousevot") = (val(extd.data("mousevot")) / mulval * _mulval).ToString
+      My.Settings.pvert1 = (val(My.Settings.pvert1) / mulval * _mulval).ToString
       ' This is updated only after the slider is rescaled, because the rescale divides by the old
       ' mulval. A slider at 50 with mulval 1 becomes 3750 when the new value is 75.
       mulval = _mulval

@@ -299,7 +299,7 @@ Public Class dsoV
 						Dim ch = mygraph.ch(chn)
 						' Channels with fewer samples than the cursor offset are left out.
 						If xpos < 0 Or xpos >= ch.forx.Length - 1 Then Continue For
-						t.AppendFormat(vbLf & "{0}: {1}", ch.ext.name, ch.ext.inbase(ch.forx(xpos), False))
+						t.AppendFormat(vbLf & "{0}: {1}", ch.ext.name, If(ch.ext.isframe, ch.forx(xpos).ToString("G6", Globalization.CultureInfo.InvariantCulture), ch.ext.inbase(ch.forx(xpos), False)))
 						If chn < mygraph.numch - 1 Then t.Append(", ")
 					Next
 					Dim cy As Integer

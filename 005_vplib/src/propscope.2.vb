@@ -146,7 +146,7 @@ Partial Public Class propscope
             Dim hi As Integer = CInt(extd.data("")) << 16
             ' A failure here still sends whatever part of the word was built.
             Try
-                If CDbl(extd.data("mode")) = 1 Then cfgword += 1
+                If d.dat.ch(7).editValue = 1 Then cfgword += 1
                 cfgword += psadc.curscalercfg(1)
                 cfgword *= 2
                 If CDbl(extd.data("")) = 1 Then cfgword += 1
@@ -382,8 +382,8 @@ Partial Public Class propscope
                 dothis(12)
             ElseIf varp = 7 Then
                 ' A value of 1 forces mode 3 and AC/DC on both channels unless the mode is 2.
-                If v = 1 AndAlso CInt(extd.data("mode")) <> 2 Then
-                    extd.data("mode") = 3
+                If v = 1 AndAlso d.dat.ch(7).editValue <> 2 Then
+                    d.dat.ch(7).editValue = 3
                     d.dat.ch(9).acdcMode = acdcMode.acdc
                     d.dat.ch(10).acdcMode = acdcMode.acdc
 
@@ -424,9 +424,11 @@ Partial Public Class propscope
             Case 10
                 doupdateframe()
             Case 11
-                psadc.setvert(0, extd.data("pvert1").ToString)
+                psadc.setvert(0, My.Settings.pvert1)
             Case 12
-                psadc.setvert(1, extd.data("pvert2").ToString)
+                ' The second input shows the window X centre +/- Y width / 2 over its divisions.
+                psadc.setvert(1, (d.dat.ch(4).editValue / graphV.ydivs).ToString)
+                extd.framegraph.ch(1).cntmid = d.dat.ch(3).editValue
             Case 2000
                 Return 0
             Case 13

@@ -392,7 +392,7 @@ Partial Public Class propscope
     Private Sub startfresh_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         extd.freshinstall = True
         mf.Size = New Size(823, 742) 'original size of the starting form
-        restartclean()
+        restartclean() : Tabchange(Nothing, Nothing)
         loadfw()
     End Sub
 

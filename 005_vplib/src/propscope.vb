@@ -500,6 +500,7 @@ Partial Public Class propscope
         AddHandler StopM.Click, AddressOf Menudisconnect_Click
         AddHandler SaveItem.Click, AddressOf Savebmp_Click
         AddHandler OpenItem.Click, Sub() fileio.doOpen()
+        AddHandler OpenItem.Click, Sub() Tabchange(Nothing, Nothing)
         AddHandler StreamToolStripMenuItem.Click, AddressOf stream_Click
         AddHandler PrintToolStripMenuItem.Click, AddressOf Menuprint_Click
         AddHandler ExitToolStripMenuItem.Click, AddressOf exitprop_Click

@@ -366,7 +366,7 @@ End Class
 ''' <summary>A channel as a graph shows it: counts per division, centre, statistics and samples.</summary>
 Public Class graphCh
     Public ext As extch
-    Public cntmid As Integer
+    Public cntmid As Double
     Public cntPdiv As Double = 1
     Public avg As Double
     Public max As Double

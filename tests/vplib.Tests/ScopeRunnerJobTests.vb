@@ -103,6 +103,25 @@ Public Class ScopeRunnerJobTests
         Return ps
     End Function
 
+    ''' <summary>What the card takes up to the next command 3 (which closes the frame settings): "addr=value" a Set, "cmd n" a command.</summary>
+    Private Shared Function takeFrameSettings(ByVal board As PtyBoard) As List(Of String)
+        Dim sent As New List(Of String)
+        Dim t As Task = Task.Run(Sub()
+                                     While sent.LastOrDefault <> "cmd 3"
+                                         Dim h() As Byte = board.take(4)
+                                         If h(3) = 11 Then
+                                             Dim v() As Byte = board.take(7)
+                                             sent.Add(BitConverter.ToUInt16(v, 0) & "=" & BitConverter.ToInt32(v, 2))
+                                         Else
+                                             board.take(1)
+                                             sent.Add("cmd " & h(3))
+                                         End If
+                                     End While
+                                 End Sub)
+        Assert.True(t.Wait(5000), String.Join(" ", sent))
+        Return sent
+    End Function
+
     ''' <summary>An EEPROM image: calibration words at the scaler offsets, name "PS1" at 0x80.</summary>
     Private Shared Function eeprom() As String
         Dim b(&H8F) As Byte
@@ -233,22 +252,9 @@ Public Class ScopeRunnerJobTests
             ' A click on the scope at 1 V: a rising level trigger on the first input, its level, the
             ' delay and the sample clock go to the registers around the base the card announced.
             extd.frametrigger.doDSOClick(1.0)
-            Dim sent As New List(Of String)
-            Dim t As Task = Task.Run(Sub()
-                                         While sent.Where(Function(x) x = "cmd 3").Count < 3
-                                             Dim h() As Byte = board.take(4)
-                                             If h(3) = 11 Then
-                                                 Dim v() As Byte = board.take(7)
-                                                 sent.Add(BitConverter.ToUInt16(v, 0) & "=" & BitConverter.ToInt32(v, 2))
-                                             Else
-                                                 board.take(1)
-                                                 sent.Add("cmd " & h(3))
-                                             End If
-                                         End While
-                                     End Sub)
-            Assert.True(t.Wait(5000), String.Join(" ", sent))
+            takeFrameSettings(board) : takeFrameSettings(board)
             Assert.Equal({"1012=" & extch.lookup(d.dat.ch(8).newmap, 1.0), "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
-                         sent.Skip(sent.LastIndexOf("cmd 3", sent.Count - 2) + 1).ToArray)
+                         takeFrameSettings(board).ToArray)
             ' The trigger is on: its status no longer reads free-run.
             Assert.True(extd.frametriggered)
             d.com.Close()
@@ -271,6 +277,35 @@ Public Class ScopeRunnerJobTests
         Assert.True(w.setFunc(w.varp, "4"))
         Assert.Equal("40=2!", link.sent(0))
         Assert.Equal(4.0, d.dat.ch(4).editValue)
+    End Sub
+
+    <Fact>
+    Public Sub ScopeScreenWindowAndModeRedrawTheTraceAndGoToTheCard()
+        Using board As New PtyBoard
+            Dim ps = linked(board, 1464)
+            framegraph()
+            Dim x As New xmldocument2
+            x.Loadfile(Path.Combine(extd.appdir, "1Scope.xvp"))
+            Dim typed = Sub(sel As String, v As String)
+                            Dim w As New textboxV
+                            w.fromXML(x.GetElementsByTagName("textbox").Cast(Of xmlelement2).First(Function(e) e.GetAttribute("selector") = sel), Nothing, Nothing, False)
+                            Using New WidgetBgnd
+                                w.layoutwithcfg()
+                            End Using
+                            Assert.True(w.setFunc(w.varp, v))
+                            ' The frame settings go to the card.
+                            takeFrameSettings(board)
+                        End Sub
+            ' A Y width of 2 V about 1 V: the second trace shows 0 to 2 V over its ten divisions.
+            typed("setv4", "2")
+            typed("setv3", "1")
+            Assert.Equal(0.2, extd.framegraph.ch(1).cntPdiv, 9)
+            Assert.Equal(1.0, extd.framegraph.ch(1).cntmid)
+            ' Mode 1 takes the second input off the screen.
+            typed("setv7", "1")
+            Assert.Equal(acdcMode.acdc, CType(d.dat.ch(9).acdcMode, acdcMode))
+            d.com.Close()
+        End Using
     End Sub
 
     <Fact>
