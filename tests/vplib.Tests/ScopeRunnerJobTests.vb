@@ -138,7 +138,7 @@ Public Class ScopeRunnerJobTests
 
     <Fact>
     Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
-        Dim failed As Exception = Nothing, started As Boolean, f As Form = Nothing
+        Dim failed As Exception = Nothing, started, restarted As Boolean, f As Form = Nothing
         Dim t As New Threading.Thread(
             Sub()
                 Try
@@ -150,6 +150,9 @@ Public Class ScopeRunnerJobTests
                             If d.how <> compilerC.doS.loadcfg OrElse Application.OpenForms.Count > 1 Then Return
                             poll.Stop()
                             started = extd.framegraph IsNot Nothing AndAlso mpscope Is f
+                            ' File > Restart loads the card afresh and builds the Scope page again.
+                            ShellJobTests.click(f, "RestartToolStripMenuItem")
+                            restarted = gr IsNot Nothing AndAlso gr.Parent IsNot Nothing
                             f.Dispose()
                             Application.ExitThread()
                         End Sub
@@ -167,6 +170,7 @@ Public Class ScopeRunnerJobTests
         extd.running = False
         Assert.Null(failed)
         Assert.True(started)
+        Assert.True(restarted)
     End Sub
 
     <Fact>

@@ -40,7 +40,7 @@ Public Class ShellJobTests
         Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
     End Function
 
-    Private Shared Sub click(ByVal f As Object, ByVal name As String)
+    Friend Shared Sub click(ByVal f As Object, ByVal name As String)
         Dim c = ctl(f, name)
         If TypeOf c Is ToolStripItem Then CType(c, ToolStripItem).PerformClick() Else CType(c, Button).PerformClick()
     End Sub
