@@ -49,7 +49,7 @@ Public Class PtyBoard
     ''' <summary>Hub address of the program's variables; the scope's registers are around qsptr.</summary>
     Public Const varptr As Integer = &H7000
     Public Const qsptr As Integer = varptr + 68
-    Public Const qslen As Integer = 1464
+    Public Const qslen As Integer = 5784
     ''' <summary>
     ''' The debug block (word 8 of the variables, as the debug section says): the debugger writes the
     ''' command at +8 and the breakpoint line at +4, then +0. The program's statements are on lines 1
@@ -333,7 +333,7 @@ Public Class PtyBoard
         ' The inputs (ch1, ch2) decode the frame's samples (bits 0-9 and 10-19 of a frame long).
         Dim chs As String = String.Join(",", Enumerable.Range(0, 8).Select(Function(i) String.Format("ch:{0} {1} addr={2}", If(i = 0, "cfg", "c" & i), i, varptr + 4 * i))) &
             ",ch:ch1 8 dec=frame:0:9,ch:ch2 9 dec=frame:10:19,ch:frame 10 type=2"
-        Return cfgPacket(7 Or (2 << 8) Or (1 << 11), {qslen, 40S}, {"eeprom:" & eeprom(), String.Format("title:PropScope,varlen:40,varptr:{0},qsptr:{1},framesamples:352,{2}", varptr, qsptr, chs)})
+        Return cfgPacket(7 Or (2 << 8) Or (1 << 11), {qslen, 40S}, {"eeprom:" & eeprom(), String.Format("title:PropScope,varlen:40,varptr:{0},qsptr:{1},framesamples:1024,{2}", varptr, qsptr, chs)})
     End Function
 
     ''' <summary>The card's EEPROM as brickclass.doeeprom reads it: calibration readings 100 and 510 (4.1 V apart), 512 at 0 V, the card's name at 0x80.</summary>
