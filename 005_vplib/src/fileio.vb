@@ -228,14 +228,12 @@ Public Class fileio
 
 
     Public Shared Sub opencsv(ByVal filename As String, ByVal sp As Char)
-        Dim isCSV As Boolean
         Dim Reader As StreamReader = Nothing
         Dim s() As String
         Dim i As Integer
         Dim j As Integer
         Dim buf() As Byte
         ReDim buf(4)
-        isCSV = sp = ","
         Try
             firstView()
             restartclean()
@@ -243,38 +241,25 @@ Public Class fileio
             ' Reset before processing so that a file whose header lacks this setting does not
             ' inherit the value from the previously loaded configuration.
             d.cfg.wirePacketLen = 8             ' reset this to the default
-            d.cfg.process(d, readCfgFile(Reader, isCSV))
+            d.cfg.process(d, readCfgFile(Reader, True))
             extd.finishcfg(d)
 
             ' These two lines match the names row and units row that savecsv writes after the
-            ' header.
-            Reader.ReadLine()           ' ignore the channel names
+            ' header. Each column is read into the channel its name names (index and time name none).
+            Dim names() As String = Reader.ReadLine.Split(sp)
             Reader.ReadLine()           ' ignore the channel units
             j = 0
-            Dim qi As Integer = 0
-            Dim tmp As Integer
+            Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
             While Not Reader.EndOfStream
                 s = Reader.ReadLine.Split(sp)
-                ' Channel i is read from column i + 1; column 0 is never read. Only inden channels
-                ' fill vals, in order, and qs channels fill qsdata. Values for other channel types
-                ' are dropped.
-                For i = 0 To d.dat.numCh - 1
-                    If s.Length >= i Then
-                        tmp = CInt(d.dat.ch(i).mul(val(s(i + 1))))
-                    End If
-                    Select Case d.dat.ch(i).type
-                        Case ChanType.inden
-                            d.dat.vals(j) = tmp
-                            j += 1
-                        Case ChanType.qs
-                            extd.qsdata(qi) = tmp
-                            qi += 1
-                    End Select
+                For i = 0 To Math.Min(s.Length, names.Length) - 1
+                    putv(d.dat.lookup(names(i), False), j, val(s(i)))
                 Next
+                j += 1
             End While
             ' nowintidx records how many integers were loaded, and later saves use it as the end
             ' of the data.
-            d.dat.nowintidx = j
+            d.dat.nowintidx = j * d.dat.intspacket
             Reader.Dispose()
             extd.infile = True
         Catch ex As Exception
@@ -286,6 +271,20 @@ Public Class fileio
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' Puts v (user units) of channel c at sample row r where the graphs read it: a frame channel's
+    ''' bits in the scope frame (extd.qsdata), another channel at its place in the sample ring.
+    ''' </summary>
+    Private Shared Sub putv(ByVal c As extch, ByVal r As Integer, ByVal v As Double)
+        If c Is Nothing Then Return
+        Dim k As Integer = d.dat.ch.IndexOf(c)
+        If c.isframe AndAlso r < extd.qsdata.Length Then
+            extd.qsdata(r) = extd.qsdata(r) Or (c.mul(v) << c.decV1)
+        ElseIf Not c.isframe AndAlso k < d.dat.intspacket AndAlso r * d.dat.intspacket + k < d.dat.vals.Length Then
+            d.dat.vals(r * d.dat.intspacket + k) = c.mul(v)
+        End If
+    End Sub
 
     Public Shared Sub savecsv(ByVal fileName As String, ByVal sp As Char, ByVal doall As Integer, ByVal newfile As Boolean)
         Dim Writer As StreamWriter = Nothing
@@ -606,12 +605,9 @@ Public Class fileio
         Dim curscale As Double
         Dim curtime As Double
         Dim stopped As Double
-        Dim windex As Integer
-        Dim sdim As Integer
         Try
             openw = New BinaryReader(New FileStream(fileName, FileMode.Open, FileAccess.Read))
             ReDim iarr(4)
-            d.dat.numCh = 0
             While openw.BaseStream.Position < openw.BaseStream.Length
                 Dim b() As Byte
                 ReDim b(20)
@@ -642,13 +638,10 @@ Public Class fileio
                     Case Else
                         ' Data is skipped as rows × 4 bytes, matching single-precision elements.
                         openw.BaseStream.Seek(iarr(1) * 4, SeekOrigin.Current)
-                        d.dat.ch(d.dat.numCh).name = s
-                        d.dat.numCh += 1
                 End Select
             End While
             openw.BaseStream.Seek(0, SeekOrigin.Begin)
-
-            sdim = 0
+            Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
 
             While openw.BaseStream.Position < openw.BaseStream.Length
 
@@ -669,21 +662,16 @@ Public Class fileio
                     Case "t0", "dt", "stopfile"
                         matread(openw, iarr(0))
                     Case Else
-                        ' Variable k lands at vals(k), vals(k + numCh) and so on, interleaving
-                        ' channels in the order savemat reads them back out. Samples are scaled by
-                        ' 1000 to integers.
-                        windex = sdim
+                        ' Each variable's rows go to the channel of its name, as savemat wrote them.
                         Select Case iarr(0)
                             Case matfmt.msingle
                                 For i As Integer = 1 To iarr(1)
-                                    d.dat.vals(windex) = CInt(openw.ReadSingle * 1000)
-                                    windex += d.dat.numCh
+                                    putv(d.dat.lookup(s, False), i - 1, openw.ReadSingle)
                                 Next
                         End Select
 
                         ' Each variable sets this again, so the last one read decides it.
-                        d.dat.nowintidx = iarr(1) * d.dat.numCh
-                        sdim += 1
+                        d.dat.nowintidx = iarr(1) * d.dat.intspacket
                 End Select
             End While
 

@@ -139,13 +139,8 @@ Public Class DataJobTests
         Assert.Equal(g.b, g2.b)
     End Sub
 
-    <Fact>
-    Public Sub SavedCsvOpenedBackAsRecordedData()
-        Dim f As String = Path.Combine(dir, "run.csv")
-        fileio.doSave(f, 0, True)
-        d.cfg.clear(Nothing)
-        d.dat.ch.Clear()
-        ' File > Open Data, the file named in its dialog as a user types it and presses Open.
+    ''' <summary>Answers the next file dialog with the file f as a user types it and presses its button; stop it once that dialog is done.</summary>
+    Friend Shared Function answerFile(ByVal f As String) As Windows.Forms.Timer
         Dim tm As New Windows.Forms.Timer With {.Interval = 100}, tries As Integer
         AddHandler tm.Tick, Sub()
                                 Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" AndAlso x.Visible)
@@ -159,13 +154,29 @@ Public Class DataJobTests
                                 CType(fld("openSaveButton"), Button).PerformClick()
                             End Sub
         tm.Start()
+        Return tm
+    End Function
+
+    <Theory>
+    <InlineData("run.csv")>
+    <InlineData("run.txt")>
+    Public Sub SavedDataOpenedBackAsRecordedData(ByVal name As String)
+        Dim f As String = Path.Combine(dir, name)
+        fileio.doSave(f, 0, True)
+        d.cfg.clear(Nothing)
+        d.dat.ch.Clear()
+        ' File > Open Data, the file named in its dialog as a user types it and presses Open.
+        Dim tm = answerFile(f)
         Using m As New m1
             CType(ctl(m, "OpenDataToolStripMenuItem"), ToolStripMenuItem).PerformClick()
         End Using
         tm.Stop()
         Assert.Equal("V", Assert.Single(d.dat.ch).unit)
-        Assert.Equal(3, d.dat.nowintidx)
-        Assert.Equal({2, 2, 3}, d.dat.vals.Take(3))
+        ' A graph of the channel shows the rows read (in device units).
+        Dim g As New graphV With {.xl = 2}
+        g.ch.Add(New graphCh With {.ext = d.dat.ch(0)})
+        g.regraph()
+        Assert.Equal({2.0, 2.0, 3.0}, g.ch(0).forx)
         Assert.True(extd.infile)
     End Sub
 End Class

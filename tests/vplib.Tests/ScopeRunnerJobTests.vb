@@ -117,22 +117,28 @@ Public Class ScopeRunnerJobTests
         Return New String(b.Select(Function(x) ChrW(x)).ToArray)
     End Function
 
-    <Fact>
-    Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
-        Dim failed As Exception = Nothing, started As Boolean, f As Form = Nothing
+    ''' <summary>
+    ''' PropScope started as the program starts it (options args), run until ready holds with no dialog
+    ''' up, then act on its window's thread and closed. A start that never gets there has its thread's
+    ''' windows closed, so no dialog waits for a user.
+    ''' </summary>
+    Private Shared Sub runScope(ByVal args() As String, ByVal ready As Func(Of Boolean), ByVal act As Action(Of Form))
+        Dim failed As Exception = Nothing, f As Form = Nothing
         Dim t As New Threading.Thread(
             Sub()
                 Try
-                    f = Program.start({"vplib.exe", "propscope"}, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
+                    f = Program.start({"vplib.exe", "propscope"}.Concat(args).ToArray, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
                     Dim poll As New Windows.Forms.Timer With {.Interval = 100}
-                    ' Once the firmware load has run its course (its progress dialog closed).
                     AddHandler poll.Tick,
                         Sub()
-                            If d.how <> compilerC.doS.loadcfg OrElse Application.OpenForms.Count > 1 Then Return
+                            If Application.OpenForms.Count > 1 OrElse Not ready() Then Return
                             poll.Stop()
-                            started = extd.framegraph IsNot Nothing AndAlso mpscope Is f
-                            f.Dispose()
-                            Application.ExitThread()
+                            Try
+                                act(f)
+                            Finally
+                                f.Dispose()
+                                Application.ExitThread()
+                            End Try
                         End Sub
                     poll.Start()
                     Application.Run(f)
@@ -143,11 +149,81 @@ Public Class ScopeRunnerJobTests
         t.SetApartmentState(Threading.ApartmentState.STA)
         t.IsBackground = True
         t.Start()
-        ' A start that never gets there has its thread's windows closed, so no dialog waits for a user.
         If Not t.Join(60000) AndAlso f IsNot Nothing Then f.BeginInvoke(Sub() Application.ExitThread()) : t.Join(10000)
         extd.running = False
         Assert.Null(failed)
+    End Sub
+
+    <Fact>
+    Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
+        Dim started As Boolean
+        ' Once the firmware load has run its course (its progress dialog closed).
+        runScope({}, Function() d.how = compilerC.doS.loadcfg, Sub(f) started = extd.framegraph IsNot Nothing AndAlso mpscope Is f)
         Assert.True(started)
+    End Sub
+
+    ''' <summary>The scope card stand-in, PropScope's port set to it as Set COM Port sets it (no auto-detect), while act runs.</summary>
+    Private Shared Sub withCard(ByVal act As Action)
+        Using board As New PtyBoard With {.scope = True}
+            Task.Run(AddressOf board.serve)
+            Dim s = Global.vplib.My.MySettings.Default, old() As String = {s.port, s.portcfg}
+            s.port = board.port : s.portcfg = "manual|" : s.Save()
+            Try
+                act()
+            Finally
+                s.port = old(0) : s.portcfg = old(1)
+                s.Save()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The times (first column) at which column c of rows rises through 0.</summary>
+    Private Shared Function rises(ByVal rows As Double()(), ByVal c As Integer) As Double()
+        Return Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
+    End Function
+
+    <Fact>
+    Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
+        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double
+        withCard(Sub() runScope({}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
+            Sub(f)
+                ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms.
+                Dim tr() As Double = extd.framegraph.ch(0).forx
+                shown = Enumerable.Range(1, extd.framegraph.xl).Count(Function(i) tr(i - 1) < 0 AndAlso tr(i) >= 0)
+                ' File > Save Data, then File > Open Data of that file, as a user names it (the dialogs open in
+                ' the test's folder: Mono's default, the desktop, is missing here).
+                extd.datadir = dir
+                Dim tm = DataJobTests.answerFile(csv)
+                CType(f.GetType.GetProperty("SaveItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
+                tm.Stop()
+                rows = File.ReadAllLines(csv).Skip(3).Select(Function(l) l.Split(","c).Select(Function(v) val(v)).ToArray).ToArray
+                Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
+                tm = DataJobTests.answerFile(csv)
+                CType(f.GetType.GetProperty("OpenItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
+                tm.Stop()
+                ' The first input as the scope decodes it from the frame read back, against the file.
+                back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
+            End Sub))
+        Assert.InRange(shown, 9, 11)
+        ' 1024 rows of samples at their times (us): the sine rises once a millisecond.
+        Assert.Equal(1024, rows.Length)
+        Dim r() As Double = rises(rows, 1)
+        Assert.InRange((r.Last - r.First) / (r.Length - 1), 990, 1010)
+        Assert.InRange(back, 0, 0.011)
+    End Sub
+
+    <Fact>
+    Public Sub ScopeLogNamesTheInputsAndHoldsTheirSamples()
+        Dim log As String = Path.Combine(dir, "log.csv")
+        ' Until the log has ended (its loop passes once a second).
+        withCard(Sub() runScope({"-lo", log, "-ti8"}, Function() Date.Now > startupopt.endsec.AddSeconds(1.5), Sub(f) Return))
+        startupopt = New startupc
+        Dim l() As String = File.ReadAllLines(log)
+        Assert.Equal("time,ch1,ch2", l(1))
+        ' The first block: the sine of the first input, rising once a millisecond.
+        Dim rows As Double()() = l.Skip(3).Take(1024).Select(Function(x) x.Split(","c).Select(Function(v) val(v)).ToArray).ToArray
+        Dim rs() As Double = rises(rows, 1)
+        Assert.InRange((rs.Last - rs.First) / (rs.Length - 1), 990, 1010)
     End Sub
 
     <Fact>
