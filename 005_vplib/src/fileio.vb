@@ -607,6 +607,8 @@ Public Class fileio
         Dim stopped As Double
         Try
             openw = New BinaryReader(New FileStream(fileName, FileMode.Open, FileAccess.Read))
+            ' A live link would write over what is read (opencsv's restartclean stops it too).
+            extd.disconnectProp()
             ReDim iarr(4)
             While openw.BaseStream.Position < openw.BaseStream.Length
                 Dim b() As Byte
