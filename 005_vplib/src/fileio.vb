@@ -595,9 +595,8 @@ Public Class fileio
 
 
     ''' <summary>
-    ''' Reads the file in two passes. The first counts the channel variables and collects their
-    ''' names; the second fills the samples once numCh is known. t0, dt and stopfile are scalars,
-    ''' not channels.
+    ''' Reads the file in two passes. The first checks the variables' headers; the second reads
+    ''' each variable into the channel of its name. t0, dt and stopfile are scalars, not channels.
     ''' </summary>
     Public Shared Sub openmat(ByVal fileName As String)
         Dim openw As BinaryReader = Nothing
