@@ -210,7 +210,7 @@ Public Class ScopeRunnerJobTests
 
     <Fact>
     Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
-        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double
+        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean
         withCard(Sub() runScope({}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
                 ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms.
@@ -227,6 +227,7 @@ Public Class ScopeRunnerJobTests
                 tm = DataJobTests.answerFile(csv)
                 CType(f.GetType.GetProperty("OpenItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
                 tm.Stop()
+                shownAgain = gr IsNot Nothing AndAlso gr.Parent IsNot Nothing
                 ' The first input as the scope decodes it from the frame read back, against the file.
                 back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
             End Sub))
@@ -236,6 +237,7 @@ Public Class ScopeRunnerJobTests
         Dim r() As Double = rises(rows, 1)
         Assert.InRange((r.Last - r.First) / (r.Length - 1), 990, 1010)
         Assert.InRange(back, 0, 0.011)
+        Assert.True(shownAgain)
     End Sub
 
     <Fact>
