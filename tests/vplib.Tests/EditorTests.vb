@@ -147,12 +147,19 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub ReplaceAllIsUndoneInOneStep()
+    Public Sub ReplaceAndReplaceAllAreEachUndoneInOneStep()
         open("x := a" & vbCrLf & "y := a + b" & vbCrLf)
         mEditor.searchFindMenuItem_Click()
         Dim fr As FindAndReplaceForm = Application.OpenForms.OfType(Of FindAndReplaceForm).First
         fr.LookFor = "a"
         fr.Controls.OfType(Of TextBox)()(1).Text = "c"
+        ' Replace selects the next match, then replaces it.
+        Dim replace As Button = fr.Controls.OfType(Of Button).First(Function(b) b.Text = "Replace")
+        replace.PerformClick()
+        replace.PerformClick()
+        Assert.Equal("x := c" & vbCrLf & "y := a + b" & vbCrLf, mEditor.np.Text)
+        mEditor.doop(772)
+        Assert.Equal("x := a" & vbCrLf & "y := a + b" & vbCrLf, mEditor.np.Text)
         ' The count of replacements is shown in a message box, answered as a user would.
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
@@ -167,21 +174,5 @@ Public Class EditorTests
         Assert.Equal("x := c" & vbCrLf & "y := c + b" & vbCrLf, mEditor.np.Text)
         mEditor.doop(772)
         Assert.Equal("x := a" & vbCrLf & "y := a + b" & vbCrLf, mEditor.np.Text)
-    End Sub
-
-    <Fact>
-    Public Sub ReplaceIsUndoneInOneStep()
-        open("x := a" & vbCrLf & "y := a" & vbCrLf)
-        mEditor.searchFindMenuItem_Click()
-        Dim fr As FindAndReplaceForm = Application.OpenForms.OfType(Of FindAndReplaceForm).First
-        fr.LookFor = "a"
-        fr.Controls.OfType(Of TextBox)()(1).Text = "bc"
-        Dim replace As Button = fr.Controls.OfType(Of Button).First(Function(b) b.Text = "Replace")
-        replace.PerformClick()
-        replace.PerformClick()
-        fr.Hide()
-        Assert.Equal("x := bc" & vbCrLf & "y := a" & vbCrLf, mEditor.np.Text)
-        mEditor.doop(772)
-        Assert.Equal("x := a" & vbCrLf & "y := a" & vbCrLf, mEditor.np.Text)
     End Sub
 End Class
