@@ -278,7 +278,7 @@ Public Class fileio
     ''' </summary>
     Private Shared Sub putv(ByVal c As extch, ByVal r As Integer, ByVal v As Double)
         If c Is Nothing Then Return
-        Dim k As Integer = d.dat.ch.IndexOf(c)
+        Dim k As Integer = c.boffset
         If c.isframe AndAlso r < extd.qsdata.Length Then
             extd.qsdata(r) = extd.qsdata(r) Or (c.mul(v) << c.decV1)
         ElseIf Not c.isframe AndAlso k < d.dat.intspacket AndAlso r * d.dat.intspacket + k < d.dat.vals.Length Then
