@@ -239,36 +239,8 @@ Public Class IdeJobTests
     ''' <summary>Starts the program with the file fn as a user does and runs act on its window once
     ''' the file is open in the editor.</summary>
     Private Sub runProgram(ByVal fn As String, ByVal act As Action(Of Form))
-        Dim failed As Exception = Nothing
-        Dim t As New Threading.Thread(
-            Sub()
-                Try
-                    mdbg = Nothing : d = Nothing
-                    Dim m As Form = Program.start({"vplib.exe", fn}, AppDomain.CurrentDomain.BaseDirectory)
-                    Dim poll As New Timer With {.Interval = 100}
-                    AddHandler poll.Tick, Sub()
-                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> fn Then Return
-                                              poll.Stop()
-                                              Try
-                                                  act(m)
-                                              Catch ex As Exception
-                                                  failed = ex
-                                              End Try
-                                              m.Dispose()
-                                              Application.ExitThread()
-                                          End Sub
-                    poll.Start()
-                    Application.Run(m)
-                Catch ex As Exception
-                    failed = ex
-                End Try
-            End Sub)
-        t.SetApartmentState(Threading.ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        Assert.True(t.Join(60000), Globals.getTrace())
-        extd.running = False
-        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+        mdbg = Nothing : d = Nothing
+        ShellJobTests.runStarted({"vplib.exe", fn}, Function() mdbg IsNot Nothing AndAlso mdbg.tabs.TabCount > 0 AndAlso CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn = fn, act)
     End Sub
 
     <Fact>

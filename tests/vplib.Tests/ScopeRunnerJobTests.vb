@@ -136,48 +136,11 @@ Public Class ScopeRunnerJobTests
         Return New String(b.Select(Function(x) ChrW(x)).ToArray)
     End Function
 
-    ''' <summary>
-    ''' PropScope started as the program starts it (options args), run until ready holds with no dialog
-    ''' up, then act on its window's thread and closed. A start that never gets there has its thread's
-    ''' windows closed, so no dialog waits for a user.
-    ''' </summary>
-    Private Shared Sub runScope(ByVal args() As String, ByVal ready As Func(Of Boolean), ByVal act As Action(Of Form))
-        Dim failed As Exception = Nothing, f As Form = Nothing
-        Dim t As New Threading.Thread(
-            Sub()
-                Try
-                    f = Program.start({"vplib.exe", "propscope"}.Concat(args).ToArray, Path.GetDirectoryName(New Uri(GetType(propscope).Assembly.CodeBase).LocalPath))
-                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
-                    AddHandler poll.Tick,
-                        Sub()
-                            If Application.OpenForms.Count > 1 OrElse Not ready() Then Return
-                            poll.Stop()
-                            Try
-                                act(f)
-                            Finally
-                                f.Dispose()
-                                Application.ExitThread()
-                            End Try
-                        End Sub
-                    poll.Start()
-                    Application.Run(f)
-                Catch ex As Exception
-                    failed = ex
-                End Try
-            End Sub)
-        t.SetApartmentState(Threading.ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        If Not t.Join(60000) AndAlso f IsNot Nothing Then f.BeginInvoke(Sub() Application.ExitThread()) : t.Join(10000)
-        extd.running = False
-        Assert.Null(failed)
-    End Sub
-
     <Fact>
     Public Sub ScopeStartsOnItsScreenAndLoadsItsFirmware()
         Dim started, restarted As Boolean
         ' Once the firmware load has run its course (its progress dialog closed).
-        runScope({}, Function() d.how = compilerC.doS.loadcfg,
+        ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() d.how = compilerC.doS.loadcfg,
             Sub(f)
                 started = extd.framegraph IsNot Nothing AndAlso mpscope Is f
                 ' File > Restart loads the card afresh and builds the Scope page again.
@@ -211,7 +174,7 @@ Public Class ScopeRunnerJobTests
     <Fact>
     Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
         Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean
-        withCard(Sub() runScope({}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
+        withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
                 ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms.
                 Dim tr() As Double = extd.framegraph.ch(0).forx
@@ -244,7 +207,7 @@ Public Class ScopeRunnerJobTests
     Public Sub ScopeLogNamesTheInputsAndHoldsTheirSamples()
         Dim log As String = Path.Combine(dir, "log.csv")
         ' Until the log has ended (its loop passes once a second).
-        withCard(Sub() runScope({"-lo", log, "-ti8"}, Function() Date.Now > startupopt.endsec.AddSeconds(1.5), Sub(f) Return))
+        withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope", "-lo", log, "-ti8"}, Function() Date.Now > startupopt.endsec.AddSeconds(1.5), Sub(f) Return))
         startupopt = New startupc
         Dim l() As String = File.ReadAllLines(log)
         Assert.Equal("time,ch1,ch2", l(1))

@@ -58,6 +58,47 @@ Public Class ShellJobTests
         Return tm
     End Function
 
+    ''' <summary>
+    ''' Starts the program as the program starts it (command line args), runs until ready holds with no
+    ''' dialog up, then runs act on its window's thread and closes it. A start that never gets there has its
+    ''' thread's windows closed, so no dialog waits for a user.
+    ''' </summary>
+    Friend Shared Sub runStarted(ByVal args() As String, ByVal ready As Func(Of Boolean), ByVal act As Action(Of Form))
+        Dim failed As Exception = Nothing, f As Form = Nothing
+        Dim t As New Thread(
+            Sub()
+                Try
+                    f = Program.start(args, AppDomain.CurrentDomain.BaseDirectory)
+                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
+                    AddHandler poll.Tick,
+                        Sub()
+                            If Application.OpenForms.Count > 1 OrElse Not ready() Then Return
+                            poll.Stop()
+                            Try
+                                act(f)
+                            Catch ex As Exception
+                                failed = ex
+                            Finally
+                                f.Dispose()
+                                Application.ExitThread()
+                            End Try
+                        End Sub
+                    poll.Start()
+                    Application.Run(f)
+                Catch ex As Exception
+                    failed = ex
+                End Try
+            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        Dim ended As Boolean = t.Join(60000)
+        If Not ended AndAlso f IsNot Nothing Then f.BeginInvoke(Sub() Application.ExitThread()) : t.Join(10000)
+        extd.running = False
+        Assert.True(ended, Globals.getTrace())
+        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+    End Sub
+
     ''' <summary>A page of extd.weburl: a script that notes its start in the file "opened".</summary>
     Private Function page(ByVal name As String) As String
         extd.weburl = Path.Combine(dir, "{0}page")
