@@ -999,10 +999,12 @@ skipcopy:
     ''' <summary>
     ''' Scales v by 1000^x and appends sciStr(x+3). Example: 4700 gives x = 1, "4.7" and sciStr(4),
     ''' while 0.05 gives x = -1, "50" and sciStr(2). Values in [0.2, 1) print unscaled with no
-    ''' prefix.
+    ''' prefix. fmt is a pattern ({0} the number, {1} the prefix) or else the unit after them:
+    ''' 0.0025 with "s" gives "2.5ms".
     ''' </summary>
     Public Overrides Function sciString(ByVal v As Double, ByVal fmt As String, Optional ByVal n As Integer = 3) As String
         Try
+            If Not fmt.Contains("{0") Then fmt = "{0:0.###}{1}" & fmt
             Dim x As Integer
             Dim v0 As Double = Math.Abs(v)
             ' NaN and magnitudes below 1e-9 give gU, and magnitudes above 1e12 give inf, which

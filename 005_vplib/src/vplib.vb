@@ -391,7 +391,7 @@ Public Class bodeV
 
         fv = magarr(xp)
 
-        s = String.Format("Freq={0}Hz, Magnitude= {1}dB, Phase={2} deg", _
+        s = String.Format("Freq={0}, Magnitude= {1}, Phase={2} deg", _
            vpwidget.globals.extd.sciString(v, "Hz", 3), vpwidget.globals.extd.sciString(fv, "dB", 3), phasearr(xp))
     End Sub
 

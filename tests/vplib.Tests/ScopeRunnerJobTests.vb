@@ -173,12 +173,14 @@ Public Class ScopeRunnerJobTests
 
     <Fact>
     Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
-        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean
+        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean, timeText As String = Nothing
         withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
-                ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms.
+                ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms,
+                ' its time a division read with its prefix and unit.
                 Dim tr() As Double = extd.framegraph.ch(0).forx
                 shown = Enumerable.Range(1, extd.framegraph.xl).Count(Function(i) tr(i - 1) < 0 AndAlso tr(i) >= 0)
+                timeText = extd.framegraph.timeStr
                 ' File > Save Data, then File > Open Data of that file, as a user names it (the dialogs open in
                 ' the test's folder: Mono's default, the desktop, is missing here).
                 extd.datadir = dir
@@ -195,6 +197,7 @@ Public Class ScopeRunnerJobTests
                 back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
             End Sub))
         Assert.InRange(shown, 9, 11)
+        Assert.Equal("1ms", timeText)
         ' 1024 rows of samples at their times (us): the sine rises once a millisecond.
         Assert.Equal(1024, rows.Length)
         Dim r() As Double = rises(rows, 1)
