@@ -170,7 +170,7 @@ Public Class extch
     Public editValue As Double
     Public defaultValue As Double
     Public map() As Double
-    Public newmap() As Integer
+    Public newmap() As Double
     Public pgain As Double = 1
     Public vmax As Double
     Public vmin As Double

@@ -207,6 +207,21 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
+    Public Sub ScopeTraceHoldsAtTheClickedTriggerLevel()
+        Dim firsts As New List(Of Double)
+        withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
+            Sub(f)
+                ' A click on the scope at 0.5 V: a second on, each frame starts where the sine rises through it.
+                extd.frametrigger.doDSOClick(0.5)
+                For i As Integer = 1 To 20
+                    Application.DoEvents() : Threading.Thread.Sleep(100)
+                    If i > 10 Then firsts.Add(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(0))))
+                Next
+            End Sub))
+        Assert.All(firsts, Sub(v) Assert.InRange(v, 0.48, 0.52))
+    End Sub
+
+    <Fact>
     Public Sub ScopeLogNamesTheInputsAndHoldsTheirSamples()
         Dim log As String = Path.Combine(dir, "log.csv")
         ' Until the log has ended (its loop passes once a second).
@@ -300,11 +315,12 @@ Public Class ScopeRunnerJobTests
             ' As the card's cfg leaves the screen: the probe settings reach the card (two frame settings).
             ps.initverts()
             extd.framegraph.timeScreen = 0.002
-            ' A click on the scope at 1 V: a rising level trigger on the first input, its level, the
-            ' delay and the sample clock go to the registers around the base the card announced.
+            ' A click on the scope at 1 V: a rising level trigger on the first input, its level (612: the
+            ' card's EEPROM puts 0 V at 512, 100 a volt), the delay and the sample clock go to the registers
+            ' around the base the card announced.
             extd.frametrigger.doDSOClick(1.0)
             takeFrameSettings(board) : takeFrameSettings(board)
-            Assert.Equal({"1012=" & extch.lookup(d.dat.ch(8).newmap, 1.0), "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
+            Assert.Equal({"1012=612", "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
                          takeFrameSettings(board).ToArray)
             ' The trigger is on: its status no longer reads free-run.
             Assert.True(extd.frametriggered)
