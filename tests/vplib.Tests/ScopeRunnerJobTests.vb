@@ -173,12 +173,14 @@ Public Class ScopeRunnerJobTests
 
     <Fact>
     Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
-        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean
+        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean, timeText As String = Nothing
         withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
-                ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms.
+                ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms,
+                ' its time a division read with its prefix and unit.
                 Dim tr() As Double = extd.framegraph.ch(0).forx
                 shown = Enumerable.Range(1, extd.framegraph.xl).Count(Function(i) tr(i - 1) < 0 AndAlso tr(i) >= 0)
+                timeText = extd.framegraph.timeStr
                 ' File > Save Data, then File > Open Data of that file, as a user names it (the dialogs open in
                 ' the test's folder: Mono's default, the desktop, is missing here).
                 extd.datadir = dir
@@ -195,12 +197,28 @@ Public Class ScopeRunnerJobTests
                 back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
             End Sub))
         Assert.InRange(shown, 9, 11)
+        Assert.Equal("1ms", timeText)
         ' 1024 rows of samples at their times (us): the sine rises once a millisecond.
         Assert.Equal(1024, rows.Length)
         Dim r() As Double = rises(rows, 1)
         Assert.InRange((r.Last - r.First) / (r.Length - 1), 990, 1010)
         Assert.InRange(back, 0, 0.011)
         Assert.True(shownAgain)
+    End Sub
+
+    <Fact>
+    Public Sub ScopeTraceHoldsAtTheClickedTriggerLevel()
+        Dim firsts As New List(Of Double)
+        withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
+            Sub(f)
+                ' A click on the scope at 0.5 V: a second on, each frame starts where the sine rises through it.
+                extd.frametrigger.doDSOClick(0.5)
+                For i As Integer = 1 To 20
+                    Application.DoEvents() : Threading.Thread.Sleep(100)
+                    If i > 10 Then firsts.Add(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(0))))
+                Next
+            End Sub))
+        Assert.All(firsts, Sub(v) Assert.InRange(v, 0.48, 0.52))
     End Sub
 
     <Fact>
@@ -297,11 +315,12 @@ Public Class ScopeRunnerJobTests
             ' As the card's cfg leaves the screen: the probe settings reach the card (two frame settings).
             ps.initverts()
             extd.framegraph.timeScreen = 0.002
-            ' A click on the scope at 1 V: a rising level trigger on the first input, its level, the
-            ' delay and the sample clock go to the registers around the base the card announced.
+            ' A click on the scope at 1 V: a rising level trigger on the first input, its level (612: the
+            ' card's EEPROM puts 0 V at 512, 100 a volt), the delay and the sample clock go to the registers
+            ' around the base the card announced.
             extd.frametrigger.doDSOClick(1.0)
             takeFrameSettings(board) : takeFrameSettings(board)
-            Assert.Equal({"1012=" & extch.lookup(d.dat.ch(8).newmap, 1.0), "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
+            Assert.Equal({"1012=612", "1016=" & (5 + (&H3FF << 8)), "1000=0", "996=" & (1000 + 160000), "1020=312", "cmd 3"},
                          takeFrameSettings(board).ToArray)
             ' The trigger is on: its status no longer reads free-run.
             Assert.True(extd.frametriggered)
