@@ -158,6 +158,7 @@ Public Class portc
         Public revents As Short
     End Structure
     Private Declare Function poll Lib "libc" (ByRef p As pollfd, ByVal n As UInteger, ByVal ms As Integer) As Integer
+    Private Declare Function realpath Lib "libc" (ByVal path As String, ByVal resolved() As Byte) As IntPtr
 
     Private ReadOnly sp As SerialPort
     Private rd As Stream
@@ -184,6 +185,9 @@ Public Class portc
         If running Then Return True
         If rd IsNot Nothing Then close()
         Try
+            ' SerialPort fails on a pseudo-terminal and leaves it open (until a GC), so such a port goes to the plain files at once.
+            Dim b(4095) As Byte
+            If File.Exists(sp.PortName) AndAlso realpath(sp.PortName, b) <> IntPtr.Zero AndAlso Text.Encoding.ASCII.GetString(b).StartsWith("/dev/pts/") Then Throw New IOException("a pseudo-terminal")
             sp.Open()
             rd = sp.BaseStream
             wr = rd

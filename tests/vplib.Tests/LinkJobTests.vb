@@ -114,10 +114,20 @@ Public Class LinkJobTests
         Assert.Equal("hi", Text.Encoding.ASCII.GetString(extd.terminalIn, 0, extd.termIdx))
     End Sub
 
+    Private Declare Function readlink Lib "libc" (ByVal path As String, ByVal buf() As Byte, ByVal n As IntPtr) As IntPtr
+
+    ''' <summary>Where the link at path points.</summary>
+    Private Shared Function target(ByVal path As String) As String
+        Dim b(4095) As Byte
+        Return Text.Encoding.UTF8.GetString(b, 0, Math.Max(0, CInt(readlink(path, b, New IntPtr(b.Length)))))
+    End Function
+
     <Fact>
     Public Sub SecondConnectToTheSameProgramDecodesItsValues()
         connectBoard()
         extd.disconnectProp()
+        ' Disconnected, the program holds nothing of the port open (a board sees it hang up and starts afresh).
+        Assert.DoesNotContain(target(board.port), Directory.GetFiles("/proc/self/fd").Select(AddressOf target))
         extd.termIdx = 0
         connectBoard(9)
         Assert.Equal(0, d.lresult.connectid)
