@@ -417,8 +417,8 @@ Public Class debuglogic
 
 
     ''' <summary>
-    ''' m.Groups(2) must hold the section keyword and m.Groups(3) the rest of the header. Every
-    ''' header closes the current function's length en. The first obj, var and con headers record
+    ''' m.Groups(2) must hold the section keyword and m.Groups(3) the rest of the header. The
+    ''' header that ends a function closes its length en. The first obj, var and con headers record
     ''' the row after them. The first var header switches to firstvar, so VARNAME is read only
     ''' there.
     ''' </summary>
@@ -426,28 +426,24 @@ Public Class debuglogic
         Dim q As Match
         Dim pal As String
         Dim word = m.Groups(2).Value.ToLower
+        If catr = sect.pub Then pubr.en = i2 - pubr.st
         If word = "obj" Then
-            pubr.en = i2 - pubr.st
             catr = sect.obj
             If objRow = -1 Then objRow = i2 + 1
         ElseIf word = "var" Then
-            pubr.en = i2 - pubr.st
             catr = sect.var
             If varRow = -1 Then
                 varRow = i2 + 1
                 catr = sect.firstvar
             End If
         ElseIf word = "con" Then
-            pubr.en = i2 - pubr.st
             catr = sect.con
             If conRow = -1 Then conRow = i2 + 1
         ElseIf word = "dat" Then
-            pubr.en = i2 - pubr.st
             catr = sect.dat
         ElseIf word = "pri" Or word = "pub" Then
             ' A pub or pri header starts a new function named by the first identifier after the
             ' keyword. It also sets dopb, so its first statement gets no pause.
-            pubr.en = i2 - pubr.st
             catr = sect.pub
             q = Regex.Match(m.Groups(3).Value, "([a-zA-Z0-9_]+)")
             pubr = New pubs(If(q.Success, q.Groups(1).Value, _

@@ -117,10 +117,11 @@ Public Class DebuggerJobTests
     End Sub
 
     ''' <summary>
-    ''' Start Debugging on the board: the debug build is loaded and linked, the debug panes open and the
-    ''' defaults are sent; it halts on the breakpoint set before and the profiler draws the counts; Pause
-    ''' shows the halted line, call stack, values and pins; Step moves the line; a watched value set goes
-    ''' to the board; a breakpoint set while it runs halts it; Stop closes the panes.
+    ''' Start Debugging on the board, on a source whose functions come before its other sections: the
+    ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
+    ''' breakpoint set before and the profiler draws the counts; Pause shows the halted line, call stack,
+    ''' values and pins; Step moves the line; a watched value set goes to the board; a breakpoint set while
+    ''' it runs halts it; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -140,11 +141,13 @@ Public Class DebuggerJobTests
             f.Controls.Add(w)
             f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, "VAR" & vbCrLf & "  long count" & vbCrLf & "PUB main" & vbCrLf & "  repeat" & vbCrLf & "    count++" & vbCrLf)
+            File.WriteAllText(fn, String.Join(vbCrLf, "PUB main", "  repeat", "    count++", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
             Task.Run(AddressOf board.serve)
             mEditor.addIndicator(Editor.indicator.bkpt, 6)
+            ' A build error's message is closed, so the test fails instead of waiting for a user.
+            Dim shut = ShellJobTests.whenShown(Of LMsg)(Sub(m) m.Close())
             Try
                 w.debugb.PerformClick()
                 Assert.True(mcall.Visible AndAlso mwatch.Visible AndAlso mpins.Visible)
@@ -177,6 +180,7 @@ Public Class DebuggerJobTests
                 w.stopb.PerformClick()
                 Assert.False(mcall.Visible)
             Finally
+                shut.Stop()
                 d.com.Close()
             End Try
         End Using
