@@ -323,7 +323,7 @@ BeginDo:    If findstart(pstart, pend, newretry) Then Return pstart
                 If extd.stack(nit) = 0 Then Exit For
             Next
             Dim r As Integer = extd.stack(nit - 1)
-            If extd.spinrun Then myd.cfg.functprofile(r) += 256
+            If extd.spinrun Then myd.cfg.functprofile(r) = (myd.cfg.functprofile(r) Or Math.Max(r - 1, 0)) + 256
         Catch ex As Exception
             Tracer(ex.Message, 0)
         End Try

@@ -120,8 +120,8 @@ Public Class DebuggerJobTests
     ''' Start Debugging on the board, on a source whose functions come before its other sections: the
     ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
     ''' breakpoint set before and the profiler draws the counts; Pause shows the halted line, call stack,
-    ''' values and pins; Step moves the line; a watched value set goes to the board; a breakpoint set while
-    ''' it runs halts it; Stop closes the panes.
+    ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
+    ''' each function the board reports; a breakpoint set while it runs halts it; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -174,6 +174,11 @@ Public Class DebuggerJobTests
                 Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
                 mEditor.addIndicator(Editor.indicator.bkpt, 6)
                 w.playb.PerformClick()
+                ' Two packets as the board sends them, with helper called from main on the call stack.
+                Dim inHelper = board.wirePacket(board.hub.Skip(PtyBoard.varptr).Take(16).Concat({CByte(1), CByte(2)}).Concat(New Byte(21) {}).ToArray, -1)
+                board.put(inHelper) : board.put(inHelper)
+                waitFor(Function() d.cfg.functprofile(2) >> 8 = 2)
+                Assert.Equal({"helper", "main"}, d.cfg.functprofile.Where(Function(c) c >> 8 > 0).Select(Function(c) CType(adb, debuglogic).funcname(c And 255)).OrderBy(Function(n) n))
                 mEditor.addIndicator(Editor.indicator.bkpt, 3)
                 waitFor(Function() w.hascurind AndAlso w.curPC = 3)
                 Assert.Equal(3, w.curPC)
