@@ -117,10 +117,11 @@ Public Class DebuggerJobTests
     End Sub
 
     ''' <summary>
-    ''' Start Debugging on the board: the debug build is loaded and linked, the debug panes open and the
-    ''' defaults are sent; it halts on the breakpoint set before and the profiler draws the counts; Pause
-    ''' shows the halted line, call stack, values and pins; Step moves the line; a watched value set goes
-    ''' to the board; a breakpoint set while it runs halts it; Stop closes the panes.
+    ''' Start Debugging on the board, on a source whose functions come before its other sections: the
+    ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
+    ''' breakpoint set before and the profiler draws the counts; Pause shows the halted line, call stack,
+    ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
+    ''' each function the board reports; a breakpoint set while it runs halts it; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -140,11 +141,13 @@ Public Class DebuggerJobTests
             f.Controls.Add(w)
             f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, "VAR" & vbCrLf & "  long count" & vbCrLf & "PUB main" & vbCrLf & "  repeat" & vbCrLf & "    count++" & vbCrLf)
+            File.WriteAllText(fn, String.Join(vbCrLf, "PUB main", "  repeat", "    count++", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
             Task.Run(AddressOf board.serve)
             mEditor.addIndicator(Editor.indicator.bkpt, 6)
+            ' A build error's message is closed, so the test fails instead of waiting for a user.
+            Dim shut = ShellJobTests.whenShown(Of LMsg)(Sub(m) m.Close())
             Try
                 w.debugb.PerformClick()
                 Assert.True(mcall.Visible AndAlso mwatch.Visible AndAlso mpins.Visible)
@@ -171,12 +174,18 @@ Public Class DebuggerJobTests
                 Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
                 mEditor.addIndicator(Editor.indicator.bkpt, 6)
                 w.playb.PerformClick()
+                ' Two packets as the board sends them, with helper called from main on the call stack.
+                Dim inHelper = board.wirePacket(board.hub.Skip(PtyBoard.varptr).Take(16).Concat({CByte(1), CByte(2)}).Concat(New Byte(21) {}).ToArray, -1)
+                board.put(inHelper) : board.put(inHelper)
+                waitFor(Function() d.cfg.functprofile(2) >> 8 = 2)
+                Assert.Equal({"helper", "main"}, d.cfg.functprofile.Where(Function(c) c >> 8 > 0).Select(Function(c) CType(adb, debuglogic).funcname(c And 255)).OrderBy(Function(n) n))
                 mEditor.addIndicator(Editor.indicator.bkpt, 3)
                 waitFor(Function() w.hascurind AndAlso w.curPC = 3)
                 Assert.Equal(3, w.curPC)
                 w.stopb.PerformClick()
                 Assert.False(mcall.Visible)
             Finally
+                shut.Stop()
                 d.com.Close()
             End Try
         End Using
