@@ -644,7 +644,9 @@ Partial Public Class WidgetBgnd
 
     Private Sub setDefault(ByVal sender As Object, ByVal e As System.EventArgs) Handles RevertToDefaultToolStripMenuItem.Click
         setDefault()
-        globals.vlib.read()
+        ' The list and grid take the new widget, and the page is painted again.
+        globals.vlib.updateProp()
+        extd.bigr = True
     End Sub
 
     Private Sub Delete(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteToolStripMenuItem.Click

@@ -61,7 +61,7 @@ Public Class Widget_Library
             Next
             ' Aspect is stored as "T" or "F".
             p.addnv(ASPECT, If(.aspect, "T", "F"), Nothing)
-            p.addnv(FONT, font2str(.fontP), FONT)
+            p.addnv(FONT, font2str(.fontr), FONT)
             p.addnv(COLOR, conv.color2str(.colorP), COLOR)
             p.addnv(BGND, .bgndfn, IMAGEFILE)
             For i As Integer = 0 To .nParts - 1
@@ -133,15 +133,23 @@ Public Class Widget_Library
                 Globals.widgets = c
             Else
                 .parent.gChild.Remove(extd.curctrl)
+                ' The new widget takes the old one's place in the selection and the list, and the
+                ' page is painted again, so the edit shows at once.
+                If extd.ctrll.Contains(extd.curctrl) Then extd.ctrll(extd.ctrll.IndexOf(extd.curctrl)) = c
+                If allwidgets.Contains(editctrl) Then allwidgets(allwidgets.IndexOf(editctrl)) = c
                 extd.curctrl = c
                 extd.curctrl.recalc()
                 extd.curctrl._ToScreen(extd.scrr, True)
             End If
+            editctrl = c
+            extd.bigr = True
         End With
     End Sub
 
     Public Sub updateView()
         Dim i As imageV = CType(Globals.widgets, imageV)
+        ' The "Properties of" list follows the screen now shown.
+        updateProp()
     End Sub
 
     Private Sub updateAllW(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -151,11 +151,37 @@ Public Class ScreenJobTests
         Assert.Equal(New Rectangle(100, 100, 50, 60), w.relR)
     End Sub
 
+    ''' <summary>The shown page as drawn.</summary>
+    Private Shared Function page() As Bitmap
+        Dim b As New Bitmap(800, 600)
+        gr.DrawToBitmap(b, New Rectangle(0, 0, 800, 600))
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub PropertiesListFollowsTheShownScreen()
+        File.WriteAllText(Path.Combine(dir, "2Other.xvp"), "<vp><Box name=""b1"" left=""10"" top=""20"" width=""50"" height=""50""/></vp>")
+        show("Scope")
+        extd.editing = True
+        vlib.updateProp()
+        leaveview()
+        show("Other")
+        Dim allw = CType(ctl(vlib, "allw"), ComboBox)
+        Assert.Equal(2, allw.Items.Count)
+        allw.SelectedIndex = 1
+        Assert.Equal({widgets.gChild(0)}, extd.ctrll)
+        Dim n = extd.numpaint
+        page().Dispose()
+        Assert.Equal(n + 1, extd.numpaint)
+    End Sub
+
     <Fact>
     Public Sub EditedPropertyRebuildsTheWidgetInPlace()
         show("Scope")
         extd.editing = True
         extd.curctrl = widgets.gChild(0)
+        extd.ctrll.Add(extd.curctrl)
+        page().Dispose()
         vlib.read()
         Dim p = CType(ctl(vlib, "p"), Properties)
         ' Place, size, range and binding stay out of the grid; the colour row is typed.
@@ -171,10 +197,16 @@ Public Class ScreenJobTests
         ' The type row (the last) rebuilds it as another widget type.
         vlib.read()
         p.addnv("type", "Box")
+        p.addnv("Color", "Red")
         vlib.saveVC(p)
         Assert.IsType(Of boxV)(extd.curctrl)
         Assert.Equal("renamed", extd.curctrl.name)
         Assert.Equal(2, widgets.gChild.Count)
+        ' The page shows the new widget at once, and it is the one selected.
+        Assert.Equal({extd.curctrl}, extd.ctrll)
+        Using b = page()
+            Assert.Equal(Color.Red.ToArgb, b.GetPixel(15, 45).ToArgb)
+        End Using
     End Sub
 
     ''' <summary>Runs act on the first open form of type T once a modal dialog is up.</summary>
@@ -231,16 +263,20 @@ Public Class ScreenJobTests
         extd.curctrl = w
         extd.ctrll.Add(w)
         click(gr, "SetAsDefaultToolStripMenuItem")
+        w.setFunc(Nothing, "old")
+        page().Dispose()
         w.relR = New Rectangle(1, 2, 3, 4)
         click(gr, "RevertToDefaultToolStripMenuItem")
         Assert.NotSame(w, extd.curctrl)
         Assert.Equal("t1", extd.curctrl.name)
         Assert.Equal(New Rectangle(10, 20, 100, 50), extd.curctrl.relR)
         Assert.DoesNotContain(w, widgets.gChild)
-        ' The page, which draws the selection in designer mode, goes on drawing.
+        ' The page, which draws the selection in designer mode, shows the default widget at once:
+        ' selected, and without the old one's text.
+        Assert.Equal({extd.curctrl}, extd.ctrll)
         Dim n = extd.numpaint
-        Using b As New Bitmap(800, 600)
-            gr.DrawToBitmap(b, New Rectangle(0, 0, 800, 600))
+        Using b = page()
+            Assert.DoesNotContain(Enumerable.Range(12, 80).SelectMany(Function(x) Enumerable.Range(22, 16).Select(Function(y) b.GetPixel(x, y).GetBrightness)), Function(v) v < 0.5)
         End Using
         Assert.Equal(n + 1, extd.numpaint)
     End Sub
