@@ -93,8 +93,9 @@ Public Class StreamC
                 If strtsave Then
                     ' -ti: the command line's log ends at its end time.
                     If vplib.Globals.startupopt.endsec > Date.MinValue AndAlso Date.Now >= vplib.Globals.startupopt.endsec Then Exit While
-                    ' PropScope's log waits for the card: its frame time is set once its cfg is in, a frame came and its settings went out.
-                    If extd.mode <> 1 OrElse extd.timeFrame > 0 Then fileio.doSave(vplib.Globals.startupopt.logf, 2, False)
+                    ' PropScope's log waits for the card: its frame time is set once its cfg is in and its settings went out,
+                    ' triggot once a frame came.
+                    If extd.mode <> 1 OrElse (extd.timeFrame > 0 AndAlso extd.triggot <> 0) Then fileio.doSave(vplib.Globals.startupopt.logf, 2, False)
                 End If
                 ' The checkbox states are read on every pass, so changing them affects the next
                 ' pass of a running loop.
