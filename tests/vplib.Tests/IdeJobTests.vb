@@ -236,11 +236,11 @@ Public Class IdeJobTests
         Assert.Equal("l=40", s.windowsizes)
     End Sub
 
-    ''' <summary>Starts the program with the file fn as a user does and runs act on its window once
-    ''' the file is open in the editor.</summary>
-    Private Sub runProgram(ByVal fn As String, ByVal act As Action(Of Form))
+    ''' <summary>Starts the program with the file fn as a user does (first runs on its thread before the
+    ''' window loads) and runs act on its window once the file is open in the editor.</summary>
+    Friend Shared Sub runProgram(ByVal fn As String, ByVal act As Action(Of Form), Optional ByVal first As Action = Nothing)
         mdbg = Nothing : d = Nothing
-        ShellJobTests.runStarted({"vplib.exe", fn}, Function() mdbg IsNot Nothing AndAlso mdbg.tabs.TabCount > 0 AndAlso CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn = fn, act)
+        ShellJobTests.runStarted({"vplib.exe", fn}, Function() mdbg IsNot Nothing AndAlso mdbg.tabs.TabCount > 0 AndAlso CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn = fn, act, first)
     End Sub
 
     <Fact>

@@ -61,14 +61,15 @@ Public Class ShellJobTests
     ''' <summary>
     ''' Starts the program as the program starts it (command line args), runs until ready holds with no
     ''' dialog up, then runs act on its window's thread and closes it. A start that never gets there has its
-    ''' thread's windows closed, so no dialog waits for a user.
+    ''' thread's windows closed, so no dialog waits for a user. first runs on that thread before the window loads.
     ''' </summary>
-    Friend Shared Sub runStarted(ByVal args() As String, ByVal ready As Func(Of Boolean), ByVal act As Action(Of Form))
+    Friend Shared Sub runStarted(ByVal args() As String, ByVal ready As Func(Of Boolean), ByVal act As Action(Of Form), Optional ByVal first As Action = Nothing)
         Dim failed As Exception = Nothing, f As Form = Nothing
         Dim t As New Thread(
             Sub()
                 Try
                     f = Program.start(args, AppDomain.CurrentDomain.BaseDirectory)
+                    If first IsNot Nothing Then first()
                     Dim poll As New Windows.Forms.Timer With {.Interval = 100}
                     AddHandler poll.Tick,
                         Sub()
@@ -176,37 +177,11 @@ Public Class ShellJobTests
     ''' the message loop if act has not closed the window; False when the file never opened.</summary>
     Private Function runMain(ByVal act As Action(Of Form), Optional ByVal first As Action = Nothing) As Boolean
         File.WriteAllText(main, "PUB main" & vbCrLf)
-        Dim failed As Exception = Nothing, ran As Boolean
-        Dim t As New Thread(
-            Sub()
-                Try
-                    mdbg = Nothing : d = Nothing
-                    Dim f As Form = Program.start({"vplib.exe", main}, AppDomain.CurrentDomain.BaseDirectory)
-                    If first IsNot Nothing Then first()
-                    Dim poll As New Windows.Forms.Timer With {.Interval = 100}
-                    AddHandler poll.Tick, Sub()
-                                              If mdbg Is Nothing OrElse mdbg.tabs.TabCount = 0 OrElse CType(mdbg.tabs.SelectedTab.Tag, tabdata).fn <> main Then Return
-                                              poll.Stop()
-                                              ran = True
-                                              Try
-                                                  If act IsNot Nothing Then act(f)
-                                              Catch ex As Exception
-                                                  failed = ex
-                                              End Try
-                                              If Not f.IsDisposed Then f.Dispose() : Application.ExitThread()
-                                          End Sub
-                    poll.Start()
-                    Application.Run(f)
-                Catch ex As Exception
-                    failed = ex
-                End Try
-            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
-        If Not t.Join(60000) Then Throw New TimeoutException(Globals.getTrace())
-        extd.running = False
-        If failed IsNot Nothing Then Throw New Exception("in the program", failed)
+        Dim ran As Boolean
+        IdeJobTests.runProgram(main, Sub(f)
+                                         ran = True
+                                         If act IsNot Nothing Then act(f)
+                                     End Sub, first)
         Return ran
     End Function
 
