@@ -166,9 +166,11 @@ Public Class ScopeRunnerJobTests
         End Using
     End Sub
 
-    ''' <summary>The times (first column) at which column c of rows rises through 0.</summary>
-    Private Shared Function rises(ByVal rows As Double()(), ByVal c As Integer) As Double()
-        Return Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
+    ''' <summary>The middle time (first column) between two rises of column c of rows through 0: a frame
+    ''' that comes in while the rows are read changes one of them, not this.</summary>
+    Private Shared Function period(ByVal rows As Double()(), ByVal c As Integer) As Double
+        Dim r() As Double = Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
+        Return Enumerable.Range(1, r.Length - 1).Select(Function(i) r(i) - r(i - 1)).OrderBy(Function(x) x).ElementAt((r.Length - 1) \ 2)
     End Function
 
     <Fact>
@@ -200,8 +202,7 @@ Public Class ScopeRunnerJobTests
         Assert.Equal("1ms", timeText)
         ' 1024 rows of samples at their times (us): the sine rises once a millisecond.
         Assert.Equal(1024, rows.Length)
-        Dim r() As Double = rises(rows, 1)
-        Assert.InRange((r.Last - r.First) / (r.Length - 1), 990, 1010)
+        Assert.InRange(period(rows, 1), 990, 1010)
         Assert.InRange(back, 0, 0.011)
         Assert.True(shownAgain)
     End Sub
@@ -231,8 +232,7 @@ Public Class ScopeRunnerJobTests
         Assert.Equal("time,ch1,ch2", l(1))
         ' The first block: the sine of the first input, rising once a millisecond.
         Dim rows As Double()() = l.Skip(3).Take(1024).Select(Function(x) x.Split(","c).Select(Function(v) val(v)).ToArray).ToArray
-        Dim rs() As Double = rises(rows, 1)
-        Assert.InRange((rs.Last - rs.First) / (rs.Length - 1), 990, 1010)
+        Assert.InRange(period(rows, 1), 990, 1010)
     End Sub
 
     <Fact>

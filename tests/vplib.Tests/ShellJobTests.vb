@@ -94,9 +94,17 @@ Public Class ShellJobTests
         t.IsBackground = True
         t.Start()
         Dim ended As Boolean = t.Join(60000)
-        If Not ended AndAlso f IsNot Nothing Then f.BeginInvoke(Sub() Application.ExitThread()) : t.Join(10000)
+        Dim shown As String = String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType.Name))
+        If Not ended Then
+            For Each o As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.IsHandleCreated).ToArray
+                o.BeginInvoke(Sub() Application.ExitThread())
+            Next
+            t.Join(10000)
+        End If
+        ' As the window's closing does, the redraw loop is ended before the next start sets running again.
         extd.running = False
-        Assert.True(ended, Globals.getTrace())
+        If redrawThread IsNot Nothing Then redrawThread.Join(10000)
+        Assert.True(ended, "windows up: " & shown & vbLf & Globals.getTrace())
         If failed IsNot Nothing Then Throw New Exception("in the program", failed)
     End Sub
 
