@@ -295,7 +295,7 @@ Public Class debuglogic
     Sub integratecfg()
         Try
             lines.Clear()
-            lines.AddRange(vpwidget.globals.split(mEditor.code, vpwidget.globals.vbCrLF))
+            lines.AddRange(vpwidget.globals.split(mEditor.code.Replace(vpwidget.globals.vbCrLF, vpwidget.globals.vblf), vpwidget.globals.vblf))
             pubcomments(False, True)
             Globals.firstView()
         Catch ex As Exception
@@ -333,7 +333,7 @@ Public Class debuglogic
         Try
             lines.Clear()
             If ofn = String.Empty Then
-                lines.AddRange(vpwidget.globals.split(mEditor.code, vpwidget.globals.vbCrLF))
+                lines.AddRange(vpwidget.globals.split(mEditor.code.Replace(vpwidget.globals.vbCrLF, vpwidget.globals.vblf), vpwidget.globals.vblf))
             Else
                 lines.AddRange(IO.File.ReadAllLines(ofn))
             End If

@@ -141,7 +141,7 @@ Public Class DebuggerJobTests
             f.Controls.Add(w)
             f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, String.Join(vbCrLf, "PUB main", "  repeat", "    count++", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
+            File.WriteAllText(fn, String.Join(vbLf, "PUB main", "  repeat", "    count++", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
             Task.Run(AddressOf board.serve)
