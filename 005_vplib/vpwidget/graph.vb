@@ -340,6 +340,11 @@ Public Class graphV
             For i As Integer = 0 To n - 1
                 g.forx(i) = a.data(Math.Min(i, Math.Max(0, a.len \ 4 - 1)))
             Next
+        ElseIf c IsNot Nothing AndAlso c.isframe Then
+            ' A scope input's samples are those of the last frame, as the input decodes them.
+            For i As Integer = 0 To Math.Min(n, extd.qsdata.Length) - 1
+                g.forx(i) = c.div(c.decode(extd.qsdata(i)))
+            Next
         Else
             fillFromRing(g)
         End If

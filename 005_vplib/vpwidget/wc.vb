@@ -502,7 +502,7 @@ Public MustInherit Class wc
     End Sub
 
     ''' <summary>
-    ''' After a layout is loaded: every widget of the tree takes its cfg entry (by its name) and the
+    ''' After a layout is loaded: every widget of the tree takes its cfg entry (by its name, Nothing where it has none) and the
     ''' registered functions or the device channel named by its varname.
     ''' </summary>
     Public Sub layoutwithcfg()
@@ -519,6 +519,8 @@ Public MustInherit Class wc
         End If
         If name > String.Empty AndAlso d IsNot Nothing AndAlso d.cfg IsNot Nothing AndAlso d.cfg.hasEntry(name) Then
             _frcfg(d.cfg.getEntry(name))
+        Else
+            _frcfg(Nothing)
         End If
         If gChild IsNot Nothing Then
             For Each w As wc In gChild

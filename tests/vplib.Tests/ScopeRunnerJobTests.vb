@@ -151,14 +151,14 @@ Public Class ScopeRunnerJobTests
         Assert.True(restarted)
     End Sub
 
-    ''' <summary>The scope card stand-in, PropScope's port set to it as Set COM Port sets it (no auto-detect), while act runs.</summary>
-    Private Shared Sub withCard(ByVal act As Action)
+    ''' <summary>The scope card stand-in, PropScope's port set to it as Set COM Port sets it (no auto-detect), while act runs on it.</summary>
+    Private Shared Sub withCard(ByVal act As Action(Of PtyBoard))
         Using board As New PtyBoard With {.scope = True}
             Task.Run(AddressOf board.serve)
             Dim s = Global.vplib.My.MySettings.Default, old() As String = {s.port, s.portcfg}
             s.port = board.port : s.portcfg = "manual|" : s.Save()
             Try
-                act()
+                act(board)
             Finally
                 s.port = old(0) : s.portcfg = old(1)
                 s.Save()
@@ -220,6 +220,34 @@ Public Class ScopeRunnerJobTests
                 Next
             End Sub))
         Assert.All(firsts, Sub(v) Assert.InRange(v, 0.48, 0.52))
+    End Sub
+
+    <Fact>
+    Public Sub BodeSweepStepsTheCardAndReadsItsFrames()
+        Dim scr As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "2Bode.xvp"), readout As String = Nothing, last, echoed As Integer
+        File.WriteAllText(scr, "<vp width=""800"" height=""600""><Graph name=""Bode"" left=""10"" top=""10"" width=""560"" height=""500"" view=""ch1,ch2""/>" &
+            "<checkbox name=""Sweep"" selector=""bode"" left=""580"" top=""10"" width=""150"" height=""24""/></vp>")
+        Try
+            withCard(Sub(card) ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
+                Sub(f)
+                    ' The Bode tab, Sweep ticked: it runs to its last step, each step's value sent to the card.
+                    gtabs.SelectedTab = gtabs.TabPages.Cast(Of TabPage).First(Function(p) CStr(p.Tag) = "Bode")
+                    Dim b = widgets.gChild.OfType(Of bodeV).Single, cb = CType(widgets.gChild.OfType(Of checkboxV).Single.ctrl, CheckBox)
+                    cb.GetType().GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cb, {EventArgs.Empty})
+                    Dim sw = Diagnostics.Stopwatch.StartNew
+                    Do
+                        Application.DoEvents() : Threading.Thread.Sleep(50)
+                    Loop While CBool(b.getbode(0, 0)) AndAlso sw.Elapsed.TotalSeconds < 40
+                    last = d.dat.ch(2).mul(CInt(b.perToLog(1)))
+                    echoed = BitConverter.ToInt32(card.hub, PtyBoard.varptr + 8)
+                    b.getmagtext(0, readout, 0)
+                End Sub))
+        Finally
+            File.Delete(scr)
+        End Try
+        Assert.Equal(last, echoed)
+        ' The gain of the card's frames (its second input's 3 V against 1) at the sweep's first frequency.
+        Assert.StartsWith("Freq=1kHz, Magnitude= 4.771 dB", readout)
     End Sub
 
     <Fact>
