@@ -596,7 +596,8 @@ Public Class fileio
 
     ''' <summary>
     ''' Reads the file in two passes. The first checks the variables' headers; the second reads
-    ''' each variable into the channel of its name. t0, dt and stopfile are scalars, not channels.
+    ''' each variable into the channel of its name (a scope input's rows at their times t0 + i * dt).
+    ''' t0, dt and stopfile are scalars, not channels.
     ''' </summary>
     Public Shared Sub openmat(ByVal fileName As String)
         Dim openw As BinaryReader = Nothing
@@ -666,9 +667,20 @@ Public Class fileio
                         ' Each variable's rows go to the channel of its name, as savemat wrote them.
                         Select Case iarr(0)
                             Case matfmt.msingle
+                                Dim c As extch = d.dat.lookup(s, False), rows(iarr(1) - 1) As Single
                                 For i As Integer = 1 To iarr(1)
-                                    putv(d.dat.lookup(s, False), i - 1, openw.ReadSingle)
+                                    rows(i - 1) = openw.ReadSingle
+                                    If c Is Nothing OrElse Not c.isframe Then putv(c, i - 1, rows(i - 1))
                                 Next
+                                ' A scope input's frame sample takes the row at its own time (rows are t0 + i * dt).
+                                If c IsNot Nothing AndAlso c.isframe Then
+                                    Dim n As Integer = Math.Min(If(d.cfg.framesamples > 0, d.cfg.framesamples, extd.qsdata.Length), extd.qsdata.Length)
+                                    Dim ts As Double = If(extd.timeFrame > 0, extd.timeFrame / n, curscale)
+                                    For k As Integer = 0 To n - 1
+                                        Dim r As Integer = CInt((k * ts - curtime) / curscale)
+                                        If r >= 0 AndAlso r < rows.Length Then putv(c, k, rows(r))
+                                    Next
+                                End If
                         End Select
 
                         ' Each variable sets this again, so the last one read decides it.

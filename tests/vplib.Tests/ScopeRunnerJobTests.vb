@@ -166,16 +166,21 @@ Public Class ScopeRunnerJobTests
         End Using
     End Sub
 
-    ''' <summary>The middle time (first column) between two rises of column c of rows through 0: a frame
-    ''' that comes in while the rows are read changes one of them, not this.</summary>
+    ''' <summary>The times (first column) where column c of rows rises through 0.</summary>
+    Private Shared Function rises(ByVal rows As Double()(), ByVal c As Integer) As Double()
+        Return Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
+    End Function
+
+    ''' <summary>The middle time between two rises of column c of rows through 0: a frame that comes in
+    ''' while the rows are read changes one of them, not this.</summary>
     Private Shared Function period(ByVal rows As Double()(), ByVal c As Integer) As Double
-        Dim r() As Double = Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
+        Dim r() As Double = rises(rows, c)
         Return Enumerable.Range(1, r.Length - 1).Select(Function(i) r(i) - r(i - 1)).OrderBy(Function(x) x).ElementAt((r.Length - 1) \ 2)
     End Function
 
     <Fact>
     Public Sub ScopeDataSavedShowsTheSineAndOpensBack()
-        Dim csv As String = Path.Combine(dir, "sine.csv"), rows As Double()() = Nothing, shown As Integer, back As Double, shownAgain As Boolean, timeText As String = Nothing
+        Dim csv As String = Path.Combine(dir, "sine.csv"), rows, matRows As Double()(), shown As Integer, back As Double, shownAgain As Boolean, timeText As String = Nothing
         withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
                 ' A second of frames on, the trace fills the screen: ten periods of the 1 kHz sine in its 10 ms,
@@ -197,6 +202,17 @@ Public Class ScopeRunnerJobTests
                 shownAgain = gr IsNot Nothing AndAlso gr.Parent IsNot Nothing
                 ' The first input as the scope decodes it from the frame read back, against the file.
                 back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
+                ' That frame saved as mat (the screen's 10 ms) and opened back: each sample at its own time (us).
+                Dim mat As String = Path.Combine(dir, "sine.mat")
+                tm = DataJobTests.answerFile(mat)
+                CType(f.GetType.GetProperty("SaveItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
+                tm.Stop()
+                Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
+                tm = DataJobTests.answerFile(mat)
+                CType(f.GetType.GetProperty("OpenItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
+                tm.Stop()
+                matRows = Enumerable.Range(0, 1024).Select(Function(k) {k * extd.timeFrame / 1024 * 1000000.0, d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(k))),
+                    d.dat.ch(9).div(d.dat.ch(9).decode(extd.qsdata(k)))}).TakeWhile(Function(r) r(0) < 9500).ToArray
             End Sub))
         Assert.InRange(shown, 9, 11)
         Assert.Equal("1ms", timeText)
@@ -205,6 +221,10 @@ Public Class ScopeRunnerJobTests
         Assert.InRange(period(rows, 1), 990, 1010)
         Assert.InRange(back, 0, 0.011)
         Assert.True(shownAgain)
+        Assert.InRange(period(matRows, 1), 990, 1010)
+        Dim steps() As Double = rises(rows.TakeWhile(Function(r) r(0) < 9500).ToArray, 2)
+        Assert.Equal(steps.Length, rises(matRows, 2).Length)
+        Assert.All(steps.Zip(rises(matRows, 2), Function(a, b) b - a), Sub(x) Assert.InRange(x, -rows(1)(0), rows(1)(0)))
     End Sub
 
     <Fact>
