@@ -46,6 +46,8 @@ Public Class Plugins
             'now we close the system ...
 
             restartclean()
+            ' PropScope builds its shown page again and loads the card, as its Restart does.
+            If TypeOf mf Is propscope Then mpscope.Tabchange(Nothing, Nothing) : mpscope.loadfw()
 
             fillpL()
 

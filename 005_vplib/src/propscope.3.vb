@@ -104,7 +104,7 @@ Partial Public Class propscope
         Catch ex As Exception : extd.errmsg(ex, ag.co(1280454586), String.Empty) : End Try
     End Sub
 
-    Private Sub Tabchange(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs)
+    Friend Sub Tabchange(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs)
         Tracer(ag.co(1280454564) & tabs.SelectedTab.Text, 0)
         leaveview()
         ' Tabs with this tag host an allW control that handles its own entry. Other tabs go

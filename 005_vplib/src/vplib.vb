@@ -54,13 +54,14 @@ Public Class bodeV
     ''' alive.
     ''' </summary>
     Function startbode(ByVal varp As Integer, ByVal v As String) As Boolean
-        If curstate = False Then
+        ' Set before the worker starts, which stops at once while it reads False.
+        curstate = Not curstate
+        If curstate Then
             bodet = New Thread(New ThreadStart(AddressOf dobodet))
             bodet.Priority = ThreadPriority.BelowNormal
             bodet.IsBackground = True
             bodet.Start()
         End If
-        curstate = Not curstate
     End Function
 
     Public Overrides Function _tocfg(ByVal name As String) As String
