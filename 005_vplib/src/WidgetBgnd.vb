@@ -533,6 +533,7 @@ Partial Public Class WidgetBgnd
             If x.GetAttribute("name") = extd.curctrl.name Then
                 Dim nw = newvisc(extd.curctrl.parent, x.Name)
                 nw.fromXML(x, Nothing, Nothing, True)
+                nw.layoutwithcfg()
                 extd.curctrl.parent.gChild.Remove(extd.curctrl)
                 extd.ctrll.Remove(extd.curctrl)
                 extd.curctrl._del()

@@ -98,11 +98,13 @@ Public Class Widget_Library
             If Not .mygraph Is Nothing Then
                 Dim s As Integer = i
                 ' With a graph, rows 1 to 6 are the graph values in the order read() adds them:
-                ' name, view, traces, time, time offset, cursors. They go to the graph, not to the
-                ' element, so any change of order in read() needs the same change here.
+                ' name, view, traces, time, time offset, cursors. They go to the graph, so any change
+                ' of order in read() needs the same change here.
                 For i = s To s + 5
                     an = dt.Rows(i).Item(0).ToString
                     av = dt.Rows(i).Item(1).ToString
+                    ' The element takes them too, over the graph's old settings copied into it, as fromXML reads them from it.
+                    el.SetAttribute(an, av)
                     Select Case i - s
                         Case 0
                             .mygraph.name = av
@@ -127,6 +129,8 @@ Public Class Widget_Library
                 el.SetAttribute(an, av)
             Next
             c.fromXML(el, .mygraph, .myplot, True)
+            ' Bound as a screen's load binds it: to its selector's function or channel, and its cfg entry.
+            c.layoutwithcfg()
             c.gChild = .gChild
             ' The root widget has no parent, so it takes the place of Globals.widgets directly.
             If .parent Is Nothing Then
@@ -181,12 +185,14 @@ Public Class Widget_Library
     End Sub
 
     Public Sub updateProp()
-        read()
         libilist.Clear()
         allwidgets.Clear()
         allw.BeginUpdate()
         allw.Items.Clear()
         findAllW(Globals.widgets, libilist, allwidgets)
+        ' A widget of a screen no longer shown gives way to the shown screen's.
+        If Not allwidgets.Contains(extd.curctrl) Then extd.curctrl = Nothing
+        read()
         allw.Items.AddRange(libilist.ToArray)
         ' Setting the index raises SelectedIndexChanged, which reads again; a current control not
         ' in the tree gives -1, which leaves nothing selected.

@@ -409,6 +409,8 @@ Partial Public Class m1
         extd.editing = ns
         If extd.editing Then
             gr.ContextMenuStrip = CType(gr, WidgetBgnd).cmenu
+            ' The grid and list take the shown screen, which read left alone outside edit mode.
+            vlib.updateProp()
             ' Edit mode shows the vlib panel 223 pixels wide; leaving edit mode collapses it.
             SplitContainer1.SplitterDistance = 223
             SplitContainer1.Panel1Collapsed = False

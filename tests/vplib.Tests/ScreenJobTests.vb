@@ -173,6 +173,20 @@ Public Class ScreenJobTests
         Dim n = extd.numpaint
         page().Dispose()
         Assert.Equal(n + 1, extd.numpaint)
+        ' Back on the first screen, a widget picked outside designer mode; on the other screen designer
+        ' mode switched on shows the shown screen in the grid.
+        extd.editing = False
+        leaveview()
+        show("Scope")
+        extd.curctrl = widgets.gChild(0)
+        leaveview()
+        show("Other")
+        Dim h = gr.Handle
+        Using m As New m1
+            mf = m
+            m.changeeditmode(True)
+        End Using
+        Assert.Same(widgets, vlib.editctrl)
     End Sub
 
     <Fact>
@@ -275,6 +289,38 @@ Public Class ScreenJobTests
         Dim n = extd.numpaint
         page().Dispose()
         Assert.Equal(n + 1, extd.numpaint)
+    End Sub
+
+    <Fact>
+    Public Sub WidgetRebuiltKeepsItsBindingAndGraphRowsTake()
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><textbox name=""t2"" selector=""AltChop"" left=""200"" top=""24"" width=""90"" height=""50""/>" &
+            "<dso name=""Scope"" left=""10"" top=""100"" width=""400"" height=""300""/></vp>")
+        File.WriteAllText(Path.Combine(dir, "defs.xml"), "<vp/>")
+        show("Scope")
+        extd.editing = True
+        Dim p = CType(ctl(vlib, "p"), Properties)
+        extd.curctrl = widgets.gChild(0)
+        extd.ctrll.Add(extd.curctrl)
+        click(gr, "SetAsDefaultToolStripMenuItem")
+        ' A colour edited in the grid, then Revert To Default: the text box still sets and shows the screen's function.
+        vlib.read()
+        p.addnv("Color", "Red")
+        vlib.saveVC(p)
+        For Each revert In {False, True}
+            If revert Then click(gr, "RevertToDefaultToolStripMenuItem")
+            Dim w = extd.curctrl
+            w.setFunc(w.varp, "On")
+            Assert.Equal({"True", "On"}, {CStr(extd.altchop), CStr(w.getFunc(w.varp, 3))})
+            w.setFunc(w.varp, "Off")
+        Next
+        ' The scope's time a division typed in the grid: the graph takes it and the grid reads it again.
+        extd.curctrl = widgets.gChild.OfType(Of dsoV).Single
+        vlib.read()
+        p.addnv("time", "2ms")
+        vlib.saveVC(p)
+        Assert.Equal(0.002, extd.curctrl.mygraph.timeDiv, 9)
+        vlib.read()
+        Assert.Equal("2ms", p.l.Rows.Cast(Of Data.DataRow).First(Function(r) CStr(r(0)) = "time")(1))
     End Sub
 
     <Fact>
