@@ -273,11 +273,13 @@ Public Class ScopeRunnerJobTests
     <Fact>
     Public Sub PluginDeletedLeavesTheScopeDrawnAndLive()
         Dim drawn As Boolean, frames As Integer
+        ' A plug-in installed in the program's folder; in PropScope it is deleted in the plug-in manager (its
+        ' message closed as a user does).
         Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", "true")
+        extd.plugindir = Path.Combine(extd.appdir, "plugins") & Path.DirectorySeparatorChar
+        Plugins.addNewComp(PluginJobTests.archive("plugins/meter.cdf"))
         withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
             Sub(f)
-                ' A plug-in installed, then deleted in the plug-in manager (its message closed as a user does).
-                Plugins.addNewComp(PluginJobTests.archive("plugins/meter.cdf"))
                 Dim shut = ShellJobTests.whenShown(Of LMsg)(Sub(m) m.Close())
                 Using p As New Plugins
                     p.Show()
