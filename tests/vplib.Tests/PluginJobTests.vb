@@ -37,7 +37,7 @@ Public Class PluginJobTests
     End Sub
 
     ''' <summary>A plug-in archive (password "v+p") holding the named entries, each with its name as text.</summary>
-    Friend Shared Function archive(ParamArray ByVal names() As String) As String
+    Private Function archive(ParamArray ByVal names() As String) As String
         Dim fn As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".vpnxt")
         Using z As New ZipOutputStream(File.Create(fn))
             z.Password = "v+p"

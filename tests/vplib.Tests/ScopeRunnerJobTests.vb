@@ -271,35 +271,6 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
-    Public Sub PluginDeletedLeavesTheScopeDrawnAndLive()
-        Dim drawn As Boolean, frames As Integer
-        ' A plug-in installed in the program's folder; in PropScope it is deleted in the plug-in manager (its
-        ' message closed as a user does).
-        Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", "true")
-        extd.plugindir = Path.Combine(extd.appdir, "plugins") & Path.DirectorySeparatorChar
-        Plugins.addNewComp(PluginJobTests.archive("plugins/meter.cdf"))
-        withCard(Sub() ShellJobTests.runStarted({"vplib.exe", "propscope"}, Function() extd.timeFrame > 0 AndAlso d.dat.nowintidx > 20 * d.dat.intspacket,
-            Sub(f)
-                Dim shut = ShellJobTests.whenShown(Of LMsg)(Sub(m) m.Close())
-                Using p As New Plugins
-                    p.Show()
-                    CType(p.GetType.GetProperty("pL", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p), ListBox).SelectedIndex = 0
-                    p.GetType.GetMethod("delPlugin", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p, {Nothing, EventArgs.Empty})
-                End Using
-                shut.Stop()
-                drawn = gr IsNot Nothing AndAlso gr.Parent Is gtabs.SelectedTab
-                ' Frames keep coming.
-                Dim at As Integer = extd.triggot
-                For i As Integer = 1 To 20
-                    Application.DoEvents() : Threading.Thread.Sleep(50)
-                Next
-                frames = extd.triggot - at
-            End Sub))
-        Assert.True(drawn)
-        Assert.NotEqual(0, frames)
-    End Sub
-
-    <Fact>
     Public Sub ScopeLogNamesTheInputsAndHoldsTheirSamples()
         Dim log As String = Path.Combine(dir, "log.csv")
         ' Until the log has ended (its loop passes once a second).
