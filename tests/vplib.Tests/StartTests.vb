@@ -157,6 +157,8 @@ Public Class StartTests
             t.Start()
             Dim ended As Boolean = t.Join(60000)
             extd.running = False
+            ' As the window's closing does, the -lo log's loop is ended (it would go on writing the next test's log).
+            If stream.StreamThread IsNot Nothing Then stream.StreamThread.Abort() : stream.StreamThread.Join()
             s.portcfg = old(0) : s.port = old(1) : s.Save()
             If failed IsNot Nothing Then Throw New Exception("in the program", failed)
             Assert.True(ended, "stage " & stage)
