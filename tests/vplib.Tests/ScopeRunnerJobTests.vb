@@ -166,7 +166,7 @@ Public Class ScopeRunnerJobTests
         End Using
     End Sub
 
-    ''' <summary>The times (first column) where column c of rows rises through 0.</summary>
+    ''' <summary>The times (first column) at which column c of rows rises through 0.</summary>
     Private Shared Function rises(ByVal rows As Double()(), ByVal c As Integer) As Double()
         Return Enumerable.Range(1, rows.Length - 1).Where(Function(i) rows(i - 1)(c) < 0 AndAlso rows(i)(c) >= 0).Select(Function(i) rows(i)(0)).ToArray
     End Function
@@ -191,26 +191,23 @@ Public Class ScopeRunnerJobTests
                 ' File > Save Data, then File > Open Data of that file, as a user names it (the dialogs open in
                 ' the test's folder: Mono's default, the desktop, is missing here).
                 extd.datadir = dir
-                Dim tm = DataJobTests.answerFile(csv)
-                CType(f.GetType.GetProperty("SaveItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
-                tm.Stop()
+                Dim viaDialog = Sub(menuItem As String, fn As String)
+                                    Dim tm = DataJobTests.answerFile(fn)
+                                    ShellJobTests.click(f, menuItem)
+                                    tm.Stop()
+                                End Sub
+                viaDialog("SaveItem", csv)
                 rows = File.ReadAllLines(csv).Skip(3).Select(Function(l) l.Split(","c).Select(Function(v) val(v)).ToArray).ToArray
                 Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
-                tm = DataJobTests.answerFile(csv)
-                CType(f.GetType.GetProperty("OpenItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
-                tm.Stop()
+                viaDialog("OpenItem", csv)
                 shownAgain = gr IsNot Nothing AndAlso gr.Parent IsNot Nothing
                 ' The first input as the scope decodes it from the frame read back, against the file.
                 back = Enumerable.Range(0, 1024).Max(Function(i) Math.Abs(d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(i))) - rows(i)(1)))
                 ' That frame saved as mat (the screen's 10 ms) and opened back: each sample at its own time (us).
                 Dim mat As String = Path.Combine(dir, "sine.mat")
-                tm = DataJobTests.answerFile(mat)
-                CType(f.GetType.GetProperty("SaveItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
-                tm.Stop()
+                viaDialog("SaveItem", mat)
                 Array.Clear(extd.qsdata, 0, extd.qsdata.Length)
-                tm = DataJobTests.answerFile(mat)
-                CType(f.GetType.GetProperty("OpenItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripMenuItem).PerformClick()
-                tm.Stop()
+                viaDialog("OpenItem", mat)
                 matRows = Enumerable.Range(0, 1024).Select(Function(k) {k * extd.timeFrame / 1024 * 1000000.0, d.dat.ch(8).div(d.dat.ch(8).decode(extd.qsdata(k))),
                     d.dat.ch(9).div(d.dat.ch(9).decode(extd.qsdata(k)))}).TakeWhile(Function(r) r(0) < 9500).ToArray
             End Sub))
