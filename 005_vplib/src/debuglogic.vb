@@ -626,8 +626,9 @@ Public Class debuglogic
 
                 If ma.Success Then
                     step2(ma, i, catr, pubr, firstinpub, splt)
-                    parseSection(ma, catr, line, firstinpub, p2, i, splt)
-
+                Else
+                    ' A row inside a section goes to parseSection with its indent and its text.
+                    parseSection(Regex.Match(line, "^( *)(.*)"), catr, line, firstinpub, p2, i, splt)
                 End If
             Catch ex As Exception
                 Throw New vpwidget.globals.vpex("parsing line <" & lines(i) & ">|" & ex.Message, "pubcomments")

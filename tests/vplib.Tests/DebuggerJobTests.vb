@@ -119,9 +119,9 @@ Public Class DebuggerJobTests
     ''' <summary>
     ''' Start Debugging on the board, on a source whose functions come before its other sections: the
     ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
-    ''' breakpoint set before and the profiler draws the counts; Pause shows the halted line, call stack,
+    ''' breakpoint set before on a blank row, at the next statement, and the profiler draws the counts; Pause shows the halted line, call stack,
     ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
-    ''' each function the board reports; a breakpoint set while it runs halts it; Stop closes the panes.
+    ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -141,11 +141,11 @@ Public Class DebuggerJobTests
             f.Controls.Add(w)
             f.Show()
             Dim fn = Path.Combine(dir, "main.spin")
-            File.WriteAllText(fn, String.Join(vbLf, "PUB main", "  repeat", "    count++", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
+            File.WriteAllText(fn, String.Join(vbLf, "PUB main", "  repeat", "    ' count up", "    count++", "", "    helper", "PRI helper", "  count := count", "CON", "  n = 1", "VAR", "  long count", "OBJ", "  ser : ""FullDuplexSerial""", ""))
             w.selectFile(fn, String.Empty)
             Assert.False(mcall.Visible)
             Task.Run(AddressOf board.serve)
-            mEditor.addIndicator(Editor.indicator.bkpt, 6)
+            mEditor.addIndicator(Editor.indicator.bkpt, 4)
             ' A build error's message is closed, so the test fails instead of waiting for a user.
             Dim shut = ShellJobTests.whenShown(Of LMsg)(Sub(m) m.Close())
             Try
@@ -154,7 +154,7 @@ Public Class DebuggerJobTests
                 waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 250)
                 Assert.Equal(250, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
                 waitFor(Function() w.hascurind)
-                Assert.Equal(6, w.curPC)
+                Assert.Equal(5, w.curPC)
                 Dim bm As New Drawing.Bitmap(mprof.Width, mprof.Height)
                 mprof.DrawToBitmap(bm, mprof.ClientRectangle)
                 Assert.Equal(Drawing.Color.Green.ToArgb, bm.GetPixel(mprof.Width * 3 \ 4 + 1, 1).ToArgb)
@@ -172,14 +172,14 @@ Public Class DebuggerJobTests
                 adb.DoUpdateVar("speed", "12", wl)
                 waitFor(Function() BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8) = 12)
                 Assert.Equal(12, BitConverter.ToInt32(board.hub, PtyBoard.varptr + 8))
-                mEditor.addIndicator(Editor.indicator.bkpt, 6)
+                mEditor.addIndicator(Editor.indicator.bkpt, 5)
                 w.playb.PerformClick()
                 ' Two packets as the board sends them, with helper called from main on the call stack.
                 Dim inHelper = board.wirePacket(board.hub.Skip(PtyBoard.varptr).Take(16).Concat({CByte(1), CByte(2)}).Concat(New Byte(21) {}).ToArray, -1)
                 board.put(inHelper) : board.put(inHelper)
                 waitFor(Function() d.cfg.functprofile(2) >> 8 = 2)
                 Assert.Equal({"helper", "main"}, d.cfg.functprofile.Where(Function(c) c >> 8 > 0).Select(Function(c) CType(adb, debuglogic).funcname(c And 255)).OrderBy(Function(n) n))
-                mEditor.addIndicator(Editor.indicator.bkpt, 3)
+                mEditor.addIndicator(Editor.indicator.bkpt, 2)
                 waitFor(Function() w.hascurind AndAlso w.curPC = 3)
                 Assert.Equal(3, w.curPC)
                 w.stopb.PerformClick()
