@@ -115,7 +115,7 @@ Partial Public Class m1
 
     ''' <summary>
     ''' The background redraw loop runonce starts: while extd.running is set, it repaints the shown
-    ''' instrument screen about 25 times a second (frames of 40 ms, sleeping 20 to 50 ms each).
+    ''' instrument screen and its graphs about 25 times a second (frames of 40 ms, sleeping 20 to 50 ms each).
     ''' </summary>
     Sub PicRedraw()
         Dim now0, wait As Integer
@@ -123,6 +123,8 @@ Partial Public Class m1
             now0 = Environment.TickCount
             If gr IsNot Nothing And extd.draw Then
                 Try
+                    ' The shown graphs take the samples that came in, on the UI thread, as a click does.
+                    gr.Invoke(New MethodInvoker(Sub() extd.allgraphs.ForEach(Sub(g) g.regraph())))
                     gr.Refresh()
                 Catch ex As Exception
                     Tracer(ex.Message, 0)

@@ -110,14 +110,14 @@ Public Class StartTests
 
     ''' <summary>
     ''' `-lo log -fi prog.spin` with the board on the chosen port: the shipped screen's Values widget lists
-    ''' the running program's channels; a click in a channel's graph column shows it in the scope and
-    ''' the log saves its values; a value typed in its value column reaches the board.
+    ''' the running program's channels; a click in a channel's graph column shows it in the scope, where
+    ''' its samples go on changing with no other click, and the log saves its values; a value typed in its value column reaches the board.
     ''' </summary>
     <Fact>
     Public Sub ValuesOfTheRunningProgramAreShownLoggedAndSet()
         Dim log As String = Path.Combine(dir, "x.csv"), fn As String = Path.Combine(dir, "a.spin")
         File.WriteAllText(fn, "PUB main" & vbCrLf)
-        Dim s = vplib.My.MySettings.Default, old = {s.portcfg, s.port}, stage As Integer, failed As Exception = Nothing
+        Dim s = vplib.My.MySettings.Default, old = {s.portcfg, s.port}, stage As Integer, failed As Exception = Nothing, seen As Double() = Nothing, moved As Boolean
         Using board As New PtyBoard
             s.portcfg = "manual|" & New portd("Board", board.port).cfg() : s.port = New portd("Board", board.port).cfg()
             Task.Run(AddressOf board.serve)
@@ -137,7 +137,11 @@ Public Class StartTests
                                             Next
                                         End Sub
                             If stage = 0 Then click(d.dat.lookupInt("wave"), 1) : stage = 1
-                            If stage = 1 AndAlso File.ReadAllLines(log).Last.Split(","c).Length = 2 Then
+                            If stage = 1 Then
+                                Dim now = CType(extd.allgraphs(0).ch(0).forx.Clone, Double())
+                                If seen Is Nothing Then seen = now Else moved = moved OrElse Not now.SequenceEqual(seen)
+                            End If
+                            If stage = 1 AndAlso moved AndAlso File.ReadAllLines(log).Last.Split(","c).Length = 2 Then
                                 click(d.dat.lookupInt("speed"), 2)
                                 Dim tb = CType(GetType(viewvalV).GetField("inptb", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(w), TextBox)
                                 tb.Text = "300"
