@@ -534,7 +534,9 @@ Partial Public Class WidgetBgnd
                 Dim nw = newvisc(extd.curctrl.parent, x.Name)
                 nw.fromXML(x, Nothing, Nothing, True)
                 nw.layoutwithcfg()
-                extd.curctrl.parent.gChild.Remove(extd.curctrl)
+                ' The new widget takes the old one's place among its parent's children.
+                extd.curctrl.parent.gChild.Remove(nw)
+                extd.curctrl.parent.gChild(extd.curctrl.parent.gChild.IndexOf(extd.curctrl)) = nw
                 extd.ctrll.Remove(extd.curctrl)
                 extd.curctrl._del()
                 extd.curctrl = nw

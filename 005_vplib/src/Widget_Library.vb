@@ -132,12 +132,15 @@ Public Class Widget_Library
             ' Bound as a screen's load binds it: to its selector's function or channel, and its cfg entry.
             c.layoutwithcfg()
             c.gChild = .gChild
+            ' The old widget is ended (its control leaves the page) without the children it handed on.
+            .gChild = Nothing : ._del()
             ' The root widget has no parent, so it takes the place of Globals.widgets directly.
             If .parent Is Nothing Then
                 Globals.widgets = c
             Else
-                .parent.gChild.Remove(extd.curctrl)
-                ' The new widget takes the old one's place in the selection and the list, and the
+                .parent.gChild.Remove(c)
+                .parent.gChild(.parent.gChild.IndexOf(extd.curctrl)) = c
+                ' The new widget takes the old one's place among its parent's children, in the selection and the list, and the
                 ' page is painted again, so the edit shows at once.
                 If extd.ctrll.Contains(extd.curctrl) Then extd.ctrll(extd.ctrll.IndexOf(extd.curctrl)) = c
                 If allwidgets.Contains(editctrl) Then allwidgets(allwidgets.IndexOf(editctrl)) = c

@@ -203,7 +203,7 @@ Public Class ScreenJobTests
         Assert.Equal("Color", p.l.Rows.Cast(Of Data.DataRow).First(Function(r) CStr(r(0)) = "Color")(2))
         p.addnv("name", "renamed")
         vlib.saveVC(p)
-        Dim w = widgets.gChild.Last
+        Dim w = widgets.gChild(0)
         Assert.Equal("renamed", w.name)
         Assert.Same(w, extd.curctrl)
         Assert.Equal(2, widgets.gChild.Count)
@@ -293,7 +293,7 @@ Public Class ScreenJobTests
 
     <Fact>
     Public Sub WidgetRebuiltKeepsItsBindingAndGraphRowsTake()
-        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><textbox name=""t2"" selector=""AltChop"" left=""200"" top=""24"" width=""90"" height=""50""/>" &
+        File.WriteAllText(Path.Combine(dir, "1Scope.xvp"), "<vp width=""800"" height=""600""><checkbox name=""t2"" selector=""AltChop"" left=""200"" top=""24"" width=""90"" height=""50""/>" &
             "<dso name=""Scope"" left=""10"" top=""100"" width=""400"" height=""300""/></vp>")
         File.WriteAllText(Path.Combine(dir, "defs.xml"), "<vp/>")
         show("Scope")
@@ -302,13 +302,16 @@ Public Class ScreenJobTests
         extd.curctrl = widgets.gChild(0)
         extd.ctrll.Add(extd.curctrl)
         click(gr, "SetAsDefaultToolStripMenuItem")
-        ' A colour edited in the grid, then Revert To Default: the text box still sets and shows the screen's function.
+        ' A colour edited in the grid, then Revert To Default: the check box keeps its place and its one control
+        ' on the page, and still sets and shows the screen's function.
         vlib.read()
         p.addnv("Color", "Red")
         vlib.saveVC(p)
         For Each revert In {False, True}
             If revert Then click(gr, "RevertToDefaultToolStripMenuItem")
             Dim w = extd.curctrl
+            Assert.Equal({"t2", "Scope"}, widgets.gChild.Select(Function(c) c.name))
+            Assert.Same(CType(w, winctrlV).ctrl, Assert.Single(gr.Controls.OfType(Of CheckBox)))
             w.setFunc(w.varp, "On")
             Assert.Equal({"True", "On"}, {CStr(extd.altchop), CStr(w.getFunc(w.varp, 3))})
             w.setFunc(w.varp, "Off")
