@@ -63,6 +63,8 @@ Public Class linkerc
       .actualbaud = 0
       .com.Close()
     End With
+    ' The new link starts with no halt line until the device reports one.
+    extd.here = 0
     With d.lresult
       ' The no-switch request applies to this link only and is cleared here.
       nos = .noswitchview

@@ -207,7 +207,7 @@ Public Class PtyBoard
                     Dim cmd As UInteger
                     takeImage(cmd).CopyTo(hub, 0)
                     Array.Clear(hub, dbptr, 12)
-                    loaded = True : running = True
+                    loaded = True : running = True : halted = 0
                 ElseIf c = &HAA AndAlso zeros >= 2 Then
                     command(take(1)(0))
                 End If

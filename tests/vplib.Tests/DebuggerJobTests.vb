@@ -121,7 +121,7 @@ Public Class DebuggerJobTests
     ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
     ''' breakpoint set before on a blank row, at the next statement, and the profiler draws the counts; Pause shows the halted line, call stack,
     ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
-    ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes.
+    ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes; a second session shows no halt until the board halts again.
     ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
@@ -184,6 +184,15 @@ Public Class DebuggerJobTests
                 Assert.Equal(3, w.curPC)
                 w.stopb.PerformClick()
                 Assert.False(mcall.Visible)
+                ' A second session, on another source after one that halted, runs with no halt line until the board halts again.
+                File.Copy(fn, Path.Combine(dir, "again.spin"), True)
+                w.selectFile(Path.Combine(dir, "again.spin"), String.Empty)
+                w.debugb.PerformClick()
+                waitFor(Function() w.hascurind)
+                Assert.False(w.hascurind)
+                mEditor.addIndicator(Editor.indicator.bkpt, 3)
+                waitFor(Function() w.hascurind)
+                Assert.Equal(3, w.curPC)
             Finally
                 shut.Stop()
                 d.com.Close()
