@@ -512,7 +512,7 @@ Partial Public Class WidgetBgnd
         Dim el As xmlelement2
         Dim nel = getTypeList(dom, True)
         For Each x As xmlelement2 In nel.ChildNodes
-            If x.Name = extd.curctrl.name Then
+            If x.GetAttribute("name") = extd.curctrl.name Then
                 nel.RemoveChild(x)
                 Exit For
             End If

@@ -231,6 +231,8 @@ Public MustInherit Class wc
         Dim sy As Single = If(scrScale.Y = 0, 1, scrScale.Y)
         relR = New Rectangle(CInt((scrR.X - o.X) / sx), CInt((scrR.Y - o.Y) / sy), CInt(scrR.Width / sx), CInt(scrR.Height / sy))
         dopoints()
+        ' What follows from the place (a hosted control's) follows the move at once.
+        _updateRect(lastclip, False)
         If recurse AndAlso gChild IsNot Nothing Then
             For Each w As wc In gChild
                 w.FromScreen(True)

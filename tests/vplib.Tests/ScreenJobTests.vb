@@ -283,6 +283,11 @@ Public Class ScreenJobTests
         Assert.Equal("t1", extd.curctrl.name)
         Assert.Equal(New Rectangle(10, 20, 100, 50), extd.curctrl.relR)
         Assert.DoesNotContain(w, widgets.gChild)
+        ' A second Add to Default takes the first one's place: Revert brings back the newer one.
+        extd.curctrl.relR = New Rectangle(5, 6, 70, 80)
+        click(gr, "SetAsDefaultToolStripMenuItem")
+        click(gr, "RevertToDefaultToolStripMenuItem")
+        Assert.Equal(New Rectangle(5, 6, 70, 80), extd.curctrl.relR)
         ' The page, which draws the selection in designer mode, goes on drawing, and draws the
         ' default widget as the one selected.
         Assert.Equal({extd.curctrl}, extd.ctrll)
@@ -316,6 +321,12 @@ Public Class ScreenJobTests
             Assert.Equal({"True", "On"}, {CStr(extd.altchop), CStr(w.getFunc(w.varp, 3))})
             w.setFunc(w.varp, "Off")
         Next
+        ' Matched to the scope's size, the check box's control takes its new place and size at once.
+        Dim box = CType(extd.curctrl, winctrlV).ctrl
+        extd.ctrll.Add(widgets.gChild(1))
+        extd.curctrl = widgets.gChild(1)
+        click(gr, "SizeToolStripMenuItem")
+        Assert.Equal(New Rectangle(260, 84, 280, 180), box.Bounds)
         ' The scope's time a division typed in the grid: the graph takes it and the grid reads it again.
         extd.curctrl = widgets.gChild.OfType(Of dsoV).Single
         vlib.read()
