@@ -239,7 +239,7 @@ Partial Public Class m1
                     ' Arrows and Delete are taken only in edit mode. Otherwise they fall
                     ' through to base processing so normal navigation still works.
                     Select Case keyData
-                        Case Keys.Up, Keys.Down, Keys.Right, Keys.Left
+                        Case Keys.Up, Keys.Down, Keys.Right, Keys.Left, Keys.Shift Or Keys.Up, Keys.Shift Or Keys.Down, Keys.Shift Or Keys.Right, Keys.Shift Or Keys.Left
                             Dim k As Keys = keyData
                             If My.Computer.Keyboard.ShiftKeyDown Then
                                 k = k - (Keys.Shift Or Keys.ShiftKey) + Keys.ShiftKey

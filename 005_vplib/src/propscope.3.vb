@@ -152,7 +152,7 @@ Partial Public Class propscope
                 ElseIf TypeOf (ctl) Is RichTextBox Then
                 Else
                     Select Case keyData
-                        Case Keys.Left, Keys.Right, Keys.Up, Keys.Down
+                        Case Keys.Left, Keys.Right, Keys.Up, Keys.Down, Keys.Shift Or Keys.Left, Keys.Shift Or Keys.Right, Keys.Shift Or Keys.Up, Keys.Shift Or Keys.Down
                             Dim x As Keys = keyData
                             If My.Computer.Keyboard.ShiftKeyDown Then x -= Keys.Shift
                             ' Arrows and Delete are taken from the window only in edit mode.
