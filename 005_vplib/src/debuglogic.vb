@@ -246,6 +246,9 @@ Public Class debuglogic
                 Return True
             End If
             If doit Then
+                ' The halt left stays in extd.here until the board's next packet, so its repeat
+                ' count starts again rather than report it as a new halt.
+                repeatCount = 0
                 ' When resuming from the breakpoint line itself, the breakpoint word is not
                 ' rewritten; command 4 follows the command word instead.
                 If bkptx > 0 And bkptx = lastLine Then

@@ -75,10 +75,16 @@ Public Class DebuggerJobTests
         mEditor.mdata.bkpt.Add(3)
         extd.here = 3
         Assert.True(dl.AtBreakpoint(0, New List(Of String), wl))
+        ' Polls while it stays halted run up its repeat count.
+        For n = 1 To 25
+            Assert.False(dl.AtBreakpoint(0, New List(Of String), wl))
+        Next
         link.sent.Clear()
         dl.DoRun()
         Assert.Equal({Tuple.Create(extd.dbptr + 8, 0)}, link.sent)
         Assert.Equal({CByte(4)}, link.cmds)
+        ' Before the board's next packet, the halt just left is not taken for a new one.
+        Assert.False(dl.AtBreakpoint(0, New List(Of String), wl))
     End Sub
 
     <Fact>
