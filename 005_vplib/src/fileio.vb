@@ -243,6 +243,10 @@ Public Class fileio
             d.cfg.wirePacketLen = 8             ' reset this to the default
             d.cfg.process(d, readCfgFile(Reader, True))
             extd.finishcfg(d)
+            ' The doers take the file's config as they take a link's (the Values list its channels).
+            For Each o As ExtData.doer In extd.obj.Values
+                o.dothis(3, Nothing)
+            Next
 
             ' These two lines match the names row and units row that savecsv writes after the
             ' header. Each column is read into the channel its name names (index and time name none).

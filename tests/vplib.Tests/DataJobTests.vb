@@ -165,6 +165,8 @@ Public Class DataJobTests
         fileio.doSave(f, 0, True)
         d.cfg.clear(Nothing)
         d.dat.ch.Clear()
+        Dim values As New extra         ' the Values widget's list, as m1 registers it
+        extd.obj(extra.typeObj) = values
         ' File > Open Data, the file named in its dialog as a user types it and presses Open.
         Dim tm = answerFile(f)
         Using m As New m1
@@ -172,6 +174,7 @@ Public Class DataJobTests
         End Using
         tm.Stop()
         Assert.Equal("V", Assert.Single(d.dat.ch).unit)
+        Assert.Equal({0}, values.overview)
         ' A graph of the channel shows the rows read (in device units).
         Dim g As New graphV With {.xl = 2}
         g.ch.Add(New graphCh With {.ext = d.dat.ch(0)})
