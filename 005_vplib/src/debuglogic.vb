@@ -249,10 +249,12 @@ Public Class debuglogic
                 ' The halt left stays in extd.here until the board's next packet, so its repeat
                 ' count starts again rather than report it as a new halt.
                 repeatCount = 0
-                ' When resuming from the breakpoint line itself, the breakpoint word is not
-                ' rewritten; command 4 follows the command word instead.
+                ' When resuming from the breakpoint line itself, the breakpoint word (not yet sent
+                ' if the breakpoint was set while halted) and the command word are followed by
+                ' command 4, which runs on from that line without halting there at once.
                 If bkptx > 0 And bkptx = lastLine Then
                     lastCmd = newval
+                    extd.send(extd.dbptr + 4, bkptx, False)
                     bkptx = 0
                     extd.send(extd.dbptr + 8, newval, True)
                     extd.sendcmd(4, True)

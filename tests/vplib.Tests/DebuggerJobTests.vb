@@ -72,16 +72,17 @@ Public Class DebuggerJobTests
 
     <Fact>
     Public Sub ResumingFromTheBreakpointLineSendsTheContinueCommand()
-        mEditor.mdata.bkpt.Add(3)
         extd.here = 3
         Assert.True(dl.AtBreakpoint(0, New List(Of String), wl))
+        ' The breakpoint is set on the line while halted there (as after a Pause), so not yet sent.
+        mEditor.mdata.bkpt.Add(3)
         ' Polls while it stays halted run up its repeat count.
         For n = 1 To 25
             Assert.False(dl.AtBreakpoint(0, New List(Of String), wl))
         Next
         link.sent.Clear()
         dl.DoRun()
-        Assert.Equal({Tuple.Create(extd.dbptr + 8, 0)}, link.sent)
+        Assert.Equal({Tuple.Create(extd.dbptr + 4, 3), Tuple.Create(extd.dbptr + 8, 0)}, link.sent)
         Assert.Equal({CByte(4)}, link.cmds)
         ' Before the board's next packet, the halt just left is not taken for a new one.
         Assert.False(dl.AtBreakpoint(0, New List(Of String), wl))
