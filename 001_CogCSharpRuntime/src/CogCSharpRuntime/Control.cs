@@ -202,7 +202,12 @@ namespace CogCSharpRuntime
         }
         private Byte[] getArray(ulong timeoutMS) {
             int size = getArraySize(_mobject);
+            var sw = System.Diagnostics.Stopwatch.StartNew();
             while (size <= 1) {
+                if ((ulong)sw.ElapsedMilliseconds >= timeoutMS) {
+                    return new Byte[0];
+                }
+                System.Threading.Thread.Sleep(1);
                 size = getArraySize(_mobject);
             }
             Byte[] bRes = new Byte[size];
