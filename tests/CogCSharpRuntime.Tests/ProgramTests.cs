@@ -102,6 +102,7 @@ namespace CogCSharpRuntime.Tests
                 Assert.Equal("MotorA,MotorB,MotorC,Touch1,Light2,Sonar3,Colour4", config);
 
                 Control colour = bot.Comm.getDeviceByName("Colour4").getControlByName("Colour");
+                Assert.Null(bot.Comm.getDeviceByName("Colour4").getControlByName("Speed"));
                 colour.setValue(0.5f);
                 Colour c;
                 Assert.True(colour.queryValue<Colour>(out c, 500));

@@ -89,7 +89,8 @@ namespace CogCSharpRuntime
         {
             if (name != null && name.Length>0)
             {
-                return _controls[name];
+                Control ctrl;
+                return _controls.TryGetValue(name, out ctrl) ? ctrl : null;
             }
             else
             {
