@@ -169,8 +169,8 @@ namespace CogControlProgramNamespace
 				nxt = _comm.getDeviceByName(_comm.Name);
 			}
 			Control configC = nxt.getControlByName("Config");
- 			configC.queryValue<string>(out sensorinfo, DEFAULT_TIMEOUT);
-			ParseNXTString(sensorinfo);
+			if (configC.queryValue<string>(out sensorinfo, DEFAULT_TIMEOUT))
+				ParseNXTString(sensorinfo);
 		}
 
 		private void ParseNXTString (string info)
