@@ -109,6 +109,7 @@ public class CommunicatorControl : IDisposable
             startInfo.RedirectStandardOutput = true;
             p.StartInfo = startInfo;
             p.Start();
+            p.BeginOutputReadLine();
         }
     }
 
@@ -155,6 +156,10 @@ public class CommunicatorControl : IDisposable
                 if (resp[3] == '1')
                 {
                     _isConnected = true;
+                }
+                else
+                {
+                    _isConnected = false;
                 }
             }
         }
