@@ -74,8 +74,8 @@ namespace GuiBlocks
 		public override bool drawDynamic(Graphics g)
 		{
 
-			stick.X = (int)Math.Round(stickarea.X - stick.Width / 2 + (double)(Math.Max(Math.Min(vx, mx), mn) - mn) / (mx - mn) * stickarea.Width);
-			stick.Y = (int)Math.Round(stickarea.Y - stick.Height / 2 + (double)(Math.Max(Math.Min(vy, mx), mn) - mn) / (mx - mn) * stickarea.Height);
+			stick.X = (int)Math.Round(stickarea.X - stick.Width / 2 + (mx == mn ? 0 : (double)(Math.Max(Math.Min(vx, mx), mn) - mn) / (mx - mn)) * stickarea.Width);
+			stick.Y = (int)Math.Round(stickarea.Y - stick.Height / 2 + (mx == mn ? 0 : (double)(Math.Max(Math.Min(vy, mx), mn) - mn) / (mx - mn)) * stickarea.Height);
 			sprites.fillRectangle(g, 0, rect);
 			sprites.fillRectangle(g, 1, stick);
 			return false;

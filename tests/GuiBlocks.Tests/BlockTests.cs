@@ -49,6 +49,8 @@ namespace GuiBlocks.Tests
             m.values["var"] = -5;
             m.updateDynamic();
             Assert.Equal(Color.Red.ToArgb(), draw(m).GetPixel(5, 98).ToArgb());
+            var unset = place(new meterGUI(), "0,0", "10,100", "0,0,1,1", "Black,Lime,Red");    // min = max = 0
+            Assert.Equal(Color.Red.ToArgb(), draw(unset).GetPixel(5, 50).ToArgb());
         }
 
         [Fact]
@@ -82,6 +84,10 @@ namespace GuiBlocks.Tests
             j.onDrag(new Point(50, 50), new Point(300, -40));
             Assert.Equal(10, set["varx"]);
             Assert.Equal(-10, set["vary"]);
+            var unset = place(new joystickGUI(), "0,0", "100,100", "0,0,1,1,.1,.1", "Gray,Blue");    // min = max = 0
+            var b = draw(unset);      // the stick centred on the area's corner
+            Assert.Equal(Color.Blue.ToArgb(), b.GetPixel(2, 2).ToArgb());
+            Assert.Equal(Color.Gray.ToArgb(), b.GetPixel(7, 7).ToArgb());
         }
 
         [Fact]
