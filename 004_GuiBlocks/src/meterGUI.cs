@@ -66,8 +66,8 @@ namespace GuiBlocks
 
 		public override bool drawDynamic(Graphics g)
 		{
-			int vy = mx == mn ? 0 : (int)Math.Round((Math.Min(Math.Max((int)v, mn), mx) - mn) / (double)(mx - mn) * meterh);
-			sprites.fillRectangle(g, 1, new Rectangle(meterx, metery + meterh - vy, meterw, (int)vy));
+			int vy = mx == mn ? 0 : (int)Math.Round((Math.Min(Math.Max(v, mn), mx) - mn) / (double)(mx - mn) * meterh);
+			sprites.fillRectangle(g, 1, new Rectangle(meterx, metery + meterh - vy, meterw, vy));
 			sprites.fillRectangle(g, 2, new Rectangle(meterx, metery, meterw, meterh - vy));
 			return false;
 		}
