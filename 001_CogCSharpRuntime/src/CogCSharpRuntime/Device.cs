@@ -17,7 +17,7 @@ namespace CogCSharpRuntime
 
         // private native func used to get name
         [DllImport("CogRuntime", EntryPoint = "getDeviceName")]
-        private static extern void getDeviceName(IntPtr comm, [MarshalAs(UnmanagedType.LPStr)] StringBuilder name);
+        private static extern void getDeviceName(IntPtr dev, [MarshalAs(UnmanagedType.LPStr)] StringBuilder name);
 
         // private native call to get native objects for my controls
         [DllImport("CogRuntime", EntryPoint = "getControls")]
