@@ -98,23 +98,23 @@ namespace CogCSharpRuntime.Tests
             {
                 bot.Setup();
                 string config;
-                Assert.True(bot.Comm.getDeviceByName(bot.Comm.Name).getControlByName("Config").queryValue<string>(out config, 500));
+                Assert.True(bot.Comm.getDeviceByName(bot.Comm.Name).getControlByName("Config").queryValue<string>(out config, NXTControlProgram.DEFAULT_TIMEOUT));
                 Assert.Equal("MotorA,MotorB,MotorC,Touch1,Light2,Sonar3,Colour4", config);
 
                 Control colour = bot.Comm.getDeviceByName("Colour4").getControlByName("Colour");
                 Assert.Null(bot.Comm.getDeviceByName("Colour4").getControlByName("Speed"));
                 colour.setValue(0.5f);
                 Colour c;
-                Assert.True(colour.queryValue<Colour>(out c, 500));
+                Assert.True(colour.queryValue<Colour>(out c, NXTControlProgram.DEFAULT_TIMEOUT));
                 Assert.Equal(new[] { 0.5f, 0.5f, 0.5f, 1f }, new[] { c.R, c.G, c.B, c.A });
                 float[] floats;
-                Assert.True(colour.queryValue<float[]>(out floats, 500));
+                Assert.True(colour.queryValue<float[]>(out floats, NXTControlProgram.DEFAULT_TIMEOUT));
                 Assert.Equal(new[] { 0.5f, 0.5f, 0.5f, 1f }, floats);
 
                 // a negative float reads as a failed query
                 bot.OnRev(NXTControlProgram.OUT_A, 50);
                 float speed;
-                Assert.False(bot.Motor(0).queryValue<float>(out speed, 500));
+                Assert.False(bot.Motor(0).queryValue<float>(out speed, NXTControlProgram.DEFAULT_TIMEOUT));
             }
         }
     }
