@@ -60,8 +60,7 @@ namespace GuiBlocks
 
 		public override bool updateDynamic()
 		{
-			bool k = Operators.ConditionalCompareObjectNotEqual(values["varx"], vx, false) || Operators.ConditionalCompareObjectNotEqual(values["vary"], vy, false);
-			if (k)
+			if (Operators.ConditionalCompareObjectNotEqual(values["varx"], vx, false) || Operators.ConditionalCompareObjectNotEqual(values["vary"], vy, false))
 			{
 				vx = Conversions.ToInteger(values["varx"]);
 				vy = Conversions.ToInteger(values["vary"]);
