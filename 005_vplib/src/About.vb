@@ -36,7 +36,17 @@ Public NotInheritable Class About
         TextBoxDescription.Text = My.Application.Info.Description
 
         ' Insert program logo into picturebox
-        LogoPictureBox.Image = Image.FromFile(Globals.pcmb(extd.visdir, "Logo4.jpg"))
+        Using img As Image = Image.FromFile(Globals.pcmb(extd.visdir, "Logo4.jpg"))
+            _image = New Bitmap(img)
+        End Using
+        LogoPictureBox.Image = _image
+    End Sub
+
+    Private Sub About_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If _image IsNot Nothing Then
+            _image.Dispose()
+            _image = Nothing
+        End If
     End Sub
 
     ''' <summary>
