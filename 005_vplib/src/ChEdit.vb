@@ -218,7 +218,7 @@ Partial Public Class ChEdit
                         groupNames.Add(GroupName)
                         groupSep.Add(allbitmap.Count)
                     Else
-                        For Each m2 As String In split(ctrlstr, "ch")
+                        For Each m2 As String In split(ctrlstr, "ch").Skip(If(ctrlstr.TrimStart.StartsWith("ch"), 1, 0))
                             bitv = vali(m2)
                             allbitmap.Add(bitv)
                             allnames.Add(String.Empty)
