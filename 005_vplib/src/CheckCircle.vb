@@ -37,11 +37,12 @@ Public Class CheckCircle
 
         drawOutline(gfx, x, y, w)
 
-        Dim sf As New StringFormat
-        sf.Alignment = StringAlignment.Center
+        Using sf As New StringFormat
+            sf.Alignment = StringAlignment.Center
 
-        ' Integer division centres the caption under the box: x=10, w=15 gives 17.
-        gfx.DrawString(t, f, Brushes.Black, x + w \ 2, y + w, sf)
+            ' Integer division centres the caption under the box: x=10, w=15 gives 17.
+            gfx.DrawString(t, f, Brushes.Black, x + w \ 2, y + w, sf)
+        End Using
 
     End Sub
 
