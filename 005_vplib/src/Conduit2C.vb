@@ -144,7 +144,7 @@ Partial Public Class Conduit2C
                 i = phex.ToString
                 If Not printp Then
                     'no packet start on this 
-                    b(0) = b(k) : pk = k + 1
+                    b(0) = b(k) : pk = 1
                     Exit Sub
                 End If
                 startCount += 1
@@ -252,11 +252,12 @@ Partial Public Class Conduit2C
         Dim newretry As Integer = 0
         Dim i As Integer
         Dim pfirst As Integer
+        Dim pdone As Integer = pstart
         Try
 
 ' A True return passes back the first byte not consumed, and readstream keeps the data from there
 ' on.
-BeginDo:    If findstart(pstart, pend, newretry) Then Return pstart
+BeginDo:    pdone = pstart : If findstart(pstart, pend, newretry) Then Return pstart
             ' This skips the 0x1A of the start marker.
             pfirst = pstart : pstart += 1
             updateidx()
@@ -308,8 +309,9 @@ BeginDo:    If findstart(pstart, pend, newretry) Then Return pstart
             GoTo BeginDo 'and start again
         Catch ex As Exception
         End Try
-        ' After an exception, 0 is returned, so the caller treats nothing as consumed.
-        Return 0
+        ' After an exception, the end of the last whole packet is returned, so only finished
+        ' packets count as consumed.
+        Return pdone
     End Function
     Private Sub readtofile(ByRef pstart As Integer)
         Try
@@ -490,6 +492,7 @@ BeginDo:    If findstart(pstart, pend, newretry) Then Return pstart
         tick = 50 : j = 200
         'get current pointer
         Tracer("getlen", 0)
+        replyCode = 0
         Sendcmd(1, True)
         cnt = 0
         Do
