@@ -72,7 +72,11 @@ Public Class Form1
         ' Set da before starting the thread, which reads it.
         da = s
         thr = New System.Threading.Thread(AddressOf add)
+        thr.IsBackground = True
         thr.Start()
+    End Sub
+    Private Sub addc(ByVal dat As Byte)
+        t.add(vpwidget.globals.chr(dat))
     End Sub
     Private Sub add()
         For Each dat As Byte In da
@@ -80,7 +84,7 @@ Public Class Form1
             While Me.CheckBox1.Checked = False
                 Threading.Thread.Sleep(50)
             End While
-            t.add(vpwidget.globals.chr(dat))
+            Me.Invoke(New Action(Of Byte)(AddressOf addc), dat)
             ' r() is queued onto the UI thread; BeginInvoke does not wait for it.
             Me.BeginInvoke(New MethodInvoker(AddressOf addr))
             Threading.Thread.Sleep(200)
