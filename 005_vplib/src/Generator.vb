@@ -51,7 +51,7 @@ Public Class generator
                 Return
             End If
             min = lx(0)
-            max = v
+            max = lx(0)
             For i = 0 To count
                 v = lx(i)
                 If (v < min) Then min = v
