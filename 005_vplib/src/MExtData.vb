@@ -155,10 +155,10 @@ Public Class MExtData
             Dim ch As extch = ch1
             Select Case ch.setVal
                 Case 1
-                    ch.editValue = ch.div(send(ch1.addr, ch.mul(ch.defaultValue)))
+                    ch.editValue = ch.div(BitConverter.ToInt32(BitConverter.GetBytes(send(ch1.addr, ch.mul(ch.defaultValue))), 0))
                     ch.setVal = 0
                 Case 2
-                    ch.editValue = ch.div(send(ch1.addr, ch.mul(ch.editValue)))
+                    ch.editValue = ch.div(BitConverter.ToInt32(BitConverter.GetBytes(send(ch1.addr, ch.mul(ch.editValue))), 0))
                 Case 0
                     ch.editValue = ch.div(ch1.getdbl)
             End Select
@@ -217,7 +217,7 @@ Public Class MExtData
     Public Overrides Function send(ByVal cfg As Integer, ByVal val As Double, Optional ByVal flush As Boolean = True) As UInteger
         Try
             d.com.Send(cfg, CInt(val), flush)
-            Return CUInt(val)
+            Return CUInt(CInt(val) And &HFFFFFFFFL)
         Catch ex As Exception
             Return 0
         End Try
@@ -234,7 +234,7 @@ Public Class MExtData
     Public Overrides Function send(ByVal cfg As Integer, ByVal val As Integer, Optional ByVal flush As Boolean = True) As UInteger
         Try
             d.com.Send(cfg, val, flush)
-            Return CUInt(val)
+            Return CUInt(val And &HFFFFFFFFL)
         Catch ex As Exception
             Return 0
         End Try
@@ -684,6 +684,7 @@ Public Class MExtData
         d.how = compilerC.doS.connectlv
         vpwidget.ProgressD.run(md, "Linking ...", 5000,
             AddressOf domatch, "", AddressOf postBget)
+        Return d.connected
     End Function
 
     Private Function domatch() As Boolean
@@ -949,7 +950,7 @@ skipcopy:
         pw = Math.Pow(10, Math.Floor(log))
         If r > 5 * pw Then
             r = 10 * pw : off = 0
-        ElseIf r > 3 * pw Then
+        ElseIf r > 2 * pw Then
             r = 5 * pw : off = 2
         ElseIf r > pw Then
             r = 2 * pw : off = 1
