@@ -66,11 +66,14 @@ Public Class MemP
             Dim chrlft As Integer = 240
             Dim j1 As Integer = 0
             If scendadr > 0 Then
-                Dim ammm As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+                Dim bm As New Bitmap(1, 1)
+                Dim ammm As Graphics = Graphics.FromImage(bm)
                 Dim r1 As SizeF = ammm.MeasureString("00", Font)
                 ' MeasureString pads its result, so "00" minus "1" leaves about one character
                 ' width. Three of those span one "xx " hex cell.
                 Dim r0 As SizeF = ammm.MeasureString("1", Font)
+                ammm.Dispose()
+                bm.Dispose()
                 r1.Width -= r0.Width
                 r1.Width *= 3
                 ' Shading starts at scoffset's column within its row, so offset 3 starts at the
@@ -80,7 +83,7 @@ Public Class MemP
                 For i = 0 To scendadr - 1
                     g.FillRectangle(Brushes.LightBlue, jcl, j1, r1.Width, r1.Height)
                     jcl += r1.Width
-                    If jcl > cl + 8 * r1.Width Then
+                    If (scoffset + i + 1) Mod 8 = 0 Then
                         j1 += CInt(r1.Height)
                         jcl = cl
                     End If
@@ -88,7 +91,7 @@ Public Class MemP
                 Next
                 j1 = 0
             End If
-            For i = 0 To Height \ Font.Height
+            For i = 0 To (Height \ Font.Height) - 1
                 Dim st As String = String.Format("{0:x4} ", sc)
                 g.DrawString(st, Font, Brushes.Blue, 0, j1)
                 sb.Length = 0
@@ -115,6 +118,8 @@ Public Class MemP
             e.Graphics.DrawImage(graph, 0, 0)
         Catch ex As Exception
             Tracer("in doit " & ex.Message, 0)
+        Finally
+            If g IsNot Nothing Then g.Dispose()
         End Try
     End Sub
 
