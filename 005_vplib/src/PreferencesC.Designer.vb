@@ -133,7 +133,7 @@ Partial Class PreferencesC
         'Button1
         '
         Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.None
         Me.Button1.Location = New System.Drawing.Point(224, 39)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(199, 21)
