@@ -41,9 +41,9 @@ Public Class PreferencesC
 
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OK_Button.Click
         Try
-            Me.DialogResult = System.Windows.Forms.DialogResult.OK
-            close()
-            cb.autoL = CStr(AutoL.Items(AutoL.SelectedIndex))
+            If AutoL.SelectedIndex > -1 Then
+                cb.autoL = CStr(AutoL.Items(AutoL.SelectedIndex))
+            End If
             cb.showHints = showHintsC.Checked
             ' Always stored as 20; no control on this form sets it.
             cb.redrawIdle = 20
@@ -75,6 +75,8 @@ Public Class PreferencesC
             cb.otherfirmware = String.Join(";", ol.ToArray)
             cb.Save()
             mfiles.upd()
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            close()
         Catch ex As Exception
             extd.errTrace(ex)
         End Try
