@@ -32,7 +32,7 @@ Public Class profilerp
             g.Clear(Color.White)
             If TypeOf a.adb Is debuglogic Then
                 Dim p As debuglogic = CType(a.adb, debuglogic)
-                System.Array.Copy(d.cfg.functprofile, vals, 255)
+                System.Array.Copy(d.cfg.functprofile, vals, 256)
                 ' The sort is ascending, so walking down from index 255 lists the largest counts
                 ' first.
                 Array.Sort(Of Long)(vals)
@@ -83,6 +83,7 @@ Public Class profilerp
                 End If
                 p = Nothing
             End If
+            g.Dispose()
             c.Graphics.DrawImage(canvas, 0, 0)
         Catch ex As Exception
             Tracer(ag.co(1280462029) & ex.Message, 0)
@@ -175,62 +176,63 @@ Public Class propBasic
                 d.lresult.Compile.Error = String.Format(ag.co(1280447855), exn, vbCrLf)
                 Return False
             End If
-            Dim p As New System.Diagnostics.Process
-            With p.StartInfo
-                .FileName = exn
-                .UseShellExecute = False
-                .CreateNoWindow = True
-                .RedirectStandardOutput = True
-                .WorkingDirectory = IO.Path.GetDirectoryName(fn)
-                .Arguments = cmdn
-                If IO.File.Exists(spinfile2) Then
-                    IO.File.Delete(spinfile2)
-                End If
-                p.Start()
-                ' Waits at most 10 seconds for the translator before reading its output.
-                p.WaitForExit(10000)
-                outtext += vbCrLf & p.StandardOutput.ReadToEnd
-                Dim ob1() As String = Nothing
-                If IO.File.Exists(pasmcom) Then
-                    Try
-                        ob1 = IO.File.ReadAllLines(pasmcom)
-                        IO.File.Delete(pasmcom)
-                        For Each ob As String In ob1
-                            r = System.Text.RegularExpressions.Regex.Match(ob, ag.co(1280447991))
-                            If r.Success Then
-                                With d.lresult
-                                    .Compile.Filename = r.Groups(1).Value
-                                    .Compile.line = vali(r.Groups(2).Value)
-                                    .Compile.Error = r.Groups(4).Value
-                                    ob1 = IO.File.ReadAllLines(fn)
-                                    Dim cumloc As Integer = If(.Compile.line = 1, 1, 1)
-                                    Dim q2 As Integer
-                                    For q2 = 0 To .Compile.line - 2
-                                        cumloc += ob1(q2).Length + 2
-                                    Next
-                                    r = System.Text.RegularExpressions.Regex.Match(.Compile.Error, ag.co(1280447956))
-                                    If r.Success Then
-                                        issu = ob1(.Compile.line - 1).IndexOf(r.Groups(1).Value)
-                                        If issu > -1 Then
-                                            .Compile.ByteStart = cumloc + issu
-                                            .Compile.ByteLength = r.Groups(1).Value.Length
-                                            If .Compile.ByteStart > 0 Then Return False
+            Using p As New System.Diagnostics.Process
+                With p.StartInfo
+                    .FileName = exn
+                    .UseShellExecute = False
+                    .CreateNoWindow = True
+                    .RedirectStandardOutput = True
+                    .WorkingDirectory = IO.Path.GetDirectoryName(fn)
+                    .Arguments = cmdn
+                    If IO.File.Exists(spinfile2) Then
+                        IO.File.Delete(spinfile2)
+                    End If
+                    p.Start()
+                    ' Waits at most 10 seconds for the translator before reading its output.
+                    p.WaitForExit(10000)
+                    outtext += vbCrLf & p.StandardOutput.ReadToEnd
+                    Dim ob1() As String = Nothing
+                    If IO.File.Exists(pasmcom) Then
+                        Try
+                            ob1 = IO.File.ReadAllLines(pasmcom)
+                            IO.File.Delete(pasmcom)
+                            For Each ob As String In ob1
+                                r = System.Text.RegularExpressions.Regex.Match(ob, ag.co(1280447991))
+                                If r.Success Then
+                                    With d.lresult
+                                        .Compile.Filename = r.Groups(1).Value
+                                        .Compile.line = vali(r.Groups(2).Value)
+                                        .Compile.Error = r.Groups(4).Value
+                                        ob1 = IO.File.ReadAllLines(fn)
+                                        Dim cumloc As Integer = If(.Compile.line = 1, 1, 1)
+                                        Dim q2 As Integer
+                                        For q2 = 0 To .Compile.line - 2
+                                            cumloc += ob1(q2).Length + 2
+                                        Next
+                                        r = System.Text.RegularExpressions.Regex.Match(.Compile.Error, ag.co(1280447956))
+                                        If r.Success Then
+                                            issu = ob1(.Compile.line - 1).IndexOf(r.Groups(1).Value)
+                                            If issu > -1 Then
+                                                .Compile.ByteStart = cumloc + issu
+                                                .Compile.ByteLength = r.Groups(1).Value.Length
+                                                If .Compile.ByteStart > 0 Then Return False
+                                            End If
                                         End If
-                                    End If
-                                    .Compile.ByteStart = cumloc
-                                    ' After the loop, q2 equals line - 1, so the whole error line
-                                    ' is highlighted.
-                                    .Compile.ByteLength = ob1(q2).Length
-                                    Return False
-                                End With
-                            End If
-                        Next
-                    Catch ex As Exception
-                        d.lresult.Compile.Error = ag.co(1280447943) & If(ob1 Is Nothing, ag.co(1280447504), String.Join(ag.co(1280468884), ob1))
-                        Return False
-                    End Try
-                End If
-            End With
+                                        .Compile.ByteStart = cumloc
+                                        ' After the loop, q2 equals line - 1, so the whole error line
+                                        ' is highlighted.
+                                        .Compile.ByteLength = ob1(q2).Length
+                                        Return False
+                                    End With
+                                End If
+                            Next
+                        Catch ex As Exception
+                            d.lresult.Compile.Error = ag.co(1280447943) & If(ob1 Is Nothing, ag.co(1280447504), String.Join(ag.co(1280468884), ob1))
+                            Return False
+                        End Try
+                    End If
+                End With
+            End Using
         Catch ex As Exception
             d.lresult.Compile.Error = ag.co(1280447512) & bbs
             Return False
