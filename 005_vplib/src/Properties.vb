@@ -80,7 +80,7 @@ Partial Public Class Properties
         Try
             Dim v As String
             Dim y As Integer = dg.CurrentCell.RowIndex
-            With l.Rows(y)
+            With DirectCast(dg.Rows(y).DataBoundItem, DataRowView).Row
                 v = .Item(1).ToString()
                 Select Case .Item(2).ToString()
                     Case ag.co(1280498643)
@@ -102,6 +102,8 @@ Partial Public Class Properties
                     Case Else
                         Return
                 End Select
+                ' A typed row took its value from its toggle or picker: no text editor opens.
+                If .Item(2).ToString() > String.Empty Then e.Cancel = True
                 ' Writing the table cell also raises CellValueChanged, so save can fire more than
                 ' once per edit.
                 .Item(1) = v
