@@ -65,6 +65,7 @@ Partial Class WidgetDialog
         'lv
         '
         Me.lv.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1})
+        Me.lv.HideSelection = False
         Me.lv.Location = New System.Drawing.Point(12, 12)
         Me.lv.MultiSelect = False
         Me.lv.Name = "lv"

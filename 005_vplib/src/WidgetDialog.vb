@@ -35,7 +35,11 @@ Public Class WidgetDialog
         For Each w As vpwidget.wc In wl
             Dim li As New ListViewItem(w.type, lvgrp(w.group))
             lv.Items.Add(li)
-            If w.type = type Then li.Checked = True 'don't know how to default choose on list
+            If w.type = type Then 'preselect the caller's type as the default choice
+                li.Selected = True
+                li.Focused = True
+                li.EnsureVisible()
+            End If
         Next
     End Sub
 End Class
