@@ -32,8 +32,12 @@ Public Module a
                 Else
                     myreader = New IO.StreamReader(IO.File.Open(fn, FileMode.Open, FileAccess.Read, FileShare.ReadWrite), Text.Encoding.GetEncoding(1252))
                 End If
-                Dim t As String = myreader.ReadToEnd
-                myreader.Close()
+                Dim t As String = String.Empty
+                Try
+                    t = myreader.ReadToEnd
+                Finally
+                    myreader.Close()
+                End Try
                 gettext = t
                 Exit Function
             End If
