@@ -524,7 +524,7 @@ Partial Public Class allW
                 bb = MessageBox.Show(Me, String.Format("Save changes in {0} ?", lp.nick), "Close", MessageBoxButtons.YesNoCancel)
                 Select Case bb
                     Case Windows.Forms.DialogResult.Yes
-                        doMenu(req._filesave)
+                        If saveifnec() = 0 Then Return False
                     Case Windows.Forms.DialogResult.No
                     Case Windows.Forms.DialogResult.Cancel
                         Return False
@@ -563,7 +563,7 @@ Partial Public Class allW
             bb = tp.Tag
             Dim s As String = bb.fn
             If s = n Then
-                tp.Select()
+                editTabs.SelectedTab = tp
                 Return True
             End If
         Next
@@ -758,7 +758,10 @@ Partial Public Class allW
             If MessageBox.Show(Me, "The file has been changed outside the editor. Reload it?", "File changed " & tp.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 With mEditor
                     ' A reload replaces tabs with four spaces and discards unsaved edits.
-                    .np.Text = gettext(fn).Replace(vpwidget.globals.vbtab, "    ")
+                    Dim t As String = gettext(fn)
+                    ' gettext gives "" when it can't read the file: the editor then keeps its text.
+                    If t = String.Empty AndAlso fi.Length > 0 Then Return
+                    .np.Text = t.Replace(vpwidget.globals.vbtab, "    ")
                     .mdata.unchanged = True
                     .Refresh()
                 End With
