@@ -285,7 +285,7 @@ Public Class ardC
         ab(1) = CByte(a \ 256)
         ab(2) = CByte(a Mod 256)
         ' Only the low byte of i is sent.
-        ab(3) = CByte(i Mod 256)
+        ab(3) = CByte(i And 255)
         Me._port.write(ab, 0, 4)
     End Sub
 
