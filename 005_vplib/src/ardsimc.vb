@@ -25,6 +25,7 @@ Public Class ardsimc
         mode = inrange((100 - v) * 255 \ 100, 0, 255)
         Dim sb As New SolidBrush(Color.FromArgb(255, mode, mode, mode))
         b.FillRectangle(sb, xl, y, sp, ht)
+        sb.Dispose()
         b.DrawRectangle(Pens.Blue, xl, y, sp, ht + 12)
         b.DrawString(v.ToString, f, Brushes.Blue, xl + 5, y + 10)
     End Sub
@@ -46,6 +47,7 @@ Public Class ardsimc
         Dim v As Integer = Math.Abs(sim.dat.ch(n).getint)
         ' Bar width is half the magnitude, capped at 200 px, so 500 gives 200.
         g.FillRectangle(b, x + 20, y, Math.Min(200, v \ 2), 20)
+        b.Dispose()
         g.DrawString(v.ToString, f, Brushes.Blue, x, y)
     End Sub
 
@@ -264,6 +266,7 @@ Public Class ardsimc
                                 Exit Sub
                             Else
                                 extd.msg("Can't open com port to download", "Download")
+                                .com.close()
                             End If
                         Else
                             Throw New pexception("CompileError:" & .lresult.Compile.msg)
