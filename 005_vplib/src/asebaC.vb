@@ -59,8 +59,8 @@ Public Class asebaC : Inherits vpwidget.compilerC
         th.IsBackground = True
 
         run = True
-        th.Start()
         load_returncode = 0
+        th.Start()
         ' 101 passes of 10 ms, so this waits about 1 s for the worker to post a nonzero code.
         For i As Integer = 0 To 100
             System.Threading.Thread.Sleep(10)
@@ -86,12 +86,12 @@ Public Class asebaC : Inherits vpwidget.compilerC
                 Dim mat As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(load_str, "line ([0-9]*), column [0-9]* : (.*)")
                 If mat.Success And System.IO.File.Exists(fn) Then
                     Dim linenumber As Integer = vali(mat.Groups(1).Value) + 14
-                    d.lresult.Compile.Error = mat.Groups(3).Value
+                    d.lresult.Compile.Error = mat.Groups(2).Value
                     Dim lines As String() = System.IO.File.ReadAllLines(d.fn)
 
                     d.lresult.Compile.l1 = lines(linenumber - 1)
                     d.lresult.Compile.l2 = lines(linenumber)
-                    d.lresult.Compile.l3 = lines(linenumber + 1)
+                    If linenumber + 1 < lines.Length Then d.lresult.Compile.l3 = lines(linenumber + 1)
                     d.lresult.Compile.line = 12
                 End If
             Case 3
@@ -155,7 +155,7 @@ Public Class asebaC : Inherits vpwidget.compilerC
                                 str = chr(2) & chr(vals(1) \ 256) & chr(vals(1) Mod 256)
                             Case 6
                                 str = chr(17) & chr(vals(1))
-                            Case Is < 2000
+                            Case 1000 To 1999
                                 n -= 1000
                                 ' Codes 1000 to 1999 select strs(n - 1000). An index past the list
                                 ' gives an empty string.
@@ -163,7 +163,7 @@ Public Class asebaC : Inherits vpwidget.compilerC
                                 str = chr(11) & str & chr(17) & chr(2) & vals(1).ToString & chr(17) & chr(1)
                             Case Else
                                 n -= 2000
-                                str = If(n < strs.Count, strs(n), String.Empty)
+                                str = If(n >= 0 AndAlso n < strs.Count, strs(n), String.Empty)
                         End Select
 
                         ' terminalIn is a 5000-entry ring; termIdx wraps to 0.
