@@ -67,8 +67,16 @@ Public Class aviseC
             For i As Integer = io To lstr.Split("_"c).Length - 1
                 Dim ilx As Integer = -1
                 Dim idx As Integer = -1
-                If lstr.Split("_"c)(i).StartsWith("av_r_") Then
-                    ilx = -10 - aviseTables.navereq.IndexOf(lstr.Split("_"c)(i))
+                If lstr.Split("_"c)(i) = "av" AndAlso i + 2 < lstr.Split("_"c).Length AndAlso lstr.Split("_"c)(i + 1) = "r" Then
+                    ' A table request spans several tokens, e.g. "av", "r", "x" form "av_r_x".
+                    Dim nm As String = "av_r"
+                    Dim j As Integer = i + 1
+                    Do
+                        j += 1
+                        nm &= "_" & lstr.Split("_"c)(j)
+                    Loop Until aviseTables.navereq.IndexOf(nm) > -1 OrElse j = lstr.Split("_"c).Length - 1
+                    ilx = -10 - aviseTables.navereq.IndexOf(nm)
+                    i = j
                 Else
                     ' "name[n]" selects one array element, e.g. "ch[3]" gives idx 3.
                     Dim stri As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(lstr.Split("_"c)(i), "([a-zA-Z0-9]*)\[([0-9]*)\]")
@@ -283,6 +291,6 @@ Public Class aviseC
 
         aa(24000) = 0
 
-        Return aa.ToString
+        Return System.Text.Encoding.GetEncoding("iso-8859-1").GetString(aa)
     End Function
 End Class
