@@ -283,6 +283,7 @@ Public Class propsimc
     Dim cval As Integer = inrange(If(rev = True, (100 - val) * 255 \ 100, val), 0, 255)
     Dim bc As SolidBrush = New SolidBrush(Color.FromArgb(&HFF, cval, cval, cval))
     g.FillRectangle(bc, xbase, ybase, width, height)
+    bc.Dispose()
     g.DrawRectangle(Pens.Blue, xbase, ybase, width, height + 12)
     g.DrawString(val.ToString, font, Brushes.Blue, xbase + 5, ybase + 10)
 
@@ -306,6 +307,7 @@ Public Class propsimc
     Dim val As Integer = Math.Abs(cp.dat.ch(n).getint)
     ' The bar width is half the value, capped at 200 pixels.
     g.FillRectangle(b, x + 20, y, Math.Min(200, val \ 2), 20)
+    b.Dispose()
     g.DrawString(val.ToString, f, Brushes.Blue, x, y)
   End Sub
 
@@ -549,6 +551,7 @@ Public Class propsimc
                 Return
               Else
                 extd.msg("Connection failed", "connection")
+                .com.Close()
               End If
 
             Else
