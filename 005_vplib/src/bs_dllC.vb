@@ -122,7 +122,7 @@ Public Class bs_dllC
                 ' sent below.
                 .com._port.discardinbuffer()
 
-                For n = 0 To rec.PacketCount
+                For n = 0 To rec.PacketCount - 1
                     ' A stop request is checked before each packet, so it takes effect on a packet
                     ' boundary and the download reports which line it stopped at.
                     If extd.stresult > 0 Then
@@ -152,7 +152,7 @@ Public Class bs_dllC
                 If n = 0 Then
                     t1 = "Hit error while waiting for initial response from BS2 (check that you have the serial cable connected)"
                 Else
-                    t1 = String.Format("Hit error after successfully loading {0} of {1} lines (check your power supply)", n + 1, rec.PacketCount)
+                    t1 = String.Format("Hit error after successfully loading {0} of {1} lines (check your power supply)", n, rec.PacketCount)
                 End If
                 d.lresult.logm(t1)
                 d.lresult.load = t1 & " " & .com._port.portname
@@ -288,6 +288,7 @@ Public Class bs_dllC
                     rec.Succeeded = 0
                     d.lresult.Compile.Error = "Unable to read tokenizer.dll this could be due to hard drive corruption or missing directives: you can email support@vendor.example for help.  " & ControlChars.CrLf & ControlChars.CrLf
 
+                    Marshal.FreeHGlobal(start)
                     Return False
                 End Try
             End Try
@@ -326,13 +327,13 @@ Public Class bs_dllC
                 errorcode = String.Empty
                 errorrow = 0
                 errorcol = 0
-                ' Every byte below 20 up to ErrorStart counts as a line break and resets the
+                ' Every CR or LF byte up to ErrorStart counts as a line break and resets the
                 ' column. CR and LF are both counted, so each CRLF adds 2.
                 For i = 0 To rec.ErrorStart
                     sd = Marshal.ReadByte(start, i)
                     Select Case sd
 
-                        Case Is < 20
+                        Case nl, nl2
                             errorcol = 0
                             errorrow += 1
                         Case Else
@@ -363,7 +364,9 @@ Public Class bs_dllC
                     Dim x() As String = split(code, vbCrLf)
                     .Compile.l1 = x(.Compile.line - 1)
                     .Compile.l2 = x(.Compile.line)
-                    .Compile.l3 = x(.Compile.line + 1)
+                    If .Compile.line + 1 < x.Length Then
+                        .Compile.l3 = x(.Compile.line + 1)
+                    End If
                 End If
             End With
             Marshal.FreeHGlobal(start)
@@ -371,6 +374,7 @@ Public Class bs_dllC
 
         Catch ex As Exception
             rec.Succeeded = 0
+            Marshal.FreeHGlobal(start)
             d.lresult.Compile.Error = "Unable to run tokenizer directive (tokenizer.dll), critical error you can email support@vendor.example for help.  " & ControlChars.CrLf & ControlChars.CrLf & ex.Message
         End Try
         Return False
@@ -392,26 +396,29 @@ Public Class bs_dllC
                 rec.LanguageVersion = 250
                 Dim wordx = ("CogSpin,SpinCog,SetDirB,Start,Init,Stop,InitCount,GetCount,GetState,SetLines,GetDelta,SetTimer,GetTimer,InitMem,GetMem,SetMem,SetState,Sleep,PropNew,PropSend,PropGet,PropCheck,PropPoll,WaitFor,Busy,NewTask,EndTask,Move,Fill,Compare,Search,SetAdd,SetBit,SetDat,SetDirs,SetInv,SetOutA,SetOutB,Input,Output,Low,High,ToggleA,ToggleB,WaitLo,WaitHi,WaitChange,PulseOut,CTRA,CTRB,FRQA,FRQB,PHSA,PHSB,VCOGap,VCODegrees,SetBaud,Open,OpenRead,Close,CloseAll,Play,Record,SetWave,Power,GetRate,GetStatus,FlashNew,Cid_In,CidInN,Cog1_Start,Cid_Out0,Cid_Out,ListenFor,Track,GetPos,GetDur,GetLen,Seek,Channels,Stereo,Loops,SetBass,SetTreble,GetTempo,SetTempo,Title,Album,Artist,Genre,Year,Adsr,SineTable,RNG,NCO ,Lfsr,ShiftValue,ShiftBits,Hub,Shdw").Split(","c)
 
-                ' The unmanaged buffer is freed only after the read loop, and not when an
+                ' The unmanaged buffer is freed after the read loop, also when an
                 ' exception leaves through the Catch.
                 Dim t As IntPtr = Marshal.AllocHGlobal(5000)
-                GetReservedWords(rec, t)
+                Try
+                    GetReservedWords(rec, t)
 
-                Dim pc As Integer
-                For i As Integer = 0 To rec.SourceSize
-                    s = Marshal.ReadByte(t, i)
+                    Dim pc As Integer
+                    For i As Integer = 0 To rec.SourceSize
+                        s = Marshal.ReadByte(t, i)
 
-                    If pc = 0 AndAlso s > 0 Then
-                        .Append(chr(s))
-                    ElseIf pc = 0 Then
-                        pc = 1
+                        If pc = 0 AndAlso s > 0 Then
+                            .Append(chr(s))
+                        ElseIf pc = 0 Then
+                            pc = 1
 
-                    ElseIf pc = 1 Then 'a word is being collected.....'
-                        .Append("WordIndex=" & wordx(s) & vbCrLf)
-                        pc = 0
-                    End If
-                Next
-                Marshal.FreeHGlobal(t)
+                        ElseIf pc = 1 Then 'a word is being collected.....'
+                            .Append("WordIndex=" & wordx(s) & vbCrLf)
+                            pc = 0
+                        End If
+                    Next
+                Finally
+                    Marshal.FreeHGlobal(t)
+                End Try
                 Dim str As String = .ToString()
                 Return str
             End With
