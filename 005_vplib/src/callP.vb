@@ -24,20 +24,22 @@ Public Class callP
 
     Private Sub paindd(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Try
-            With Graphics.FromImage(img)
-                .Clear(Color.White)
+            Using g As Graphics = Graphics.FromImage(img)
+                With g
+                    .Clear(Color.White)
 
-                Dim y As Integer
-                'draw the vars....''
-                If stackt.Count > 0 Then
-                    For Each stxt As String In stackt
-                        .DrawString(stxt, Me.Font, Brushes.Black, 0, y)
-                        y += Me.Font.Height
-                    Next
+                    Dim y As Integer
+                    'draw the vars....''
+                    If stackt.Count > 0 Then
+                        For Each stxt As String In stackt
+                            .DrawString(stxt, Me.Font, Brushes.Black, 0, y)
+                            y += Me.Font.Height
+                        Next
 
-                End If
+                    End If
 
-            End With
+                End With
+            End Using
 
             e.Graphics.DrawImage(img, 0, 0)
 
