@@ -84,16 +84,18 @@ Public Class commentD
     Private Function parsenote21(g As Graphics) As Integer
         Dim ctot As String = String.Empty
         Dim sits As String()
+        Dim n As Integer = 0
         cx = 0
         height = 0
         sits = mys.Split("."c)
         dumplink(g, ag.co(1280448803), String.Empty, mys = String.Empty)
         For Each s In sits
+            n += 1
             If s <> "" Then
                 ctot &= If(ctot = "", s, ag.co(1280462841) + s)
                 g.DrawString(ag.co(1280469754), Globals.bfont, Brushes.Black, cx, height)
                 cx += 10
-                dumplink(g, s, ctot, s = sits(sits.Length - 1))
+                dumplink(g, s, ctot, n = sits.Length)
             End If
         Next
         Return 18
