@@ -34,10 +34,10 @@ Public Class ddeClientC
     End Function
 
     Public Function unlink(ByVal item As String, ByVal v As String, ByVal m As ddeServerC) As Boolean
-        If varl(item) IsNot Nothing Then
+        If varl.ContainsKey(item) Then
             If varl(item).Contains(v) Then varl(item).Remove(v)
         End If
-        If varl(item).Count = 0 Then varl.Remove(item)
+        If varl.ContainsKey(item) AndAlso varl(item).Count = 0 Then varl.Remove(item)
         If varl.Count > 0 Then Return False
 
         RemoveHandler c.Disconnected, AddressOf m.OnDisconnected
@@ -74,21 +74,26 @@ Public Class ddeServerC
         theTimer.Enabled = False 'prevent multithreads
         Try
             For Each v As aviseC In avisel.Values
-                If v.mode > 1 Then
-                    Dim dat As Double = v.trigCh.getdbl
-                    If v.mode = 2 AndAlso v.oldv <= v.trigV AndAlso dat > v.trigV Then
-                    ElseIf v.mode = 3 AndAlso v.oldv >= v.trigV AndAlso dat < v.trigV Then
-                    Else
-                        GoTo sk
-                    End If
-                    Advise(v.topic, v.item)
+                Try
+                    If v.mode > 1 Then
+                        Dim dat As Double = v.trigCh.getdbl
+                        If v.mode = 2 AndAlso v.oldv <= v.trigV AndAlso dat > v.trigV Then
+                        ElseIf v.mode = 3 AndAlso v.oldv >= v.trigV AndAlso dat < v.trigV Then
+                        Else
+                            GoTo sk
+                        End If
+                        Advise(v.topic, v.item)
 sk:
-                    v.oldv = dat
-                Else
-                    Advise(v.topic, v.item)
-                End If
+                        v.oldv = dat
+                    Else
+                        Advise(v.topic, v.item)
+                    End If
+                Catch ex As Exception
+                    Tracer("error advise " & v.topic & v.item & " " & ex.Message, 0)
+                End Try
             Next
-        Catch
+        Catch ex As Exception
+            Tracer("error advise loop " & ex.Message, 0)
         End Try
         theTimer.Interval = Math.Max(10, vali(bt(1)))
         theTimer.Enabled = True
@@ -98,8 +103,8 @@ sk:
             Dim av As New aviseC
             If av.init(conversation.Topic, item) Is Nothing Then
                 If Not avisel.ContainsKey(conversation.Topic & item) Then avisel.Add(conversation.Topic & item, av)
+                Return True
             End If
-            Return True
         End If
         Return False
     End Function
@@ -162,7 +167,7 @@ sk:
     Public Sub OnDisconnected(ByVal sender As Object, ByVal args As DdeDisconnectedEventArgs)
     End Sub
     Public Function connectprop(ByVal i As Object) As Boolean 'connect after start prog
-        extd.connectProp(CBool(i))
+        Return extd.connectProp(CBool(i))
     End Function
     ''' <summary>
     ''' The "load(file)" command: compiles the file, loads it into the device and connects.
