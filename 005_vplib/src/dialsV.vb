@@ -123,6 +123,9 @@ Partial Public Class dialsV
 		If difRad <= 0 Then
 			difRad += 2 * Math.PI
 		End If
+		If difRad > 2 * Math.PI Then
+			difRad -= 2 * Math.PI
+		End If
 		centX = scrP(2).X
 		centY = scrP(2).Y
 		' cfgX is relative to the widget's left edge and is the label radius angle2startpoint
@@ -238,6 +241,7 @@ Partial Public Class dialsV
                     bs = Brushes.Black
                 End If
                 gfx.DrawString(labels(j), fontP, bs, arrowpts(j))
+                If j = i Then bs.Dispose()
             Next
 						
 		Else 'if values are between labels, then this procedure is slightly more complicated.
@@ -291,10 +295,10 @@ Partial Public Class dialsV
 		End If
 		' Points outside the sweep are ignored. Within 0.1 rad of an end the needle snaps to that
 		' end, and newrad makes the next _r_ use dragRad.
-		If rad <> dragRad AndAlso rad > minRad AndAlso rad < maxRad Then
+		If rad <> dragRad AndAlso rad > minRad AndAlso rad < minRad + difRad Then
 			newrad = True
 			If rad - minRad < 0.1 Then rad = minRad
-			If maxRad - rad < 0.1 Then rad = maxRad
+			If minRad + difRad - rad < 0.1 Then rad = minRad + difRad
 
 			dragRad = rad
 			extd.updatel.add(Me)
