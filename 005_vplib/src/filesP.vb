@@ -89,6 +89,7 @@ Public Class filesP
             newDir(lastDir)
             upd()
         Catch ex As Exception
+            If mFileV.SelectedItems.Count > 0 Then System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -100,6 +101,7 @@ Public Class filesP
 
     Private Sub FileSysWatch_Event(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs)
         If noupd Then Return
+        fillList(lastDir)
         upd()
     End Sub
 
@@ -189,7 +191,7 @@ Public Class filesP
                 End If
                 ' If lastDir is not in the saved list, index stays -1 and the combo shows no
                 ' selection.
-                If n = lastDir Then index = i
+                If String.Equals(n, lastDir, StringComparison.CurrentCultureIgnoreCase) Then index = i
                 la.Add([short])
                 pathL.Add(n)
                 i += 1
