@@ -24,10 +24,16 @@ Private curtb As Integer
 Private f_sv As Boolean
 Private tbbr As Brush
 Private tbox As TextBox
+Private fnt0 As Font
 
 public Sub New()
     MyBase.New("fuzzV", "fil", "cmd", false, false) 
 End Sub
+
+Private Function cfont() As Font
+    If fnt0 Is Nothing Then fnt0 = New Font("Courier New", 8)
+    Return fnt0
+End Function
 
 Public Overrides Sub _fromXML(ByVal elem As xmlelement2)
     MyBase._fromXML(elem) 
@@ -46,7 +52,7 @@ Try
         gfx.DrawString("Fuzzy data is not initialized, click button <Fuzzy setup> to initialize...", fontP, Brushes.Red, scrR.Location)
         Exit Sub 
     End If
-    Dim fn As Font = New Font("Courier New", 8)
+    Dim fn As Font = cfont()
     f_sv = True 
     Dim x As Integer = scrR.X + 5, y As Integer = scrR.Y + 23
     tcnt = 0
@@ -134,6 +140,7 @@ Private Sub _txtb(ByVal b As Object, ByVal c As EventArgs)
 End Sub
 Private Sub addtb(ByVal gfx As Graphics, ByVal x As Integer, ByVal y As Integer, ByVal txt As String, ByVal t As Integer, ByVal ptr As Integer)
     If lstbd = tcnt Then gfx.FillRectangle(Brushes.AliceBlue, x, y, 20, 20)
+    If tcnt > tbtxt.Length - 1 Then ReDim Preserve tbtxt(tcnt * 2) : ReDim Preserve tbx(tcnt * 2) : ReDim Preserve tby(tcnt * 2) : ReDim Preserve atr(tcnt * 2) : ReDim Preserve atpt(tcnt * 2)
     tbtxt(tcnt) = txt : tbx(tcnt) = x : tby(tcnt) = y : atr(tcnt) = t : atpt(tcnt) = ptr : tcnt += 1
 End Sub
 Public Overloads Overrides Function _doMove(ByVal p As Point) As moveres
@@ -158,7 +165,7 @@ Public Overrides Sub _doclick(ByVal p As Point)
         curtb = -1 : tbox.Visible = False
         Exit Sub
     End If
-    editBox(tbx(extd.curmode), tby(extd.curmode), 40, 20, New Font("Courier New", 8), tbtxt(extd.curmode), New EventHandler(AddressOf _txtb))
+    editBox(tbx(extd.curmode), tby(extd.curmode), 40, 20, cfont(), tbtxt(extd.curmode), New EventHandler(AddressOf _txtb))
     curtb = extd.curmode
 End Sub
 
@@ -167,6 +174,7 @@ Public Sub editBox(ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, B
     tbox.Location = new Point(x - 1, y - 3)
     tbox.Size = New Size(w, h)
     tbox.Font = fnt : tbox.TextAlign = HorizontalAlignment.Left : tbox.Text = str 
+    RemoveHandler tbox.Leave, ptr
     AddHandler tbox.Leave, ptr
     tbox.Focus() : tbox.SelectionStart = 0
 End Sub
@@ -184,18 +192,18 @@ Public Sub fuzzify5(ByVal x As Integer, ByVal xm0 As Integer, ByVal xm1 As Integ
         ElseIf x > xm0 Then
             ' For example, x=150 with bounds 100 and 200 gives dt=100, v0=5000 and v1=5000 in sets
             ' 3 and 4.
-            wh = 3 : v0 = (xm1 - x) * maxfv \ dt : v1 = maxfv - v0
+            wh = 3 : v0 = CInt(CLng(xm1 - x) * maxfv \ dt) : v1 = maxfv - v0
         Else
-            wh = 2 : v1 = x * maxfv \ xm0 : v0 = maxfv - v1
+            wh = 2 : v1 = CInt(CLng(x) * maxfv \ xm0) : v0 = maxfv - v1
         End If
     Else
         If x < -xm1 Then
             wh = 0 : v0 = maxfv : v1 = 0 
         ElseIf x < -xm0 Then
-            wh = 0 : v1 = (x + xm1) * maxfv \ dt : v0 = maxfv - v1
+            wh = 0 : v1 = CInt(CLng(x + xm1) * maxfv \ dt) : v0 = maxfv - v1
         Else
             ' x=0 lands here with v0=0 and v1=maxfv, so the centre set is full.
-            wh = 1 : v0 = -x * maxfv \ xm0 : v1 = maxfv - v0
+            wh = 1 : v0 = CInt(-CLng(x) * maxfv \ xm0) : v1 = maxfv - v0
         End If
     End If
     For i As Integer = 0 To numw - 1 
