@@ -125,7 +125,7 @@ Public Class genEdit
 
     Private Sub saveB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles saveB.Click
         Me.customEEnd()
-        mgen.save(savefile(extd.datadir, mgen.genfile, "*.gen", True))
+        mgen.save(savefile(extd.datadir, mgen.genfile, "*.gen" + Chr(0) + ".gen", True))
 
     End Sub
 
@@ -228,7 +228,7 @@ Public Class genEdit
 
                 Case "frq"
                     oval = vfrq
-                    If v < 0 Or v > 12500000 Then Throw New Exception("frequency out of range!")
+                    If v < 1 Or v > 12500000 Then Throw New Exception("frequency out of range!")
                     vfrq = v
                     vprd = 1 / v
                     extd.sendStrToCh(d.dat.ch(2), vfrq.ToString)
