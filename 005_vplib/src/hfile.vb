@@ -136,7 +136,9 @@ Partial Public Class hfile
         ' add icon
         '
 
+        Dim oldtil As ImageList = TreeView1.ImageList()
         TreeView1.ImageList() = New ImageList
+        If oldtil IsNot Nothing Then oldtil.Dispose()
 
         Dim idx As Integer = get_ii(TreeView1.ImageList())
 
@@ -227,7 +229,9 @@ Partial Public Class hfile
         Try
             ' sets icon and get handle
             filedir.Items.Clear()
+            Dim oldfil As ImageList = filedir.SmallImageList
             filedir.SmallImageList = New ImageList
+            If oldfil IsNot Nothing Then oldfil.Dispose()
             Me.filedir.View = View.List
 
             Dim idx As Integer = get_ii(filedir.SmallImageList())
@@ -336,9 +340,9 @@ Partial Public Class hfile
         Dim pat As flt
         Dim token As List(Of String)
 
-        ' The appended Chr(0) ends the last token; every Chr(0)-terminated token becomes its own
-        ' entry in flts and filterb, in order.
-        For Each emt In Regex.Matches(filter + Chr(0), "(?<token>.*?)" + Chr(0))
+        ' The appended Chr(0) ends the last token; each label and the patterns after its Chr(0)
+        ' become one entry in flts and filterb, in order. A label with no patterns gets an empty one.
+        For Each emt In Regex.Matches(filter + Chr(0), "(?<token>.*?)" + Chr(0) + "(?<pats>.*?)(?:" + Chr(0) + "|$)")
             ' flt is a Structure, so flts.Add stores a copy and reusing pat for the next token
             ' leaves earlier entries unchanged.
             pat.str = emt.Groups(1).Value
