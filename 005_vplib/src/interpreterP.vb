@@ -4,7 +4,7 @@ Imports vpwidget
 Public Class interpreterP
 
   Private lastcmderror As Integer
-  Private lastcmd As String
+  Private lastcmd As String = String.Empty
 
   Public Sub New()
     InitializeComponent()
@@ -67,7 +67,7 @@ Public Class interpreterP
                 res = co(1280469034) & varname
               End If
             Else
-              Select dbgcmdstr.Chars(0)
+              Select If(dbgcmdstr = String.Empty, " "c, dbgcmdstr.Chars(0))
               Case "b"c
                 ' A failed undo leaves res at its default text.
                 If Not adb.DoSingleUndo Then Exit Select
