@@ -22,7 +22,7 @@ Public Class labelV
     If name = string.Empty then exit Sub
     ' A doubled marker draws the rest literally. A single marker is parsed as a channel reference.
     If name.Chars(0) = co(1280462221) then
-      if name.Chars(1) = co(1280462221) then
+      if name.Length = 1 OrElse name.Chars(1) = co(1280462221) then
         tgfx.DrawString(name.Substring(1), fontP, br, scrr.X, scrr.Y, align)
       else
         Dim m As Match = Regex.Match(name, co(1280484317))
