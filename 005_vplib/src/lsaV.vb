@@ -39,7 +39,7 @@ Public Class lsaV
     End Sub
 
     ''' <summary>
-    ''' Edge columns per bit. It holds up to 33 bits and 703 edges each.
+    ''' Edge columns per bit. It starts with room for 33 bits and 703 edges each and grows when the view needs more.
     ''' </summary>
     Dim ldat(32, 702) As Integer
 
@@ -54,6 +54,9 @@ Public Class lsaV
 
             ReDim b(0 To mygraph.selch.bits.numbits)
             With (mygraph)
+                If .selch.bits.numbits > ldat.GetLength(0) OrElse .rightx - .leftx + 1 > ldat.GetLength(1) Then
+                    ReDim ldat(Math.Max(ldat.GetUpperBound(0), .selch.bits.numbits), Math.Max(ldat.GetUpperBound(1), .rightx - .leftx + 1))
+                End If
                 For i = .leftx To .rightx
                     w = mygraph.selch.forx(i)
                     ' The XOR marks the bits that changed since the previous column. w1 starts at
@@ -96,7 +99,9 @@ Public Class lsaV
                     lpts(cx).Y = CInt(ty + w2)
 
 
-                    gfx.DrawLines(New System.Drawing.Pen(mcolors(gc Mod 21), -1), lpts)
+                    Using lp As New System.Drawing.Pen(mcolors(gc Mod 21), -1)
+                        gfx.DrawLines(lp, lpts)
+                    End Using
                     ' The colour index advances after the last bit of each group, so a group
                     ' shares one colour.
                     If k + 1 = .selch.bits.bitgroupsep(gc) Then gc += 1
@@ -118,6 +123,7 @@ Public Class lsaV
                     gfx.DrawString(dt, fontP, br, grid.Left + 50, grid.Top)
 
                     gfx.DrawLine(p, mp.X, grid.Y, mp.X, grid.Bottom)
+                    p.Dispose()
                 End If
             End If
 
@@ -146,6 +152,7 @@ Public Class lsaV
                     trp = inrange(CInt((m * d >> 15) + grid.Left - po + grid.Width \ 100), grid.Left, grid.Right)
                     tp = New System.Drawing.Pen(Color.Blue, w)
                     gfx.DrawLine(tp, trp, grid.Top, trp, grid.Bottom)
+                    tp.Dispose()
                 End If
             End With
         End If
