@@ -38,6 +38,7 @@ Partial Public Class m1
         Catch e As Exception
             extd.errmsg(e, "main form load", String.Empty)
             Close()
+            Return
         End Try
         ' A width of -1 is the marker written on close for a maximized window.
         If My.Settings.winsize.Width = -1 Then
@@ -228,7 +229,7 @@ Partial Public Class m1
                         ' In any other TextBox, Enter acts like Tab: focus moves to the next
                         ' control, wrapping at the end, and the key is consumed.
                         With FindForm()
-                            .SelectNextControl(.ActiveControl, True, True, True, True)
+                            .SelectNextControl(t, True, True, True, True)
                             .ActiveControl.Focus()
                         End With
                         Return True
@@ -399,6 +400,7 @@ Partial Public Class m1
         inmsg = True
         cc4.ShowDialog(Me)
         inmsg = False
+        cc4.Dispose()
     End Sub
     Public Sub changeeditmode(ByVal ns As Boolean)
         If gr Is Nothing Then
