@@ -18,7 +18,7 @@ Partial Public Class m1
         Dim c As Control = ActiveControl
         ' Walks down the focus chain and stops at an allW or an Editor. A tab control steps into
         ' its selected tab, and a TPage steps into its first child.
-        Do While c.Controls.Count > 0
+        Do While c IsNot Nothing AndAlso c.Controls.Count > 0
             If TypeOf c Is allW Then Exit Do
             If TypeOf c Is TabControl Then c = CType(c, TabControl).SelectedTab
             If TypeOf c Is Editor Then Exit Do
