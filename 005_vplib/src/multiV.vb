@@ -73,7 +73,9 @@ Public Class multiV
             If flag Then
                 CheckCircle.draw(tgfx, br, x, scrR.Y + 2, sz)
             Else
-                CheckCircle.draw(tgfx, New SolidBrush(color2), x, scrR.Y + 2, sz)
+                Using b As New SolidBrush(color2)
+                    CheckCircle.draw(tgfx, b, x, scrR.Y + 2, sz)
+                End Using
             End If
             x += fs
         Next
