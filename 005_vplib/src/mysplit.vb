@@ -35,11 +35,11 @@ Public Class mysplit
     Public WriteOnly Property splitper() As Integer
         Set(ByVal value As Integer)
             If m_vertical Then
-                m_splitdist = (value * Me.Height) \ 100
-                m_splitmax = Me.Height
+                m_splitdist = If(Me.Height = 0, value, (value * Me.Height) \ 100)
+                m_splitmax = If(Me.Height = 0, 100, Me.Height)
             Else
-                m_splitdist = (value * Me.Width) \ 100
-                m_splitmax = Me.Width
+                m_splitdist = If(Me.Width = 0, value, (value * Me.Width) \ 100)
+                m_splitmax = If(Me.Width = 0, 100, Me.Width)
             End If
         End Set
     End Property
