@@ -74,8 +74,12 @@ Public Class newwiz
 
         Catch ex As Exception
 
-            ' Any failure leaves its message as the output, and the dialog still returns OK.
+            ' Any failure leaves its message in res, is shown to the user, and cancels the dialog.
             Me.res = ex.Message
+            MessageBox.Show(ex.Message)
+            Me.DialogResult = DialogResult.Cancel
+            Me.Close()
+            Return
 
         End Try
 
