@@ -70,12 +70,12 @@ debug.print("Compiling with nexControl ")
         d.lresult.logm("cmpl with "+ncp)
 debug.print ("cmpl with "+ncp)
 
-        x=extd.callDos(cvar,io.Path.GetFileName(ncp),dir,args,AddressOf gotError2)
-debug.print (ncp+" "+args)
-
         d.lresult.Compile.Filename= fn
         d.lresult.Compile.Error=String.Empty
         errors.clear
+        x=extd.callDos(cvar,io.Path.GetFileName(ncp),dir,args,AddressOf gotError2)
+debug.print (ncp+" "+args)
+
         if not x is nothing then
             dim tm as System.IO.StreamReader
             tm=x.StandardOutput
@@ -91,6 +91,8 @@ debug.print (ln)
                     did=true
                 end if
             loop
+            x.WaitForExit()
+            x.Close()
         end if
         for each er as String in errors
             d.lresult.logm(er)
@@ -310,13 +312,13 @@ Public Class nxtSimC
         Dim cs as integer=-1
         dim tm as string = getETC("Nxtsensors")
         sensors.clear
-        for each st in split(tm)
+        for each st in split(tm.Replace("Not Set","Not_Set"))
             ' Every entry uses up a port number, including "Not Set", so the ports follow list
             ' position. "Ultra Not Set Sound" gives Ultra@1:0 on pt 0 and Sound@3:0 on pt 2.
             cs+=1
             dim tms as new sensorC(st+"@"+CStr(cs+1)+":0",nothing)
             select case st
-                case "Not Set"
+                case "Not_Set"
                     continue for
                 case "Ultra"
                     tms.tp=0
