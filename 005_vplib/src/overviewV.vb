@@ -42,7 +42,7 @@ Public Class OverviewV : Inherits wc
 
         ' Skip the header row, e.g. scrR.Y 100, fh 16, p.Y 150 gives (150-100-16)\16 = row 2.
         Dim y As Integer = p.Y - scrR.Y - fh
-        y = y \ fh
+        y = If(y < 0, -1, y \ fh)
         If (y < 0 Or y >= ov.overview.Count) Then Return Nothing
 
         ' From here y is the channel's index in d.dat.ch, not the row.
@@ -103,9 +103,11 @@ Public Class OverviewV : Inherits wc
                 If x = -1 Then Continue For
                 Dim start As Integer = x * fh + y
                 ' Colour matches the channel's graph colour mcolors(j).
-                CheckCircle.draw(tgfx, New SolidBrush(mcolors(j)), _
-                    (scrP(1).X + scrP(2).X - fh) \ 2, start + 1, _
-                    r)
+                Using cb As New SolidBrush(mcolors(j))
+                    CheckCircle.draw(tgfx, cb, _
+                        (scrP(1).X + scrP(2).X - fh) \ 2, start + 1, _
+                        r)
+                End Using
             Next
         End With
 
@@ -196,6 +198,7 @@ Public Class OverviewV : Inherits wc
             ' Alpha 100 of 255 keeps the row text visible under the band.
             Dim b As Brush = New SolidBrush(Color.FromArgb(100, 0, 0, 255))
             tgfx.FillRectangle(b, scrR.X, y, scrR.Width, fh)
+            b.Dispose()
         End If
 
     End Sub
