@@ -54,10 +54,10 @@ Public Class picaxeC : Inherits compilerC
         lo("PATH") = "path=%PATH%;" & extd.getdir(asmf)
         d.lresult.logm("*** - " + asmf)
         extd.dbg(outstr)
-        Dim PA As Process = extd.callDos(lo, Path.GetFileName(asmf), extd.getdir(fn), outstr, AddressOf gotError2)
-
         d.lresult.Compile.Filename = fn
         d.lresult.Compile.Error = String.Empty
+        Dim PA As Process = extd.callDos(lo, Path.GetFileName(asmf), extd.getdir(fn), outstr, AddressOf gotError2)
+
         If Not PA Is Nothing Then
 
             With PA.StandardOutput
@@ -68,8 +68,13 @@ Public Class picaxeC : Inherits compilerC
                     If so = "parse ok" Then
                         ProgressD.upd(so, 10)
                         ' In simulation mode a successful parse is enough, and the rest of the
-                        ' output is not read.
-                        If d.how = doS.sim Then Return True
+                        ' output is discarded.
+                        If d.how = doS.sim Then
+                            .ReadToEnd()
+                            PA.WaitForExit()
+                            PA.Dispose()
+                            Return True
+                        End If
                     ElseIf so.StartsWith("assemble") Then
                         ProgressD.upd(so, 10)
                     ElseIf so.EndsWith("data") Then
@@ -88,13 +93,15 @@ Public Class picaxeC : Inherits compilerC
                     End If
                 Loop
             End With
+            PA.WaitForExit()
+            PA.Dispose()
         End If
         With d.lresult
             If Not err AndAlso .Compile.line > 0 Then
                 Dim srcLines() As String = IO.File.ReadAllLines(fn)
                 .Compile.l1 = srcLines(.Compile.line - 1)
                 .Compile.l2 = srcLines(.Compile.line)
-                .Compile.l3 = srcLines(.Compile.line + 1)
+                If .Compile.line + 1 < srcLines.Length Then .Compile.l3 = srcLines(.Compile.line + 1)
             End If
         End With
 
