@@ -61,7 +61,7 @@ Public Class pinsP : Inherits DebItem
         If w < 10 Or d < 10 Then Exit Sub
 
         ' Font size follows height, capped at 10: d 170 gives 9.
-        f = New Font(Me.Font.Name, Math.Min(10, d \ 18))
+        f = New Font(Me.Font.Name, Math.Max(1, Math.Min(10, d \ 18)))
         Dim j, space, iy, ih, xl, xo As Integer
         Dim sfl, sfr As StringFormat
         'pic graphic is an image
@@ -90,38 +90,40 @@ Public Class pinsP : Inherits DebItem
         sfl.LineAlignment = StringAlignment.Center
         sfr.LineAlignment = StringAlignment.Center
         sfr.Alignment = StringAlignment.Far
-        With Graphics.FromImage(Me.bmp)
+        Using g As Graphics = Graphics.FromImage(Me.bmp)
+            With g
 
-            .Clear(Color.White)
-            .DrawRectangle(Pens.Black, gx, iys \ 2, xpr - gx, iys * 16 - 0)
-            ' The left column is pins 0 to 15 top down and the right column is 31 down to 16, so
-            ' pin j faces pin 31 - j.
-            For j = 0 To 15
-                ' Relies on a non-zero And result converting to True.
-                If state And (1 << j) Then
-                    .FillRectangle(Brushes.Red, xl, iy, ih, space)
-                Else
-                    .DrawRectangle(Pens.Black, xl, iy, ih, space)
-                End If
-                .DrawString(j.ToString, f, Brushes.Blue, gpr, iyo, sfl)
+                .Clear(Color.White)
+                .DrawRectangle(Pens.Black, gx, iys \ 2, xpr - gx, iys * 16 - 0)
+                ' The left column is pins 0 to 15 top down and the right column is 31 down to 16, so
+                ' pin j faces pin 31 - j.
+                For j = 0 To 15
+                    ' Relies on a non-zero And result converting to True.
+                    If state And (1 << j) Then
+                        .FillRectangle(Brushes.Red, xl, iy, ih, space)
+                    Else
+                        .DrawRectangle(Pens.Black, xl, iy, ih, space)
+                    End If
+                    .DrawString(j.ToString, f, Brushes.Blue, gpr, iyo, sfl)
 
-                'Do right hand side
-                If state And 1 << 31 - j Then
-                    .FillRectangle(Brushes.Red, xo, iy, ih, space)
-                Else
-                    .DrawRectangle(Pens.Black, xo, iy, ih, space)
-                End If
-                .DrawString((31 - j).ToString, f, Brushes.Blue, gpl, iyo, sfr)
+                    'Do right hand side
+                    If state And 1 << 31 - j Then
+                        .FillRectangle(Brushes.Red, xo, iy, ih, space)
+                    Else
+                        .DrawRectangle(Pens.Black, xo, iy, ih, space)
+                    End If
+                    .DrawString((31 - j).ToString, f, Brushes.Blue, gpl, iyo, sfr)
 
-                iyo += iys
-                iy += iys
-            Next
+                    iyo += iys
+                    iy += iys
+                Next
 
 
-            'add the pic logo
-            .DrawImage(img2, w * 3 \ 8, d * 2 \ 8, w \ 4, w \ 4)
+                'add the pic logo
+                .DrawImage(img2, w * 3 \ 8, d * 2 \ 8, w \ 4, w \ 4)
 
-        End With
+            End With
+        End Using
 
         tgfx.DrawImage(Me.bmp, 0, 0)
     End Sub
