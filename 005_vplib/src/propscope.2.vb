@@ -455,6 +455,7 @@ Partial Public Class propscope
         Catch ex As Exception
             extd.errmsg(ex, "Prop Scope Load", String.Empty)
             Close()
+            Exit Sub
         End Try
         ' A saved width of -1 means the window was maximized.
         If My.Settings.winsize.Width = -1 Then
