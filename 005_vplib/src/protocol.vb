@@ -88,7 +88,7 @@ Public Class Protocol
         For i As Integer = 0 To 12800
             decoded(i) = New bc(i)
         Next
-        selectedF = 3
+        selectedF = -1
         channelsTB.Text = ""
         TriggerTB.Text = ""
         ' Started last because receive writes into decoded, which must be filled first.
@@ -152,7 +152,7 @@ Public Class Protocol
                         ' An entry without a parenthesised part only records a parameter and adds
                         ' no line.
                         If re.Groups(3).Value = String.Empty Then Continue For
-                        Dim vis As Boolean = re.Groups(1).Value <> "Y"c ' visible
+                        Dim vis As Boolean = re.Groups(1).Value <> "-" ' visible
                         If Not re.Success Then Throw New Exception("data format problem in packet details: " & k.Value)
                         Dim cname = re.Groups(3).Value
                         Dim nc As New pc(If(cname > String.Empty, Drawing.Color.FromName(cname), defcol), k.Key, "", _
@@ -219,7 +219,7 @@ Public Class Protocol
             pan.Controls.Clear()
             k = New Label
             b = New Font(k.Font, FontStyle.Bold)
-            For Each str As String In "Name|Color|enabled|cap.|color".Split()
+            For Each str As String In "Name|Color|enabled|cap.|color".Split("|"c)
                 k = New Label
                 k.Text = str
                 k.Font = b
@@ -456,7 +456,7 @@ Public Class Protocol
                                 ' Bits 0-9 of each word are bitnum, bits 10-13 the channel, and
                                 ' bits 14 and up the tick count. The shift is done on the unsigned
                                 ' value so a set top bit does not sign-extend into ticks.
-                                ticks = CInt(CUInt(w) >> 14)
+                                ticks = (w >> 14) And &H3FFFF
                                 If .chni = 0 Then
                                     ' Channel 0 words carry the time header: bitnum with its low
                                     ' two bits cleared, shifted left 16. Example: bitnum 7 gives 4
@@ -518,7 +518,6 @@ Public Class Protocol
             ' With no trigger, the list starts timer_y_start + 1 rows before the newest entry.
             ' Example: tp 5 and timer_y_start 13 give nxt(5, 12786) = 12791.
             tl = nxt(tp, 12800 - timer_y_start - 1)
-            selectedF = -1
             Return True
         End If
         Dim i As Integer = nxt(tp, 12800 - timer_y_start - 1)
@@ -638,6 +637,7 @@ Public Class Protocol
             x = lx + (rx - lx) * n \ 5
             g.DrawLine(pn, x, ytop, x, y)
         Next
+        pn.Dispose()
         x = tl
         y = 0
         ' Drawing stops at the right edge of the time span or after 1000 rows, which matches the
@@ -661,6 +661,8 @@ Public Class Protocol
         timing_x_screen = 0
         While i <> tp
             decoded(i).draw(row, e.Graphics, i = selectedF, 1, y, 0, packetP.Width - 10, 0)
+            row += 1
+            y += 20
             i = nxt(i, 1)
             If y + 20 > packetP.Height Then
                 Exit While
@@ -685,7 +687,7 @@ Public Class Protocol
         ' its label, colour box and checkbox, then any range label and box.
         For Each c As Control In channelsP.Controls
             If c.Tag IsNot Nothing Then
-                tg = CStr(c.Tag).Substring(0, 2)
+                tg = CStr(c.Tag).Substring(0, 1)
                 Select Case tg
                     Case "C"
                         If started Then
