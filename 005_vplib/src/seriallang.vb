@@ -201,7 +201,17 @@ Public Class bs2C
             rcpos = rcpos - lsh
 
         Catch ex As Exception
-
+            rcpos = 0
+            Try
+                If Me.iomode = 1 Then
+                    gotstuff()
+                Else
+                    Dim bp(2) As Byte
+                    bp(0) = 2
+                    _port.write(bp, 0, 1)
+                End If
+            Catch
+            End Try
         End Try
     End Sub
 End Class
