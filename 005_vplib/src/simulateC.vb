@@ -378,7 +378,7 @@ Public Class spectrumV
                 Case co(1280496633) : smoothopt = e.Value = co(1280506522)
             End Select
         Next
-        ReDim pts(500 + 2 + 1)
+        ReDim pts(500 + 2)
     End Sub
     Public Overrides Sub _doGrid(ByVal g As Graphics)
         ' t1 of zero counts as unset and is taken from 1 / timeDiv, rounded to an integer.
@@ -444,6 +444,7 @@ Public Class spectrumV
                 state = New SolidBrush(Color.FromArgb(200, 0, 0, 0))
                 gfx.FillPolygon(state, pts) 
 
+                state.Dispose()
                 If extd.hovctrl Is Me Or showdb Then
                     If extd.hovctrl Is Me And Not showdb Then
                         lasthov = extd.curpos
@@ -464,6 +465,7 @@ Public Class spectrumV
                             gfx.DrawString(txt, fontP, br, grid.left + 50, grid.top - fontP.Height)
                             gfx.DrawLine(p, lasthov.X, grid.top, lasthov.X, grid.bottom)
                             gfx.DrawLine(p, grid.left, y, grid.right, y)
+                            p.Dispose()
                         End If
                     End If
                 End If
@@ -488,6 +490,7 @@ Public Class spectrumV
             freq = xside / 500 * gx1
             vv = freq / ps * 512
         End If
+        If vv > dby.Length - 1 Then vv = dby.Length - 1
         ' Below bin 1 the level is dby(0) / 3.8, and no frequency is shown.
         If vv < 1 Then
             yside = dby(0) / 3.8
