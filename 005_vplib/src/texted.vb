@@ -28,12 +28,15 @@ Partial Public Class texted
     ''' </summary>
     Sub clearend(ByVal x As Integer)
       str = str.Substring(0, x)
-      For i = seg.Count - 1 To 0 Step -1
-        If seg(i) < x Then
-          seg.RemoveRange(i + 1, seg.Count - 1 - i)
+      Dim c As Integer
+      For i = 0 To seg.Count - 1
+        If c + seg(i) >= x Then
+          seg(i) = x - c
           segm.RemoveRange(i + 1, seg.Count - 1 - i)
+          seg.RemoveRange(i + 1, seg.Count - 1 - i)
           Exit Sub
         End If
+        c += seg(i)
       Next
     End Sub
     ''' <summary>
@@ -78,6 +81,7 @@ Partial Public Class texted
             seg.Insert(i + 1, 0)
             seg(i) -= (c - x)
             i += 1
+            ll = x
           End If
           ' Backspace deletes only inside a mode-1 run, the colour tt_KeyPress2 uses for locally
           ' echoed keys.
@@ -103,7 +107,7 @@ Partial Public Class texted
     ''' dropped.
     ''' </summary>
     Sub rm(ByVal x As Integer)
-      seg.Clear()
+      segclear()
       str = str.Substring(0, x - 1) + str.Substring(x)
     End Sub
     Sub draw(ByVal g As Graphics, ByVal f As Font, ByVal x As Integer, ByVal y As Integer, ByVal cwid As Single)
@@ -389,9 +393,9 @@ Partial Public Class texted
                 ' CR LF or LF CR counts as one newline through the previous character ll; CR CR
                 ' gives two.
                 Case 13
-                  If ll <> 10 Then newline()
+                  If ll <> 10 Then newline() Else c = ChrW(0)
                 Case 10
-                  If ll <> 13 Then newline()
+                  If ll <> 13 Then newline() Else c = ChrW(0)
 
                 Case 3
                   goxy(ln, -2, -1)
@@ -417,7 +421,7 @@ Partial Public Class texted
 
                     cy -= 1
 
-                    lines(cy).seg.Clear()
+                    lines(cy).segclear()
                   End If
                 Case 7
                   System.Media.SystemSounds.Beep.Play()
