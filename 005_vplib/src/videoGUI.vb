@@ -31,7 +31,7 @@ Public Class videoGUI
         If co.source = "none" Then
             srcPropR.Checked = True
         ElseIf co.source.StartsWith("cam:") Then
-            camT.Text = co.source.Substring(6)
+            camT.Text = co.source.Substring(4)
             srcWebR.Checked = True
             ' Called directly because setting Checked does not raise Click; it writes the webcam
             ' source back unless it is unchanged.
@@ -114,7 +114,7 @@ Public Class videoGUI
                             Dim t As New TextBox
                             t.Left = lc + 20 : t.Top = spc
                             t.Text = c.def
-                            t.Tag = tprefix + "ft:" + c.idx
+                            t.Tag = tprefix + "filepicker;" + c.idx
                             t.Width = 80
                             .Add(t)
                             AddHandler t.Leave, AddressOf tle
@@ -173,7 +173,7 @@ Public Class videoGUI
                 Catch ex As Exception
                     ' Any failure discards the whole tab, because the page is added only after the
                     ' loop ends.
-                    Throw New Exception(String.Format("Error with ""{0}"" in ""{1}""", tp.Name, cfg))
+                    Throw New Exception(String.Format("Error with ""{0}"" in ""{1}""", tp.Text, cfg), ex)
                 End Try
             Next
         End With
@@ -240,8 +240,8 @@ Public Class videoGUI
         For Each c As Control In Tabs.SelectedTab.Controls
             If TypeOf c Is ScrollBar Then
                 Dim t As String = c.Tag
-                ' A slider tag must contain ":" followed by a number, or this indexing throws.
-                Dim t1 As Integer = vpwidget.globals.vali(t.Split(":"c)(1))
+                ' A slider tag must contain ";" followed by a number, or this indexing throws.
+                Dim t1 As Integer = vpwidget.globals.vali(t.Split(";"c)(1))
                 Dim cnt As Integer = 0
                 For Each s As String In filt.Split
                     If vpwidget.globals.val(s) = t1 Then
@@ -260,14 +260,15 @@ Public Class videoGUI
             ElseIf c.Name = "low_th" Then
                 With CType(c, TextBox)
                     ' The hue window is widened by cvmode and wraps at 180: for red, (170 + 180 -
-                    ' 10) Mod 180 = 160, and on the high side (10 + 180 + 10) Mod 180 = 20.
-                    .Text = String.Format("{0};{1};{2}", (c1 + 180 - cvmode) Mod 180, c2, c3)
+                    ' 10) Mod 180 = 160, and on the high side (10 + 180 + 10) Mod 180 = 20. A high
+                    ' hue of 180 means the full range, and both hues are then kept as given.
+                    .Text = String.Format("{0};{1};{2}", If(c4 >= 180, c1, (c1 + 180 - cvmode) Mod 180), c2, c3)
                     ' Setting Text does not raise Leave, so tle is called to store the value.
                     tle(CType(c, TextBox), Nothing)
                 End With
             ElseIf c.Name = "hi_th" Then
                 With CType(c, TextBox)
-                    .Text = String.Format("{0};{1};{2}", (c4 + 180 + cvmode) Mod 180, c5, c6)
+                    .Text = String.Format("{0};{1};{2}", If(c4 >= 180, c4, (c4 + 180 + cvmode) Mod 180), c5, c6)
                     tle(CType(c, TextBox), Nothing)
                 End With
             End If
@@ -368,8 +369,8 @@ Public Class videoGUI
 
         Dim t As HScrollBar = CType(sender, HScrollBar)
         Dim tg As String = t.Tag
-        ' Tags without "c:<row>;<entry>" are ignored and write nothing.
-        Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(tg, "c:(\d+);(\d+)")
+        ' Tags without "<row>;<entry>" are ignored and write nothing.
+        Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(tg, "(\d+);(\d+)")
         If m.Success Then
             Dim m1 As Integer = vpwidget.globals.vali(m.Groups(1).Value)
             Dim m2 As Integer = vpwidget.globals.vali(m.Groups(2).Value)
