@@ -477,6 +477,7 @@ Public Class videoV
             pa.DashStyle = Drawing2D.DashStyle.Dot
             gfx.DrawLine(pa, probePos.X, scrP(0).Y, probePos.X, scrP(1).Y)
             gfx.DrawLine(pa, scrP(0).X, probePos.Y, scrP(1).X, probePos.Y)
+            pa.Dispose()
             gfx.DrawString(String.Format(ag.co(1280495702), probeCol, probeRow), Me.fontP, Me.br, scrP(8))
           End If
         End If
