@@ -43,6 +43,7 @@ Public Class viewvalV
         ' Row 0 starts one hh below the top, because the header takes the first line.
         Dim hoff As Integer = p.Y - scrR.Y - hh
         ' Points below the last overview row report no hover.
+        If exd Is Nothing Then Return Nothing
         If hoff < 0 Or hoff >= exd.overview.Count * hh Then Return Nothing
         hoff = hoff \ hh
         ' The hover code is row plus 100 for the toggle column or plus 200 for the value column.
@@ -105,10 +106,14 @@ Public Class viewvalV
                     Dim n As Integer = vpwidget.globals.d.dat.ch.IndexOf(.ch(i).ext)
                     If n <> -1 Then
                         n = exd.overview.IndexOf(n)
-                        Dim y0 As Integer = n * hh + yoff
-                        ' The colour index i matches the graph slot. The circle is centred between
-                        ' scrP(1) and scrP(2).
-                        CheckCircle.draw(tgfx, New SolidBrush(vpwidget.globals.mcolors(i)), (scrP(1).X + scrP(2).X - hh) \ 2, y0 + 1, bub)
+                        If n <> -1 Then
+                            Dim y0 As Integer = n * hh + yoff
+                            ' The colour index i matches the graph slot. The circle is centred between
+                            ' scrP(1) and scrP(2).
+                            Using b As New SolidBrush(vpwidget.globals.mcolors(i))
+                                CheckCircle.draw(tgfx, b, (scrP(1).X + scrP(2).X - hh) \ 2, y0 + 1, bub)
+                            End Using
+                        End If
                     End If
                 Next
             End With
