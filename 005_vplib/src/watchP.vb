@@ -16,7 +16,10 @@ Public Class watchP
         If e.KeyCode = Windows.Forms.Keys.Enter Then Enter_press(sender, CType(e, System.EventArgs))
     End Sub
     Private Sub Enter_press(ByVal sender As Object, ByVal e As System.EventArgs) Handles tb.Leave
+        ' An edit already sent by Enter is not sent again when the box later loses focus.
+        If Me.currvar.name Is Nothing Then Exit Sub
         xd.theDebugger.DoUpdateVar(Me.currvar.name, Me.tb.Text, xd.wl)
+        Me.currvar = Nothing
         tb.Visible = False
     End Sub
     Public Overrides Sub upd()
@@ -31,6 +34,7 @@ Public Class watchP
             tb.Visible = False
         ElseIf e.X < 120 Then
             tb.Visible = False
+            If small >= vl.ll.Count Then Exit Sub
             With vl.ll(small)
                 If .hub > -1 Then
                     ' Only entries with a hub of zero or more move the memory view.
@@ -38,8 +42,8 @@ Public Class watchP
                 End If
             End With
         Else
-            tb.Visible = True
             If small >= vl.ll.Count Then Exit Sub
+            tb.Visible = True
             Me.currvar = vl.ll(small)
             ' The editor covers the value column of the clicked row and spans the remaining width.
             tb.Location = New Point(120, small * Me.Font.Height)
@@ -57,23 +61,23 @@ Public Class watchP
         Try
             ' Everything is drawn into mybm and copied in one DrawImage. With the background erase
             ' suppressed, this avoids flicker.
-            Dim g As Graphics = Graphics.FromImage(Me.mybm)
-            g.Clear(Color.White)
             Dim vl As vpwidget.DebuggerVars = xd.wl
             Dim curh As Int32 = vl.ll.Count * Me.FontHeight
             ' The bitmap height follows the variable count, so a change in list length rebuilds
             ' it.
             If curh <> Me.mybm.Height Then Me.resiz()
+            Dim g As Graphics = Graphics.FromImage(Me.mybm)
+            g.Clear(Color.White)
             Dim w As Int32
             Dim y As Int32
             For Each i As vpwidget.DebuggerVar In vl.ll
                 Try
-                    Dim sf As StringFormat
-                    sf = New StringFormat()
-                    sf.Trimming = StringTrimming.EllipsisCharacter
-                    ' w is always 0, so names are clipped to 70 pixels with an ellipsis.
-                    Dim r As New Rectangle(w, y, 70 - w, Me.Font.Height)
-                    g.DrawString(i.name, Me.Font, Brushes.Black, r, sf)
+                    Using sf As New StringFormat()
+                        sf.Trimming = StringTrimming.EllipsisCharacter
+                        ' w is always 0, so names are clipped to 70 pixels with an ellipsis.
+                        Dim r As New Rectangle(w, y, 70 - w, Me.Font.Height)
+                        g.DrawString(i.name, Me.Font, Brushes.Black, r, sf)
+                    End Using
                     g.DrawString(i.address, Me.Font, Brushes.Blue, 70, y)
                     g.DrawString(i.value, Me.Font, Brushes.Red, 120, y)
                     y += Me.Font.Height
@@ -81,6 +85,7 @@ Public Class watchP
                 End Try
             Next
             vl = Nothing
+            g.Dispose()
             e.Graphics.DrawImage(Me.mybm, 0, 0)
         Catch ex As Exception
             vpwidget.globals.Tracer("xp paint " & ex.Message, 0)
