@@ -47,6 +47,8 @@ Public Class winctrlV : Inherits vpwidget.wc
     Public Overrides Sub _del()
         If Not ctrl Is Nothing Then
             ctrl.Parent = Nothing
+            RemoveHandler ctrl.Click, AddressOf winctrlV_Click
+            ctrl.Dispose()
         End If
         MyBase._del()
         ctrl = Nothing
