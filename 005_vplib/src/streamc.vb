@@ -175,7 +175,7 @@ Public Class StreamC
     End Sub
 
     Private Sub BrowseE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseE.Click
-        executeFile.Text = vplib.Globals.savefile(extd.datadir, executeFile.Text, "*.bat", True)
+        executeFile.Text = vplib.Globals.savefile(extd.datadir, executeFile.Text, "*.bat" + Chr(0) + ".bat", True)
     End Sub
 
     Private Sub AppendC_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AppendC.CheckedChanged
