@@ -281,7 +281,7 @@ Partial Public Class allW
                     Return False
                 End If
                 Dim f As Form = FindForm()
-                f.SelectNextControl(f.ActiveControl, True, True, True, True)
+                f.SelectNextControl(t, True, True, True, True)
                 f.ActiveControl.Focus()
                 Return True
             End If

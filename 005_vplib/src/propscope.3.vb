@@ -144,7 +144,7 @@ Partial Public Class propscope
                             ' Multiline boxes that accept Return keep Enter as a newline.
                             If t.Multiline AndAlso t.AcceptsReturn Then Return False
                             With Me.FindForm 'when enter in atextbox - make it change the text values
-                                .SelectNextControl(.ActiveControl, True, True, True, True)
+                                .SelectNextControl(t, True, True, True, True)
                                 .ActiveControl.Focus()
                             End With
                             Return True
