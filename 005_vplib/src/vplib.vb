@@ -362,6 +362,7 @@ Public Class bodeV
                         gfx.DrawLine(grp, curmoupos.X, grid.Y, curmoupos.X, grid.Bottom)
 
                         gfx.DrawLine(grp, grid.Left, tlp, grid.Right, tlp)
+                        grp.Dispose()
 
                     End If
                 End If
@@ -508,11 +509,15 @@ Public Class boxV
         b = Brushes.AntiqueWhite
         sf = New StringFormat
         If nxa = 0 Then
-            tgfx.FillPath(New SolidBrush(colorP), gp)
+            Using cb As New SolidBrush(colorP)
+                tgfx.FillPath(cb, gp)
+            End Using
         Else
             tgfx.FillPath(Brushes.White, gp)
             tgfx.DrawPath(Pens.Black, gp)
-            tgfx.FillPath(New SolidBrush(colorP), gp2)
+            Using cb As New SolidBrush(colorP)
+                tgfx.FillPath(cb, gp2)
+            End Using
         End If
         sf.Alignment = StringAlignment.Center
         sf.LineAlignment = StringAlignment.Center
@@ -521,8 +526,9 @@ Public Class boxV
 
                 sf.FormatFlags = StringFormatFlags.DirectionVertical
 
-                tgfx.DrawString(name, New Font(fontr.FontFamily, Math.Max(3, nxc), fontr.Style, GraphicsUnit.Pixel), b, _
-                         New Rectangle(scrR.X, scrR.Y, nxc, scrR.Height), sf)
+                Using f As New Font(fontr.FontFamily, Math.Max(3, nxc), fontr.Style, GraphicsUnit.Pixel)
+                    tgfx.DrawString(name, f, b, New Rectangle(scrR.X, scrR.Y, nxc, scrR.Height), sf)
+                End Using
 
             Case StringAlignment.Far
 
@@ -530,8 +536,9 @@ Public Class boxV
 
                 ' Right-side captions use half the band size. Every caption font is at least 3
                 ' pixels.
-                tgfx.DrawString(name, New Font(fontr.FontFamily, Math.Max(3, nxc \ 2), fontr.Style, GraphicsUnit.Pixel), b, _
-                         New Rectangle(scrR.Right - nxc, scrR.Y, nxc, scrR.Height), sf)
+                Using f As New Font(fontr.FontFamily, Math.Max(3, nxc \ 2), fontr.Style, GraphicsUnit.Pixel)
+                    tgfx.DrawString(name, f, b, New Rectangle(scrR.Right - nxc, scrR.Y, nxc, scrR.Height), sf)
+                End Using
 
             Case Else
 
@@ -539,19 +546,22 @@ Public Class boxV
 
                     Case StringAlignment.Far
 
-                        tgfx.DrawString(name, New Font(fontr.FontFamily, Math.Max(3, nyc), fontr.Style, GraphicsUnit.Pixel), b, _
-                             New Rectangle(scrR.X, scrR.Bottom - nyc, scrR.Width, nyc), sf)
+                        Using f As New Font(fontr.FontFamily, Math.Max(3, nyc), fontr.Style, GraphicsUnit.Pixel)
+                            tgfx.DrawString(name, f, b, New Rectangle(scrR.X, scrR.Bottom - nyc, scrR.Width, nyc), sf)
+                        End Using
 
                         tgfx.DrawRectangle(Pens.Red, New Rectangle(scrR.X, scrR.Y, nxc, scrR.Height))
 
                     Case Else
 
-                        tgfx.DrawString(name, New Font(fontr.FontFamily, Math.Max(3, nyc), fontr.Style, GraphicsUnit.Pixel), b, _
-                             New Rectangle(scrR.X, scrR.Top, scrR.Width, nyc), sf)
+                        Using f As New Font(fontr.FontFamily, Math.Max(3, nyc), fontr.Style, GraphicsUnit.Pixel)
+                            tgfx.DrawString(name, f, b, New Rectangle(scrR.X, scrR.Top, scrR.Width, nyc), sf)
+                        End Using
 
                 End Select
 
         End Select
+        sf.Dispose()
         tgfx.SetClip(r2)
     End Sub
     Public Sub calcpath()
