@@ -312,10 +312,12 @@ Public Class dsoV
 					gfx.FillRectangle(Brushes.White, grid.Left + 50, grid.Top, gfx.MeasureString(s, fontP).Width, fontP.Height)
 					gfx.DrawString(s, fontP, br, grid.Left + 50, grid.Top)
 					gfx.DrawLine(curspp, cursp.X, grid.Y, cursp.X, grid.Bottom)
+					curspp.Dispose()
 				End If
 			End If
 		Catch ex As Exception
 		End Try
+		pen.Dispose()
 		' Runs even after a swallowed drawing error, so later drawing on this Graphics is not
 		' antialiased.
 		gfx.SmoothingMode = Drawing2D.SmoothingMode.Default
@@ -357,6 +359,7 @@ Public Class dsoV
 					p = New Pen(If(mygraph.tr.source = 0, System.Drawing.Color.Blue, System.Drawing.Color.Red), 1)
 					gfx.DrawLine(p, vx, grid.Top, vx, grid.Bottom)
 					If Not .ext Then gfx.DrawLine(p, grid.Left, hy, grid.Right, hy)
+					p.Dispose()
 				End If
 			Catch ex As Exception
 				.compare = 0
