@@ -303,6 +303,7 @@ Public Class sliderV
                 x += w
             Next
         End If
+        sf.Dispose()
     End Sub
 End Class
 Public Class spectrumV
