@@ -168,6 +168,7 @@ Public Class OverviewV : Inherits wc
         Catch ex As Exception
 
         End Try
+        sf.Dispose()
         'draw column boundries
         For j = 1 To nlabels
             x = scrP(j).X
@@ -191,6 +192,7 @@ Public Class OverviewV : Inherits wc
         Catch ex As Exception
 
         End Try
+        sf.Dispose()
         If extd.hovctrl Is Me Then
             ' Mod 100 recovers the channel index from any of the three hover codes, so every
             ' column highlights the same row.
