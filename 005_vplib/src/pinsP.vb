@@ -124,6 +124,9 @@ Public Class pinsP : Inherits DebItem
 
             End With
         End Using
+        f.Dispose()
+        sfl.Dispose()
+        sfr.Dispose()
 
         tgfx.DrawImage(Me.bmp, 0, 0)
     End Sub
