@@ -77,6 +77,7 @@ Public Class ClientTests
         Assert.Equal("11,7", m.decode(m.request("n_m", 12), 12))
         Assert.Equal("n" & ac.bt(0) & "m", m.decode(m.request(ac.bt(56), 1), 1))
         Assert.Contains("x", m.decode(m.request("x", 1), 1))
+        Assert.Equal("11,2", m.decode(m.request("n_av_r_ns", 1), 1))
         Assert.Null(m.request("n", 2))
         Assert.NotEqual("requested n", m.getlastStatus())
     End Sub
@@ -108,6 +109,7 @@ Public Class ClientTests
         Assert.Equal("advising n", m.startAdvise("n", 11))
         Assert.Equal("advising m", m.startAdvise("m", 12))
         Assert.NotEqual("advising m", m.startAdvise("m", 2))
+        Assert.NotEqual("advising zz", m.startAdvise("zz", 1))
         waitFor(Function() got.Count = 3)
         Assert.Equal("11,7", got(1))
         Assert.Equal(d.dat.ch(0).tostr(11), got(11))

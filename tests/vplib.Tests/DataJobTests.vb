@@ -137,6 +137,31 @@ Public Class DataJobTests
         Dim g2 As New generator
         g2.load(f)
         Assert.Equal(g.b, g2.b)
+        ' All values negative: the lowest becomes 0 and the highest 255.
+        f = Path.Combine(dir, "neg.csv")
+        File.WriteAllLines(f, {"index" & vbTab & "channel1", "0" & vbTab & "-10", "1" & vbTab & "-7.5", "2" & vbTab & "-5"})
+        g2.load(f)
+        Assert.Equal({CByte(0), CByte(255)}, {g2.b(0), g2.b(599)})
+        ' The save dialog's filter as Save Data ("") and the generator's Save give it: one entry each.
+        For Each filt As String In {"", "*.gen" + Chr(0) + ".gen"}
+            Using fd As New hfile With {.mdir = Path.Combine(dir, "none"), .filter = filt}
+                fd.getfilter()
+                Assert.Equal(If(filt = "", "All Files(*.*)", "*.gen"), Assert.Single(fd.filterb.Items.Cast(Of String)()))
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OneBitGroupKeepsItsBitThroughTheChannelEditor()
+        Using c As New ChEdit
+            c.ext = New extch With {.bits = New bitsC With {.numbits = 1, .numbitgroups = 1}}
+            c.ext.bits.bitMap(0) = 3 : c.ext.bits.bitgroup(0) = "g"
+            c.ext.bits.bitgroupsep(0) = 1 : c.ext.bits.bitgroupsep(1) = 1
+            For Each m As String In {"getbits2", "getbitsfromgrids"}
+                GetType(ChEdit).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, Nothing)
+            Next
+            Assert.Equal({3}, c.ext.bits.bitMap)
+        End Using
     End Sub
 
     ''' <summary>Answers the next file dialog with the file f as a user types it and presses its button; stop it once that dialog is done.</summary>

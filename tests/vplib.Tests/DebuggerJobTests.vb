@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports vplib
 Imports vpwidget
@@ -207,5 +208,50 @@ Public Class DebuggerJobTests
         End Using
         mf = Nothing
         mdbg = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub WatchDrawsItsRowsOnThePaintAfterTheListGrows()
+        wl.ll.Clear()
+        wl.ll.Add(New DebuggerVar With {.name = "speed", .address = "0", .value = "12", .hub = -1})
+        Using p As New Panel With {.Size = New Drawing.Size(300, 200)}, w As New watchP
+            p.Controls.Add(w)
+            Using bm As New Drawing.Bitmap(150, 150), g = Drawing.Graphics.FromImage(bm)
+                w.GetType().GetMethod("OnPaint", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w, {New PaintEventArgs(g, New Drawing.Rectangle(0, 0, 150, 150))})
+                ' The name is drawn in black on the first row.
+                Assert.True(Enumerable.Range(0, 70).Any(Function(x) Enumerable.Range(0, w.Font.Height).Any(Function(y) bm.GetPixel(x, y).A = 255 AndAlso bm.GetPixel(x, y).GetBrightness < 0.5)))
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A debugger that counts the edits sent.</summary>
+    Private Class CountingDebugger
+        Inherits Debugger2
+        Public sent As Integer
+        Public Overrides Function DoUpdateVar(ByVal name As String, ByVal val As String, ByRef wl As DebuggerVars) As Boolean
+            sent += 1
+            Return True
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub WatchEditIsSentOnceOnEnter()
+        wl.ll.Clear()
+        wl.ll.Add(New DebuggerVar With {.name = "speed", .address = "0", .value = "12", .hub = -1})
+        Dim dbg As New CountingDebugger
+        adb = dbg
+        Using f As New Form, other As New TextBox With {.Dock = DockStyle.Top}, p As New Panel With {.Dock = DockStyle.Fill}, w As New watchP
+            p.Controls.Add(w) : f.Controls.Add(p) : f.Controls.Add(other)
+            f.Show() : Application.DoEvents()
+            ' A click in the value column of the first row opens its editor; Enter sends what is typed.
+            w.GetType().GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(w, {New MouseEventArgs(MouseButtons.Left, 1, 130, 2, 0)})
+            Dim tb = CType(GetType(watchP).GetProperty("tb", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(w, Nothing), TextBox)
+            tb.Text = "7"
+            tb.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tb, {New KeyEventArgs(Keys.Enter)})
+            Assert.Equal(1, dbg.sent)
+            ' Moving on to another control sends nothing more.
+            other.Focus() : Application.DoEvents()
+            Assert.Equal(1, dbg.sent)
+        End Using
     End Sub
 End Class

@@ -222,6 +222,18 @@ Public Class IdeJobTests
         Assert.Equal(0, w.dothis(0))
         tm.Stop()
         Assert.Equal("PUB a", IO.File.ReadAllText(Path.Combine(dir, "a.spin")))
+        ' Yes with a save that fails (the file's path is now a folder) keeps the tab and cancels closing the program.
+        Dim fa = Path.Combine(dir, "a.spin")
+        w.selectFile(fa, String.Empty)
+        type("x")
+        IO.File.Delete(fa)
+        Directory.CreateDirectory(fa)
+        tm = answerMessages(DialogResult.Yes)
+        Dim shut = whenShown("LMsg", Sub(m) m.Close())
+        Assert.Equal(1, w.dothis(0))
+        shut.Stop()
+        tm.Stop()
+        Assert.Contains("a.spin*", tabTexts)
     End Sub
 
     <Fact>

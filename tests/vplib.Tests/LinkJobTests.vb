@@ -211,6 +211,11 @@ Public Class LinkJobTests
         Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, 250, 0, 0, 0, 20}, board.take(11))
         Assert.Equal(250.0, speed.editValue)
         Assert.Equal(0, speed.setVal)
+        ' A negative default goes out as its two's complement and stays the edit value.
+        Call New editCh().parse("speed;;;;-5")
+        extd.sendDefaults()
+        Assert.Equal(New Byte() {0, 0, &HAA, 11, 16, 0, &HFB, &HFF, &HFF, &HFF, 20}, board.take(11))
+        Assert.Equal(-5.0, speed.editValue)
     End Sub
 
     <Fact>

@@ -478,6 +478,18 @@ Public Class ScopeRunnerJobTests
     End Sub
 
     <Fact>
+    Public Sub NxtSensorsKeepTheirPortsPastAnUnsetOne()
+        Globals.setETC("Nxtsensors", "Ultra Not Set Sound")
+        Try
+            Dim r As New nxtSimC
+            r.resetsensors()
+            Assert.Equal({"Ultra@0", "Sound@2"}, r.sensors.Select(Function(s) s.name & "@" & s.pt).ToArray)
+        Finally
+            Globals.clearEtc("nxtsensors")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NxtRunnerDrivesTheBrickItFinds()
         Using brick As New PtyBoard
             extd.portlist = New portlC("manual|")

@@ -223,6 +223,11 @@ Public Class ShellJobTests
 
     <Fact>
     Public Sub EditMenuCutsAndPastesInTheEditor()
+        ' With nothing focused (a window not shown yet) the Edit menu's commands go nowhere.
+        Using m As New m1
+            click(m, "CopyToolStripMenuItem1")
+            click(m, "PasteToolStripMenuItem")
+        End Using
         Dim after As String = Nothing
         Assert.True(runMain(Sub(f)
                     f.ActiveControl = mEditor.np
@@ -355,6 +360,20 @@ Public Class ShellJobTests
         ' the default's (none).
         Assert.StartsWith("/opt/fw;/opt/fw2", kept)
         Assert.Equal(kept.Split(";"c).Concat({"-", ""}), folders)
+    End Sub
+
+    <Fact>
+    Public Sub PreferencesSaveWhenTheStoredAutoLoadIsNotListed()
+        s.autoL = "5" : s.tabs = 4
+        Assert.True(runMain(Sub(m)
+                    whenShown(Of PreferencesC)(Sub(f)
+                                                   CType(ctl(f, "tabsize"), TextBox).Text = "7"
+                                                   click(f, "OK_Button")
+                                               End Sub)
+                    click(m, "ProgramPreferencesToolStripMenuItem")
+                End Sub))
+        Assert.Equal(CByte(7), s.tabs)
+        Assert.Equal("5", s.autoL)
     End Sub
 
     <Fact>

@@ -99,6 +99,13 @@ Public Class WidgetJobTests
         Assert.Equal(1, sw.value)
         sw._doclick(New Point(5, 5))
         Assert.Equal(Tuple.Create(addr, 0), link.sent.Last)
+        ' A dial whose max end (left) lies at a smaller angle than its min end (right), sweeping
+        ' through the bottom: a click inside the sweep moves the needle.
+        Dim dial As New dialsV With {.scrP = {New Point(200, 90), New Point(0, 90), New Point(100, 100), New Point(100, 100)}}
+        dial.calcConst()
+        extd.updatel.Clear()
+        dial.movearrow(New Point(100, 150))
+        Assert.True(extd.updatel.Contains(dial))
     End Sub
     <Fact>
     Public Sub WidgetLibraryInThePluginFolderAddsItsTypes()
@@ -112,5 +119,36 @@ Public Class WidgetJobTests
         Finally
             gettypes()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SpectrumAreaIsTheCurveAndItsTwoBaseCorners()
+        Dim s As New spectrumV
+        s._frcfg(New Dictionary(Of String, String))
+        Assert.Equal(503, s.pts.Length)
+    End Sub
+
+    <Fact>
+    Public Sub TerminalKeepsBlankLinesReceivedTextAndTheColoursOfItsRows()
+        Using t As New texted(Nothing)
+            t.init()
+            ' A blank line in CRLF text.
+            t.add("a" & vbCrLf & vbCrLf & "b")
+            Assert.Equal({"a", "", "b"}, t.lines.Select(Function(l) l.str).ToArray)
+            ' Backspace typed with the caret in received text deletes none of it.
+            t.clear(False)
+            t.add("abc")
+            t.tt_KeyPress2(ChrW(8))
+            Assert.Equal("abc", t.lines(0).str)
+            ' Two colour runs, the cursor to column 5, clear to the end of the row: both runs stay drawn.
+            t.clear(False)
+            t.add(ChrW(17) & ChrW(1) & "abc" & ChrW(17) & ChrW(2) & "defgh" & ChrW(14) & ChrW(5) & ChrW(11))
+            Assert.Equal({3, 2}, t.lines(0).seg.ToArray)
+            Assert.Equal({0, 1}, t.lines(0).segm.ToArray)
+            ' A backspace from the device drops the row's colours; the text after it is one run.
+            t.clear(False)
+            t.add(ChrW(17) & ChrW(3) & "ab" & ChrW(17) & ChrW(4) & "cd" & ChrW(8) & "x")
+            Assert.Equal({3}, t.lines(0).segm.ToArray)
+        End Using
     End Sub
 End Class
