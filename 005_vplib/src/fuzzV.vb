@@ -42,6 +42,10 @@ Public Overrides Sub _fromXML(ByVal elem As xmlelement2)
     tbox.Visible = False
     curtb = -1 : lstbd = -1 : tbbr = Brushes.AntiqueWhite
 End Sub
+Public Overrides Sub _del()
+    If tbox IsNot Nothing Then tbox.Dispose()
+    MyBase._del()
+End Sub
 Public Overrides Sub _Paint(ByVal gfx As Graphics)
     gfx.FillRectangle(Brushes.White, scrR) 
 End Sub

@@ -126,4 +126,8 @@ Public Class viewvalV
         Catch ex As Exception
         End Try
     End Sub
+    Public Overrides Sub _del()
+        If inptb IsNot Nothing Then inptb.Dispose()
+        MyBase._del()
+    End Sub
 End Class
