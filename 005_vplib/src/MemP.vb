@@ -66,14 +66,11 @@ Public Class MemP
             Dim chrlft As Integer = 240
             Dim j1 As Integer = 0
             If scendadr > 0 Then
-                Dim bm As New Bitmap(1, 1)
-                Dim ammm As Graphics = Graphics.FromImage(bm)
+                Dim ammm As Graphics = extd.gfxnull
                 Dim r1 As SizeF = ammm.MeasureString("00", Font)
                 ' MeasureString pads its result, so "00" minus "1" leaves about one character
                 ' width. Three of those span one "xx " hex cell.
                 Dim r0 As SizeF = ammm.MeasureString("1", Font)
-                ammm.Dispose()
-                bm.Dispose()
                 r1.Width -= r0.Width
                 r1.Width *= 3
                 ' Shading starts at scoffset's column within its row, so offset 3 starts at the
