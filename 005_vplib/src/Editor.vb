@@ -555,7 +555,7 @@ Public Class Editor
                 .tabs.SelectedTab = p
             End With
         End Using
-
+        Return True
 
     End Function
     ''' <summary>

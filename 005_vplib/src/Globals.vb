@@ -396,6 +396,7 @@ Public Module Globals
         Dim parameters = New StringBuilder()
 
         For Each Key As String In what.Keys
+            If parameters.Length > 0 Then parameters.Append("&")
             parameters.Append(String.Format("{0}={1}", Key, HttpUtility.UrlEncode(what(Key))))
 
         Next

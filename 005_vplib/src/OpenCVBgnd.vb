@@ -122,6 +122,7 @@ Partial Public Class OpenCVBgnd
                 ' A checkbox is recorded in ctrll but adds no value to the array passed to the
                 ' native library.
                 Case "checkbox"
+                    If tmp3.Length < 4 Then ReDim Preserve tmp3(3)
                 Case Else
                     Continue For
             End Select
@@ -204,7 +205,7 @@ Partial Public Class OpenCVBgnd
             If source.StartsWith("/dev/video") Then
                 Try
                     Dim i As Integer = 0
-                    If source.Length > 6 Then i = vali(source.Substring(6))
+                    If source.Length > 10 Then i = vali(source.Substring(10))
                     newsrc = "CvCapture = cv4vpCaptureCamera(source: " & source
                     Try
                         haserror(newsrc, cv4vpCaptureCamera(capture, ars, i))
@@ -442,7 +443,7 @@ Partial Public Class OpenCVBgnd
                 End Try
                 If Not lastWasError AndAlso extd.running Then
                     If extd.errmsg(ex, "Error in OpenCV thread", String.Empty) Then Exit While
-                    If MessageBox.Show(Globals.mf, "Unrecoverable error while displaying" & vbCrLf & "Attempt to continue to load video?", "Continue OpenCV?", MessageBoxButtons.YesNo) = DialogResult.Yes Then Exit While
+                    If MessageBox.Show(Globals.mf, "Unrecoverable error while displaying" & vbCrLf & "Attempt to continue to load video?", "Continue OpenCV?", MessageBoxButtons.YesNo) = DialogResult.No Then Exit While
                 End If
                 lastWasError = False
             End Try

@@ -83,71 +83,71 @@ Public Class Plugins
             Try
 
                 'The actual unzipping code
-                Dim s As ICSharpCode.SharpZipLib.Zip.ZipInputStream
-                s = New ICSharpCode.SharpZipLib.Zip.ZipInputStream(System.IO.File.OpenRead(file_name))
-                s.Password = "v+p"
-                Dim theEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry
+                Using s As New ICSharpCode.SharpZipLib.Zip.ZipInputStream(System.IO.File.OpenRead(file_name))
+                    s.Password = "v+p"
+                    Dim theEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry
 
-                Do
-                    theEntry = s.GetNextEntry()
-                    If theEntry Is Nothing Then Exit Do
+                    Do
+                        theEntry = s.GetNextEntry()
+                        If theEntry Is Nothing Then Exit Do
 
 
-                    If theEntry.IsDirectory Then
-                        Dim dirPath As String = pcmb(.appdir, theEntry.Name)
-                        If Not isUnderDir(.appdir, dirPath) Then
+                        If theEntry.IsDirectory Then
+                            Dim dirPath As String = pcmb(.appdir, theEntry.Name)
+                            If Not isUnderDir(.appdir, dirPath) Then
+                                Throw New IOException("Invalid entry name : " & theEntry.Name)
+                            End If
+                            Directory.CreateDirectory(dirPath)
+                            Continue Do
+
+                        End If
+
+
+                        'hopefully the string can't be empty ....
+                        If theEntry.Name.Length = 0 Then Continue Do
+
+
+                        'make sure directory exists and triggers IO er if it doesn't.
+
+                        Dim fullFileName As String = pcmb(.appdir, theEntry.Name)
+                        ' One entry outside appdir aborts the whole install, but files written before
+                        ' it remain.
+                        If Not isUnderDir(.appdir, fullFileName) Then
                             Throw New IOException("Invalid entry name : " & theEntry.Name)
                         End If
-                        Directory.CreateDirectory(dirPath)
-                        Continue Do
+                        Dim directorypath As String = System.IO.Path.GetDirectoryName(fullFileName)
 
-                    End If
+                        If System.IO.Directory.Exists(directorypath) = False Then
 
+                            System.IO.Directory.CreateDirectory(directorypath)
 
-                    'hopefully the string can't be empty ....
-                    If theEntry.Name.Length = 0 Then Continue Do
-
-
-                    'make sure directory exists and triggers IO er if it doesn't.
-
-                    Dim fullFileName As String = pcmb(.appdir, theEntry.Name)
-                    ' One entry outside appdir aborts the whole install, but files written before
-                    ' it remain.
-                    If Not isUnderDir(.appdir, fullFileName) Then
-                        Throw New IOException("Invalid entry name : " & theEntry.Name)
-                    End If
-                    Dim directorypath As String = System.IO.Path.GetDirectoryName(fullFileName)
-
-                    If System.IO.Directory.Exists(directorypath) = False Then
-
-                        System.IO.Directory.CreateDirectory(directorypath)
-
-                    End If
+                        End If
 
 
-                    Dim streamWriter As FileStream = File.Create(fullFileName)
-                    ' A VB array bound is the last index, so this buffer holds 2049 bytes.
-                    Dim data(2048) As Byte
+                        Dim streamWriter As FileStream = File.Create(fullFileName)
+                        ' A VB array bound is the last index, so this buffer holds 2049 bytes.
+                        Dim data(2048) As Byte
 
-                    ' Case-sensitive match; when several entries match, the last one wins.
-                    If System.IO.Path.GetExtension(theEntry.Name) = sf.cdf Then
-                        cdfFile = theEntry.Name
-                    End If
+                        ' Case-sensitive match; when several entries match, the last one wins.
+                        If System.IO.Path.GetExtension(theEntry.Name) = sf.cdf Then
+                            cdfFile = theEntry.Name
+                        End If
 
-                    'The buffer read and write
-                    Do
-                        Dim size As Integer = s.Read(data, 0, data.Length)
+                        'The buffer read and write
+                        Do
+                            Dim size As Integer = s.Read(data, 0, data.Length)
 
-                        ' Read returns 0 at the end of the current entry, not of the archive.
-                        If size <= 0 Then Exit Do
+                            ' Read returns 0 at the end of the current entry, not of the archive.
+                            If size <= 0 Then Exit Do
 
-                        streamWriter.Write(data, 0, size)
+                            streamWriter.Write(data, 0, size)
 
+                        Loop
+
+                        streamWriter.Close()
+                        files.Add(theEntry.Name)
                     Loop
-
-                    streamWriter.Close()
-                    files.Add(theEntry.Name)
-                Loop
+                End Using
 
             Catch ex As Exception
                 Throw New vpex("Couldn't unzip into ", ex, "Problem unzipping")

@@ -131,8 +131,9 @@ Public Class propBasic
         Dim bbs As String = ae.cb.propbasic
         Dim r As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(bbs, ag.co(1280448132))
         Dim ttemp As String
+        ' A saved source is kept: its translation takes the temp name, in the source's folder.
         If fn > String.Empty Then
-            ttemp = fn
+            ttemp = String.Format(ag.co(1280448250), extd.getdir(fn))
         Else
             ttemp = String.Format(ag.co(1280448250), extd.makeUTempDir())
         End If

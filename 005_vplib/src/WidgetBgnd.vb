@@ -244,7 +244,7 @@ Partial Public Class WidgetBgnd
                 extd.curctrl = Nothing
                 extd.indrag = Nothing
             End If
-            If extd.curctrl IsNot Nothing Then
+            If extd.curctrl IsNot Nothing OrElse TypeOf Parent Is FullScreen Then
                 Parent.Focus()
                 If extd.curctrl IsNot Nothing Then
                     extd.curctrl._doclick(e.Location)

@@ -467,6 +467,8 @@ Public Class arrayupload
     Private Shared rectype As Integer
     Private Shared ufptr As Integer
     Private Shared txpage As Integer
+    ' Bytes of the record at ufptr that went out at the end of the last page.
+    Private Shared skip As Integer
     Private Shared numhex As Integer
     Private Shared chksum As Integer
     Private Shared numbytes As Integer
@@ -503,9 +505,10 @@ Public Class arrayupload
             n = (hexval(uf(ufptr + 1)) << 4) + hexval(uf(ufptr + 2))
             addr = (hexval(uf(ufptr + 3)) << 12) + (hexval(uf(ufptr + 4)) << 8) + (hexval(uf(ufptr + 5)) << 4) + hexval(uf(ufptr + 6))
             If numhex = 0 Then
-                ' The page start is the first record's address rounded down to 256, e.g. 0x1234
-                ' gives 0x1200; the buffer is zeroed so gaps between records go out as 0.
-                txpage = (addr >> 8) << 8
+                ' The page start is the first record's address (past the bytes already sent)
+                ' rounded down to 256, e.g. 0x1234 gives 0x1200; the buffer is zeroed so gaps
+                ' between records go out as 0.
+                txpage = ((addr + skip) >> 8) << 8
                 For bz = 0 To 255
                     ar(bz) = &H0
                 Next
@@ -514,17 +517,18 @@ Public Class arrayupload
                 Throw New Exception(ag.co(1280483733) + CStr(ufptr))
             End If
             Dim offset As Integer = addr - txpage
-            ' A record that does not fit inside the current 256-byte page returns False without
-            ' moving ufptr, so the next call starts a new page with that same record.
-            If addr < txpage Or addr + n - 256 > txpage Then
+            ' A record whose bytes still to send start outside the current 256-byte page returns
+            ' False without moving ufptr, so the next call starts a new page with that record.
+            If addr + skip < txpage Or addr + skip - 256 >= txpage Then
                 Return False
             End If
             chksum = 0
             For bz = 0 To n - 1
-                ar(offset + bz) = (hexval(uf(ufptr + 2 * bz + 9)) << 4) + hexval(uf(ufptr + 2 * bz + 10))
-                chksum += ar(offset + bz)
+                Dim v As Integer = (hexval(uf(ufptr + 2 * bz + 9)) << 4) + hexval(uf(ufptr + 2 * bz + 10))
+                chksum += v
+                ' Bytes past the page end are left for the next page.
+                If bz >= skip AndAlso offset + bz < 256 Then ar(offset + bz) = CByte(v) : numbytes += v
             Next
-            numbytes += chksum
             ' Intel HEX checksum: data bytes + address high + address low + count, then the two's
             ' complement of the low byte. Example: n=2 at 0x0100 with data 01 02 gives 3+1+0+2=6,
             ' checksum 0xFA. The type byte is left out, which only holds for type 00 data records.
@@ -536,7 +540,10 @@ Public Class arrayupload
             End If
             ' numhex ends as the highest page offset written, not the number of bytes, so gaps are
             ' counted.
-            numhex = Math.Max(numhex, offset + n)
+            numhex = Math.Max(numhex, Math.Min(offset + n, 256))
+            ' A record that runs past the page end ends the page, and its rest starts the next.
+            If offset + n > 256 Then skip = 256 - offset : Return False
+            skip = 0
             ' Each record is ':' + 2 count digits + 4 address digits + 2 type digits + 2n data
             ' digits + 2 checksum digits = 11 + 2n characters, plus two line-end bytes, so the
             ' step is 2n + 13; a file with one-byte line ends would fall out of step and fail the
@@ -666,9 +673,11 @@ Public Class arrayupload
                     ufptr = 0
                     chsum = 0
                     While ufptr < w
-                        ' Binary images go out in 512-byte pages, the last one shorter; ufptr
-                        ' moves on only after confirm, so a failed page is resent.
+                        ' Binary images go out in 512-byte pages, each at its offset in the file
+                        ' and the last one shorter; ufptr moves on only after confirm, so a failed
+                        ' page is resent.
                         numhex = Math.Min(pgsz, w - ufptr)
+                        txpage = ufptr
                         Dim x As Integer
                         chksum = 0
                         For x = 0 To numhex - 1

@@ -657,8 +657,8 @@ Public Class debuglogic
             cst = "add"
             If funcs.Count = 0 Then
                 lines.Add("PUB _entry_main_()")
-                funcs.Add(New pubs("_entry_main_", 0))
-                shiftRows(1, 0)
+                funcs.Add(New pubs("_entry_main_", lines.Count))
+                shiftRows(1, lines.Count)
             End If
             cst = "vars"
             If conRow = -1 Then

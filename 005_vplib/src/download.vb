@@ -181,7 +181,7 @@ Public Class download
                         If hmem.len > linesize Then linesize += 16
                         For elem = 0 To linesize - 1
                             If elem Mod 16 = 0 Then
-                                b.AppendFormat("{0:x3}: ", 16, elem + 1, 0)
+                                b.AppendFormat("{0:x3}: ", elem)
                             End If
                             'for aligning
                             If elem < hmem.len Then

@@ -44,8 +44,8 @@ Public Class dsoV
 		winner = 100
 		For Each c In mygraph.ch
 			With c
-				If scalechU(idx).Contains(p) Then winner = 30 + chno
-				If scalechD(idx).Contains(p) Then winner = 40 + chno
+				If scalechU(chno).Contains(p) Then winner = 30 + chno
+				If scalechD(chno).Contains(p) Then winner = 40 + chno
 			End With
 			chno += 1
 		Next
@@ -57,7 +57,7 @@ Public Class dsoV
 				Continue For
 			End If
 			With c
-				yval = vscroffset(chno) - .forx((p.X - grid.X) \ 2) * vscrscale(chno)
+				yval = vscroffset(chno) - .forx(p.X - grid.X) * vscrscale(chno)
 				' A label hit wins outright; closest = 0 stops later channels from taking over by
 				' distance.
 				If rescue(chno).Contains(p) Then

@@ -202,6 +202,8 @@ Public Class videoV
 
     If map.Count = 0 Then
       d.cfg.remove(name)
+    Else
+      d.cfg.setEntry(name, map)
     End If
     Return Nothing
   End Function

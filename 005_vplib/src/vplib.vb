@@ -182,11 +182,11 @@ Public Class bodeV
         ttime(y2, amp2, tminl, s)
         phasearr(curper) = ttime(tmaxl, tminl)
         If vpwidget.globals.extd.mode = 1 Then
-            ' Gain in dB as 10*Log10 of the amplitude ratio: amp2 twice amp1 gives about 3.01 dB.
+            ' Gain in dB as 20*Log10 of the amplitude ratio: amp2 twice amp1 gives about 6.02 dB.
             ' In mode 1, amp2 is taken against a fixed 1.
-            magarr(curper) = 10 * Log10(amp2 / 1)
+            magarr(curper) = 20 * Log10(amp2 / 1)
         Else
-            magarr(curper) = 10 * Log10(amp2 / amp1)
+            magarr(curper) = 20 * Log10(amp2 / amp1)
         End If
     End Sub
 
@@ -303,12 +303,12 @@ Public Class bodeV
 
         drawSeries(g, gridphase, 180, 4, -90, 0, "dB", True, 20)
 
-        drawSeries(g, gridphase, freqstart, curbodeidx, 0, 2, String.Empty, False, freqend)
+        drawSeries(g, gridphase, freqstart, curbodeidx, 0, 2, String.Empty, False, freqstart + freqend)
 
 
         drawSeries(g, gridmag, 0, 5, -5, 0, "dB", True, 20)
 
-        drawSeries(g, gridmag, freqstart, curbodeidx, 0, 2, "dB", False, freqend)
+        drawSeries(g, gridmag, freqstart, curbodeidx, 0, 2, "dB", False, freqstart + freqend)
     End Sub
 
     Public Overrides Function gettooltip(ByVal x As Integer, ByVal y As Integer) As String
@@ -372,12 +372,12 @@ Public Class bodeV
         End With
     End Sub
     ''' <summary>
-    ''' Exponential in p: p=0 gives freqstart, p=1 gives freqstart*freqend, and equal steps of p
-    ''' multiply the frequency by the same ratio. With the defaults 1000 and 4000, p=0.5 gives
-    ''' 1000*Sqrt(4000), about 63246.
+    ''' Exponential in p: p=0 gives freqstart, p=1 gives the end frequency freqstart+freqend, and
+    ''' equal steps of p multiply the frequency by the same ratio. With the defaults 1000 and 4000,
+    ''' p=0.5 gives 1000*Sqrt(5), about 2236.
     ''' </summary>
     Public Function perToLog(ByRef p As Double) As Double
-        Return freqstart * Exp(p * Log(freqend))
+        Return freqstart * Exp(p * Log((freqstart + freqend) / freqstart))
     End Function
 
     Sub getmagtext(ByVal xp As Integer, ByRef s As String, ByRef pv As Double)
@@ -415,9 +415,9 @@ Public Class bodeV
 
         ReDim timegrid(100)
 
-        ' perToLog(t/100)/freqstart is Exp(t/100*Log(freqend)), so the log cancels against scal
-        ' and point t lands t percent of the width from the left edge.
-        scal = gridmag.width / Log(freqend) 'so that phase and magnitude are in tandem
+        ' perToLog(t/100)/freqstart is Exp(t/100*Log((freqstart+freqend)/freqstart)), so the log
+        ' cancels against scal and point t lands t percent of the width from the left edge.
+        scal = gridmag.width / Log((freqstart + freqend) / freqstart) 'so that phase and magnitude are in tandem
 
         For t As Integer = 0 To 100
             Try

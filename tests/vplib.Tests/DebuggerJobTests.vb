@@ -132,6 +132,16 @@ Public Class DebuggerJobTests
     ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes; a second session shows no halt until the board halts again.
     ''' </summary>
     <Fact>
+    Public Sub DebugBuildOfASourceWithNoFunctionGetsAnEntryFunction()
+        Dim src As String = Path.Combine(dir, "nofunc.spin"), built As String = Nothing
+        File.WriteAllText(src, String.Join(vbLf, "CON", "  n = 1", "DAT", "x byte 1", ""))
+        Assert.False(dl.instrument(True, built, src))
+        Dim l As List(Of String) = File.ReadAllLines(built).ToList
+        ' The entry function's debug header follows its own header line.
+        Assert.Equal("PUB _entry_main_(){", l(l.IndexOf("PUB _entry_main_()") + 1))
+    End Sub
+
+    <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
         Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
         Using board As New PtyBoard, f As New Form With {.Size = New Drawing.Size(800, 600)}

@@ -255,7 +255,8 @@ Public Class ScopeRunnerJobTests
                     Do
                         Application.DoEvents() : Threading.Thread.Sleep(50)
                     Loop While CBool(b.getbode(0, 0)) AndAlso sw.Elapsed.TotalSeconds < 40
-                    last = d.dat.ch(2).mul(CInt(b.perToLog(1)))
+                    ' The last step is the sweep's end frequency, 5 kHz.
+                    last = d.dat.ch(2).mul(5000)
                     echoed = BitConverter.ToInt32(card.hub, PtyBoard.varptr + 8)
                     b.getmagtext(0, readout, 0)
                 End Sub))
@@ -263,8 +264,8 @@ Public Class ScopeRunnerJobTests
             File.Delete(scr)
         End Try
         Assert.Equal(last, echoed)
-        ' The gain of the card's frames (its second input's 3 V against 1) at the sweep's first frequency.
-        Assert.StartsWith("Freq=1kHz, Magnitude= 4.771 dB", readout)
+        ' The gain of the card's frames (its second input's 3 V against 1, an amplitude ratio) at the sweep's first frequency.
+        Assert.StartsWith("Freq=1kHz, Magnitude= 9.542 dB", readout)
     End Sub
 
     <Fact>
