@@ -107,6 +107,16 @@ Public Class DataJobTests
     End Sub
 
     <Fact>
+    Public Sub DownloadShowsAnArrayInHexLinesAtTheirOffsets()
+        d.cfg.process(d, {"title:Rig", "ch:volts 0 unit=V", "ch:buf 1 arr=0"})
+        d.dat.array(0).init(0, 20, 3, 0)
+        Using f As New download
+            Dim lines() As String = CType(f.Controls.Find("dataT", True)(0), TextBox).Text.Split(ControlChars.Lf)
+            Assert.Equal({"000:", "010:"}, lines.Take(2).Select(Function(l) l.Substring(0, 4)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ConfigFileSavedAndReadBack()
         Dim f As String = Path.Combine(dir, "rig.cfg")
         fileio.savecfg(f)
