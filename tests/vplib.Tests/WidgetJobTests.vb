@@ -84,6 +84,23 @@ Public Class WidgetJobTests
     End Function
 
     <Fact>
+    Public Sub ScopePicksTheTraceDrawnUnderThePointer()
+        Dim s = CType(place("<dso left=""0"" top=""0"" width=""400"" height=""300"" view=""speed,PropLin""/>"), dsoV)
+        Dim g = s.mygraph
+        Using b As New Bitmap(400, 300), gf = Graphics.FromImage(b)
+            s._Paintimg(gf)
+        End Using
+        ' Both traces flat at 0, but for 1 at the second one's sample 100 and the first one's sample 50.
+        For Each c In g.ch
+            c.forx = New Double(g.leftx + g.xl + 1) {}
+        Next
+        g.ch(1).forx(100) = 1
+        g.ch(0).forx(50) = 1
+        Dim p As New Point(s.grid.X + 100, CInt(s.vscroffset(1) - s.vscrscale(1)))
+        Assert.Equal(1, s._doMove(p).nn)
+    End Sub
+
+    <Fact>
     Public Sub PageSelectorAndSwitchSendTheirChoiceToTheChannel()
         Dim addr = d.dat.lookup("speed", False).addr
         Dim t = place("<page selector=""speed"" labels=""A,B"" left=""0"" top=""0"" width=""200"" height=""100"" pts=""0,0 40,20 40,0 80,20""><tabPage/><tabPage/></page>")
