@@ -637,7 +637,7 @@ Public Class arrayupload
                 lastaddr = 0
                 While d.connected
                     Dim p1 As Boolean
-                    ufptr = 0
+                    ufptr = 0 : skip = 0
                     chsum = 0
                     While Not p1 'chunk upload
                         p1 = getchunk()
