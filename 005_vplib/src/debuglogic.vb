@@ -658,7 +658,6 @@ Public Class debuglogic
             If funcs.Count = 0 Then
                 lines.Add("PUB _entry_main_()")
                 funcs.Add(New pubs("_entry_main_", lines.Count))
-                shiftRows(1, lines.Count)
             End If
             cst = "vars"
             If conRow = -1 Then

@@ -37,7 +37,7 @@ Public Class dsoV
 			End With
 			Return New moveres(Cursors.Hand, Me, curmode)
 		End If
-		Dim chno, closest, winner, idx As Integer
+		Dim chno, closest, winner As Integer
 		Dim yval As Double
 		' Large start distance so the nearest channel always replaces the no-hit code 100.
 		closest = 21150

@@ -124,13 +124,6 @@ Public Class DebuggerJobTests
         End While
     End Sub
 
-    ''' <summary>
-    ''' Start Debugging on the board, on a source whose functions come before its other sections: the
-    ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
-    ''' breakpoint set before on a blank row, at the next statement, and the profiler draws the counts; Pause shows the halted line, call stack,
-    ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
-    ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes; a second session shows no halt until the board halts again.
-    ''' </summary>
     <Fact>
     Public Sub DebugBuildOfASourceWithNoFunctionGetsAnEntryFunction()
         Dim src As String = Path.Combine(dir, "nofunc.spin"), built As String = Nothing
@@ -141,6 +134,13 @@ Public Class DebuggerJobTests
         Assert.Equal("PUB _entry_main_(){", l(l.IndexOf("PUB _entry_main_()") + 1))
     End Sub
 
+    ''' <summary>
+    ''' Start Debugging on the board, on a source whose functions come before its other sections: the
+    ''' debug build is loaded and linked, the debug panes open and the defaults are sent; it halts on the
+    ''' breakpoint set before on a blank row, at the next statement, and the profiler draws the counts; Pause shows the halted line, call stack,
+    ''' values and pins; Step moves the line; a watched value set goes to the board; the profile names
+    ''' each function the board reports; a breakpoint set on a comment row while it runs halts it at the next statement; Stop closes the panes; a second session shows no halt until the board halts again.
+    ''' </summary>
     <Fact>
     Public Sub StartDebuggingRunsTheDebugBuildOnTheBoard()
         Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
